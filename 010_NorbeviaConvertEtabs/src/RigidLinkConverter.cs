@@ -1,0 +1,32 @@
+using System;
+using System.Collections.Generic;
+using System.Text;
+using norbevia.convert;
+using Norbevia.DataBase.Jalnodex;
+using BELSAZO.Common;
+using Norbevia.Convert.Base;
+using Norbevia.DataBase.Jalnodex.LoadDefine.AreaLoad;
+using Norbevia.DataBase.Jalnodex.LoadDefine.BeamLoad;
+using Norbevia.DataBase.Jalnodex.LoadDefine.NodeLoad;
+namespace Norbevia.Convert.Etabs
+{
+    /// <summary>
+    /// 刚性连接调整系数转换
+    /// </summary>
+    public class RigidLinkConverter : AbsEtabsConverter
+    {
+       /// <summary>
+       /// Both overrides are empty, so rigid-link lines are ignored on import and nothing is
+       /// written on export.
+       /// </summary>
+       bool bHadWriteHeader = false; 
+        protected override void ImportData(List<string> arrLine)
+        {
+        }
+        
+        protected override void ExportData(IJalnodexObject item, ref StringBuilder modelBuilder)
+        {
+        }
+        
+    }
+}
