@@ -893,8 +893,8 @@ namespace BELSAZO.Common.Geometry3D {
 			for(int i=0; i<pntList.Count-1; i++) {
 				switch(this.GetSegmentRelation(pntList[i], pntList[i+1])) {
 						// 선 요소가 평면과 동일 선상에 있거나, 교차되지 않을 경우 up에 해당하는 Z 좌표값이 양수이면 양쪽요소를 추가한다.
-					case BELSAZO.Common.PlaneAndSegment.Contain :
-					case BELSAZO.Common.PlaneAndSegment.NoRelation :
+					case PlaneAndSegment.Contain :
+					case PlaneAndSegment.NoRelation :
 						// Points within tolerance of the plane are not upper. GetLowerPointList
 						// tests z < tolerance and takes them.
 						if(this.GetCoord(pntList[i]).z > Plane3D.tolerance) {
@@ -905,8 +905,8 @@ namespace BELSAZO.Common.Geometry3D {
 						}
 						break;
 						// 선요소가 평면에 만나는 경우,
-					case BELSAZO.Common.PlaneAndSegment.InterSect :
-					case BELSAZO.Common.PlaneAndSegment.Contact :
+					case PlaneAndSegment.InterSect :
+					case PlaneAndSegment.Contact :
                         
                         Point3D intPoint = this.GetCoord(pntList[i]);
                         // pntList[i] 좌표의 z 값이 pntList[i+1] 좌표의 z 값보다 작을 시,
@@ -951,8 +951,8 @@ namespace BELSAZO.Common.Geometry3D {
 			for(int i=0; i<pntList.Count-1; i++) {
 				switch(this.GetSegmentRelation(pntList[i], pntList[i+1])) {
 						// 선 요소가 평면과 동일 선상에 있거나, 교차되지 않을 경우 up에 해당하는 Z 좌표값이 음수이면 양쪽요소를 추가한다.
-					case BELSAZO.Common.PlaneAndSegment.Contain :
-					case BELSAZO.Common.PlaneAndSegment.NoRelation :
+					case PlaneAndSegment.Contain :
+					case PlaneAndSegment.NoRelation :
 						if(this.GetCoord(pntList[i]).z < Plane3D.tolerance) {
 							rPnt.Add(pntList[i]);
 						}
@@ -962,8 +962,8 @@ namespace BELSAZO.Common.Geometry3D {
 						}
 						break;
 						// 선요소가 평면에 만나는 경우,
-					case BELSAZO.Common.PlaneAndSegment.InterSect :
-					case BELSAZO.Common.PlaneAndSegment.Contact :
+					case PlaneAndSegment.InterSect :
+					case PlaneAndSegment.Contact :
                         Point3D intPoint = this.GetCoord(pntList[i]);
                         // pntList[i] 좌표의 z 값이 pntList[i+1] 좌표의 z 값보다 작을 시,
                         // 과정순서대로 정점을 추가한다.
