@@ -444,6 +444,27 @@ namespace BELSAZO.Common.Geometry2D
 			return true;
 		} //method IsFreePiece
 
+		/// <summary>
+		/// True when two edges that share no vertex cross each other.
+		/// </summary>
+		private bool CrossesItself()
+		{
+			int n = VertexCount;
+			for (int i = 0; i < n; i++)
+			{
+				Point2D a = GetPoint(i), b = GetPoint(i + 1);
+				for (int j = i + 2; j < n; j++)
+				{
+					if (i == 0 && j == n - 1)
+						continue;
+					Point2D c = GetPoint(j), d = GetPoint(j + 1);
+					if (((b - a) ^ (c - a)) * ((b - a) ^ (d - a)) < 0 && ((d - c) ^ (a - c)) * ((d - c) ^ (b - c)) < 0)
+						return true;
+				}
+			}
+			return false;
+		} //method CrossesItself
+
 		private Polyline2D MakePiece(ArrayList ring, int[] idx)
 		{
 			Polyline2D piece = new Polyline2D();
@@ -474,6 +495,8 @@ namespace BELSAZO.Common.Geometry2D
 			if (Math.Abs(area) <= eps)
 				return false;
 			double sign = Math.Sign(area);
+			if (CrossesItself())
+				return false;
 
 			ArrayList ring = new ArrayList();
 			for (int i = 0; i < VertexCount; i++)
@@ -482,11 +505,11 @@ namespace BELSAZO.Common.Geometry2D
 			while (ring.Count > 3)
 			{
 				int n = ring.Count;
+				if (n == maxCorners && IsFreePiece(ring, new int[] { 0, 1, 2, 3 }, sign, eps))
+					break;
 				bool cut = false;
-				for (int corners = Math.Min(maxCorners, n == 4 ? 3 : maxCorners); corners >= 3 && !cut; corners--)
+				for (int corners = Math.Min(maxCorners, n - 1); corners >= 3 && !cut; corners--)
 				{
-					if (n == corners)
-						break;
 					for (int i = 0; i < n && !cut; i++)
 					{
 						int[] idx = new int[corners];
@@ -526,7 +549,10 @@ namespace BELSAZO.Common.Geometry2D
 					return false;
 				}
 			}
-			pieces.Add(MakePiece(ring, new int[] { 0, 1, 2 }));
+			int[] rest = new int[ring.Count];
+			for (int k = 0; k < rest.Length; k++)
+				rest[k] = k;
+			pieces.Add(MakePiece(ring, rest));
 			return true;
 		} //method Split
 

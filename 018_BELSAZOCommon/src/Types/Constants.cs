@@ -8,7 +8,7 @@ namespace BELSAZO.Common.Types
 	/// </summary>
 	public static class Constants
 	{
-		public static new bool Equals(double a, double b)
+		public static bool Equals(double a, double b)
 		{
 			return EqualWithinTolerance(a, b, Tolerances.Epsilon);
 		}
