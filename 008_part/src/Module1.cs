@@ -843,7 +843,11 @@ internal partial class Module1
     {
         if ((object)managedObj == null)
         {
-            if (convParam.Option == ManagedProxyToNativeOption.ManagedToNativeOption_IgnoreNullArg)
+            if ((object)convParam == null)
+            {
+                return;
+            }
+            else if (convParam.Option == ManagedProxyToNativeOption.ManagedToNativeOption_IgnoreNullArg)
             {
                 return;
             }

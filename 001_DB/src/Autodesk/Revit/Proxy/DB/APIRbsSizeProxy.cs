@@ -168,6 +168,11 @@ namespace Autodesk.Revit.Proxy.DB.Electrical
 
   internal unsafe class ElectricalSettingProxy : ElementProxy
   {
+    internal ElectricalSettingProxy(ElectricalSetting* @object, [MarshalAs(UnmanagedType.U1)] bool owned)
+        : base((Element*)@object, owned)
+    {
+    }
+
     /// <summary>
     /// Release all unmanaged resources
     /// </summary>
@@ -692,6 +697,12 @@ namespace Autodesk.Revit
     private void DisposeUnmanaged()
     {
       deleteWeakPointer();
+    }
+
+    [return: MarshalAs(UnmanagedType.U1)]
+    internal bool isValid()
+    {
+      return m_weakPtr != null && Module1.getProxyLinkTarget((ProxyLink*)m_weakPtr) != null;
     }
 
     internal ConduitSizeSet* getValidPtr()
