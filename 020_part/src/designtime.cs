@@ -51,6 +51,7 @@ public class DesignTimeEventHandlerWrapper : MarshalByRefObject
 
     public void BuildStarted()
     {
+        m_dt.OnBuildStarted();
     }
 
     public void BuildFinished([MarshalAs(UnmanagedType.U1)] bool success)

@@ -160,7 +160,7 @@ namespace vdConverterInstall
 					if (dte != null)
 					{
 						appObject = dte as DTE;
-						if (dte != null)
+						if (appObject != null)
 						{
 							EnvDTE.Window win = appObject.Windows.Item(EnvDTE.Constants.vsWindowKindToolbox);
 							if (win != null)
@@ -212,7 +212,7 @@ namespace vdConverterInstall
 						return retval;
 					}
 					appObject = dte as DTE;
-					if (dte == null)
+					if (appObject == null)
 					{
 						exceptionmessage = "Can not create Instance of " + devEnvType.Name;
 						return retval;
