@@ -576,7 +576,7 @@ namespace vdConverterInstall
 				// The warning is owned by the setup window, if one is found.
 				ProcessWindow win = new ProcessWindow(new string[] {"msiexec", "setup"},
                                                         "MiviTro");
-				MessageBox.Show(win,exceptiondlg,"MiviTro Installation Warning",MessageBoxButtons.OK,MessageBoxIcon.Warning);
+				MessageBox.Show(win.Handle == IntPtr.Zero ? null : win,exceptiondlg,"MiviTro Installation Warning",MessageBoxButtons.OK,MessageBoxIcon.Warning);
 			}
 
 			// The samples dialog is shown whether or not there were warnings.
