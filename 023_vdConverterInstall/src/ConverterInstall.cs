@@ -160,7 +160,7 @@ namespace vdConverterInstall
 					if (dte != null)
 					{
 						appObject = dte as DTE;
-						if (dte != null)
+						if (appObject != null)
 						{
 							EnvDTE.Window win = appObject.Windows.Item(EnvDTE.Constants.vsWindowKindToolbox);
 							if (win != null)
@@ -212,7 +212,7 @@ namespace vdConverterInstall
 						return retval;
 					}
 					appObject = dte as DTE;
-					if (dte == null)
+					if (appObject == null)
 					{
 						exceptionmessage = "Can not create Instance of " + devEnvType.Name;
 						return retval;
@@ -576,7 +576,7 @@ namespace vdConverterInstall
 				// The warning is owned by the setup window, if one is found.
 				ProcessWindow win = new ProcessWindow(new string[] {"msiexec", "setup"},
                                                         "MiviTro");
-				MessageBox.Show(win,exceptiondlg,"MiviTro Installation Warning",MessageBoxButtons.OK,MessageBoxIcon.Warning);
+				MessageBox.Show(win.Handle == IntPtr.Zero ? null : win,exceptiondlg,"MiviTro Installation Warning",MessageBoxButtons.OK,MessageBoxIcon.Warning);
 			}
 
 			// The samples dialog is shown whether or not there were warnings.
