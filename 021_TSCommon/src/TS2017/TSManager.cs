@@ -5,7 +5,6 @@ using Tekla.Structures.Analysis;
 
 
 using TS2017.ModelManager;
-using TS2017.ModelEntity;
 using Tekla.Structures.Model.UI;
 using System.Windows.Forms;
 using TSCommon.View;

@@ -774,7 +774,7 @@ namespace TS2017.BrireDor
                     // directory. If it is missing or unreadable, the exception is swallowed and
                     // the empty dictionary is kept. That result is cached, and the file is never
                     // read again while the process runs.
-                    string sFilePath = System.AppDomain.CurrentDomain.BaseDirectory + "Tekla\\" + "norbevia_tekla.cnv";
+                    string sFilePath = Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, "Tekla", "norbevia_tekla.cnv");
 
                     StreamReader reader = null;
 
@@ -836,7 +836,7 @@ namespace TS2017.BrireDor
             {
                 // CodeBase is a URI. UnescapeDataString turns escapes such as "%20" back into
                 // characters before taking the directory.
-                UriBuilder uri = new UriBuilder(Assembly.GetExecutingAssembly().CodeBase);
+                UriBuilder uri = new UriBuilder(System.Reflection.Assembly.GetExecutingAssembly().CodeBase);
                 return Path.GetDirectoryName(Uri.UnescapeDataString(uri.Path));
             }
         }

@@ -94,7 +94,7 @@ namespace TS2017.ModelManager
 
                     membTemp.ID = (int)analysisMember.ID.ID;
                     membTemp.Number = analysisMember.Label.Number;
-                    membTemp.Type = analysisBar.AnalysisType;
+                    membTemp.Type = (AnalysisEntity.TypeEnum)analysisBar.AnalysisType;
                     // Member i runs from position i to position i+1. Positions must therefore hold
                     // at least one more entry than Members.
                     membTemp.StartNodeID = CheckNodeId(analysisBar.Positions[nodeCount].Node);
@@ -132,7 +132,7 @@ namespace TS2017.ModelManager
                     membTemp.MatID = CreateMaterial(analysisPart);
 
                     membTemp.BetaAngle = CalcBetaAngle(analysisBar.Positions[nodeCount].Node.Position, analysisBar.Positions[nodeCount + 1].Node.Position,
-                        analysisPart.UpDirection, membTemp.ID, bVertical);
+                        analysisPart.UpDirection, membTemp.SectID, bVertical);
                     m_TsTeklaPool.m_TsMembPool[membTemp.ID] = membTemp;
                     // Links the member to its physical part, so ModifyCon can find it later by
                     // member number.
@@ -168,7 +168,7 @@ namespace TS2017.ModelManager
                     Plate plateTemp = new Plate();
                     plateTemp.Number = analysisArea.Label.Number;
                     plateTemp.ID = (int)analysisArea.ID.ID;
-                    plateTemp.Type = analysisArea.AnalysisType;
+                    plateTemp.Type = (AnalysisEntity.TypeEnum)analysisArea.AnalysisType;
                     plateTemp.MatID = CreateMaterial(analysisPart);
                     plateTemp.Thickness = analysisArea.Thickness;
 
@@ -1428,7 +1428,7 @@ namespace TS2017.ModelManager
 
         private string GetSectType(int sectID)
         {
-            return (m_TsTeklaPool.m_TSSect[sectId] as SectPro).RegularSect.Type;
+            return (m_TsTeklaPool.m_TSSect[sectID] as SectPro).RegularSect.Type;
         }
 
         private double CalcBetaAngle(Tekla.Structures.Geometry3d.Vector startNode, Tekla.Structures.Geometry3d.Vector endNode, Tekla.Structures.Geometry3d.Vector upDirection, int sectID, bool bVertical)
@@ -1464,7 +1464,7 @@ namespace TS2017.ModelManager
 
             CrossProduct(localX_X, localX_Y, localX_Z, up_X, up_Y, up_Z, ref uplocalZ0_X, ref uplocalZ0_Y, ref uplocalZ0_Z, ref uplocalZ0_Length);
 
-            string szType = GetSectType(sectId);
+            string szType = GetSectType(sectID);
 
             // When the up direction is parallel to the member axis, the cross product has no
             // length. The angle then stays 0, and only the section-type turns below apply.

@@ -6,14 +6,10 @@ using Tekla.Structures.Model;
 using Tekla.Structures;
 using Tekla.Structures.Model.UI;
 using Tekla.Structures.Geometry3d;
-using Tekla.Structures.Model.Operations;
 
 using TSCommon;
-using TSCommon.LogManager;
     using POINT = TSCommon.Geometry3d.Point;
 
-using TSTeklaModelingAPI;
-    using TSTETRA = TSCommon.Object.TSTetraData;
 using TSCommon.Object;
 
 namespace TS2017.ModelManager

@@ -4,20 +4,13 @@ using Tekla.Structures.Model;
 using Tekla.Structures;
 using Tekla.Structures.Model.UI;
 using Tekla.Structures.Geometry3d;
-using Tekla.Structures.Model.Operations;
 
 using TSCommon;
 using TSCommon.TSBasePool;
 
-using TSCommon.Misc;
-using TSCommon.LogManager;
-    using LINE = TSCommon.Geometry3d.Line;
-    using PLANE = TSCommon.Geometry3d.Plane;
     using POINT = TSCommon.Geometry3d.Point;
     using VECTOR = TSCommon.Geometry3d.Vector;
 
-using TSTeklaModelingAPI;
-    using TSTETRA = TSCommon.Object.TSTetraData;
 
 using Tekla.Structures.Analysis;
 
@@ -65,15 +58,15 @@ namespace TS2017.ModelManager
             TSCommon.Object.LoadGroup tsLoadGroup = new TSCommon.Object.LoadGroup();
             tsLoadGroup.ID = analysisLoadGroup.ID.ID;
             tsLoadGroup.Name = analysisLoadGroup.Name;
-            tsLoadGroup.Type = analysisLoadGroup.Type;
+            tsLoadGroup.Type = (TSCommon.Object.LoadGroup.LoadGroupType)analysisLoadGroup.Type;
 
             tsLoadGroup.TeklaLoadGroup = new TSCommon.Object.AnalysisLoadGroup();
             tsLoadGroup.TeklaLoadGroup.Compatible = analysisLoadGroup.Compatible;
-            tsLoadGroup.TeklaLoadGroup.Direction = analysisLoadGroup.Direction;
+            tsLoadGroup.TeklaLoadGroup.Direction = (TSCommon.Object.AnalysisLoadGroup.LoadGroupDirectionEnum)analysisLoadGroup.Direction;
             tsLoadGroup.TeklaLoadGroup.Incompatible = analysisLoadGroup.Incompatible;
             tsLoadGroup.TeklaLoadGroup.Name = analysisLoadGroup.Name;
             TSCommon.Object.AnalysisLoadGroup.LoadGroupTypeEnum loadGroupType = TSCommon.Object.AnalysisLoadGroup.LoadGroupTypeEnum.NOT_DEFINED;
-            loadGroupType = analysisLoadGroup.Type;
+            loadGroupType = (TSCommon.Object.AnalysisLoadGroup.LoadGroupTypeEnum)analysisLoadGroup.Type;
             tsLoadGroup.TeklaLoadGroup.Type = loadGroupType;
             tsLoadGroup.TeklaLoadGroup.LoadGroupID = analysisLoadGroup.LoadGroupID.ID;
 
@@ -84,7 +77,7 @@ namespace TS2017.ModelManager
             TSCommon.Object.MemberLoad tsMembLoad = new TSCommon.Object.MemberLoad();
             tsMembLoad.ID = analysisMemberLoad.ID.ID;
             tsMembLoad.BeamId = analysisMemberLoad.ObjectAttachedToID.ID;          
-            tsMembLoad.CSCode = (analysisMemberLoad.CSCode == TSCommon.Object.AnalysisDecomposedLoad.LoadCoordinateEnum.COMPONENT_TYPE_TS) ? 1 : 0;
+            tsMembLoad.CSCode = ((TSCommon.Object.AnalysisDecomposedMemberLoad.LoadCoordinateEnum)analysisMemberLoad.CSCode == TSCommon.Object.AnalysisDecomposedMemberLoad.LoadCoordinateEnum.USE_GLOBAL_COORDINATES) ? 1 : 0;
 
             TSCommon.Object.Member mb = new TSCommon.Object.Member();
             TSCommon.Object.Node sn = new TSCommon.Object.Node();
@@ -100,7 +93,7 @@ namespace TS2017.ModelManager
             tsMembLoad.EndValue = Math.Round(analysisMemberLoad.EndValue, 2);
 
             tsMembLoad.TeklaMemberLoad = new TSCommon.Object.AnalysisDecomposedMemberLoad();
-            tsMembLoad.TeklaMemberLoad.CSCode = analysisMemberLoad.CSCode;
+            tsMembLoad.TeklaMemberLoad.CSCode = (TSCommon.Object.AnalysisDecomposedMemberLoad.LoadCoordinateEnum)analysisMemberLoad.CSCode;
             tsMembLoad.TeklaMemberLoad.EndDistance = analysisMemberLoad.EndDistance;
             tsMembLoad.TeklaMemberLoad.EndValue = analysisMemberLoad.EndValue;
             tsMembLoad.TeklaMemberLoad.StartDistance = analysisMemberLoad.StartDistance;
@@ -187,7 +180,7 @@ namespace TS2017.ModelManager
         public void Read(AnalysisDecomposedAreaLoad analysisAreaLoad)
         {
             TSCommon.Object.AreaLoad tsAreaLoad = new TSCommon.Object.AreaLoad();
-            tsAreaLoad.Direction = analysisAreaLoad.Direction;
+            tsAreaLoad.Direction = (TSCommon.Object.AnalysisDecomposedLoadDirectionEnum)analysisAreaLoad.Direction;
             foreach (double val in analysisAreaLoad.Magnitudes)
             {
                 tsAreaLoad.Magnitudes.Add(val);

@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using Tekla.Structures.Geometry3d;
 using TSM = Tekla.Structures.Model;
 using TSDO = Tekla.Structures.Model.UI;
-using TSMO = Tekla.Structures.Model.Operations;
 using TSA = Tekla.Structures.Analysis;
 
 
@@ -42,7 +41,16 @@ namespace TSCommon.Object
         UPDATA_SECT = 2,
         UPDATA_MATL = 4,
         UPDATA_RELEASE = 8,
-        UPDATA_BETAANGLE = 16
+        UPDATA_BETAANGLE = 16,
+
+        // Names the write-back code tests; each is one of the flags above.
+        CREATE = UPDATA_NEW,
+        SEC = UPDATA_SECT,
+        MAT = UPDATA_MATL,
+        ROTATION = UPDATA_BETAANGLE,
+        BARTYPE = UPDATA_RELEASE,
+        STARTCONNECT = UPDATA_RELEASE,
+        ENDCONNECT = UPDATA_RELEASE
     }
 
     /// <summary>
