@@ -156,7 +156,7 @@ Partial Public Class Form1
 
             If str.Contains("P") And GetNumerical(str) <= 50 Then
                 ' Numbers below 7 are used as they are, so 5 gives 5 and 40 gives 7.
-                thickness = Math.Min(7, GetNumerical(str))
+                thickness = Math.Min(7, CDbl(GetNumerical(str)))
             ElseIf str.Contains("P") And GetNumerical(str) <= 65 Then
                 thickness = 7.5
             ElseIf str.Contains("P") And GetNumerical(str) <= 80 Then
@@ -195,7 +195,7 @@ Partial Public Class Form1
             ' C names above 50 return 0.
             If str.Contains("C") Then
                 If str.Contains("C") And GetNumerical(str) <= 50 Then
-                    thickness = Math.Min(7, GetNumerical(str))
+                    thickness = Math.Min(7, CDbl(GetNumerical(str)))
                 End If
             End If
         End If

@@ -180,7 +180,7 @@ Partial Public Class Form1
         Next
 
 
-        For Each val In sections
+        For Each val As Integer In sections
             goodItems.Remove(val)
         Next
         Return String.Join(",", goodItems)

@@ -274,7 +274,7 @@ Partial Public Class Form1
                 Dim aLoadMult() As String = izd.Item("LoadMultiplier").ToString.Split(",")
                 Dim LoadCases() As String = izd.Item("Description").ToString.Split("+")
 
-                For Each Lcase In LoadCases
+                For Each Lcase As String In LoadCases
                     For Each lg In dtLoadGroup.Rows
                         Dim Lgtok As String = lg.Item("ShortForm").ToString
                         Dim Lgtoknm As String = lg.Item("Name").ToString

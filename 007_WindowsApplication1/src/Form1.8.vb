@@ -32,7 +32,7 @@ Partial Public Class Form1
             .WriteElementString("Version", "2")
             ' Sections go out in a fixed order: origin, geometry, material and cross sections,
             ' then elements, members, load groups, load cases and connections.
-            WriteOriginSettings_PRISAVIO(xmlwriter)
+            WriteOriginSettings_MJD(xmlwriter)
             WritePoint3D(xmlwriter)
             WriteLineSegment3D(xmlwriter)
             WritePolyLine3D(xmlwriter)
@@ -60,7 +60,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' Writes the same content as WriteFinalXML.
     ''' </summary>
-    Private Function WriteFinalXML_PRISAVIO(ByRef xmlwriter As XmlTextWriter, ByVal Path As String)
+    Private Function WriteFinalXML_MJD(ByRef xmlwriter As XmlTextWriter, ByVal Path As String)
         FinalXmlFIle = CurrentDir & "\product1.xml"
         With xmlwriter
             .Formatting = Formatting.Indented
@@ -70,7 +70,7 @@ Partial Public Class Form1
             .WriteAttributeString("xmlns:xsd", "http://www.w3.org/2001/XMLSchema")
             .WriteStartElement("OpenModel")
             .WriteElementString("Version", "2")
-            WriteOriginSettings_PRISAVIO(xmlwriter)
+            WriteOriginSettings_MJD(xmlwriter)
             WritePoint3D(xmlwriter)
             WriteLineSegment3D(xmlwriter)
             WritePolyLine3D(xmlwriter)
@@ -135,7 +135,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' Same output as WriteFinalXMLR.
     ''' </summary>
-    Private Function WriteFinalXMLR_PRISAVIO(ByRef xmlwriter As XmlTextWriter, ByVal Path As String)
+    Private Function WriteFinalXMLR_MJD(ByRef xmlwriter As XmlTextWriter, ByVal Path As String)
         FinalXmlRFIle = CurrentDir & "\product1.xml"
         With xmlwriter
             .Formatting = Formatting.Indented

@@ -219,16 +219,16 @@ Partial Public Class Form1
         ProgressBar1.Value = 30
         ProgressBar1.Refresh()
 
+        ' When compiling fails, the method returns before product1.xml is opened and the progress
+        ' bar stays at 30.
+        If CompileXMLData() = False Then
+            Return False
+        End If
+
         ' One writer is shared by both write steps below, so the second step appends to the same
         ' document and the two steps must keep this order. The file is written as UTF-16 to
         ' product1.xml in CurrentDir, replacing any earlier file of that name.
         Dim xmlwriter As System.Xml.XmlTextWriter = New System.Xml.XmlTextWriter(CurrentDir & "\product1.xml", System.Text.Encoding.Unicode)
-
-        ' When compiling fails, the method returns before anything is written to the document and
-        ' the progress bar stays at 30.
-        If CompileXMLData() = False Then
-            Return False
-        End If
 
         ProgressBar1.Value = 50
         ProgressBar1.Refresh()
