@@ -121,7 +121,7 @@ Partial Public Class Form1
     ''' a model *.xml with its .mdgnresult), reads the model and lists its load combinations.
     ''' </summary>
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        EXEPath = Path.GetDirectoryName(GetType(Form1).Assembly.Location)
+        EXEPath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar)
         Dim args() As String = Environment.GetCommandLineArgs()
         If TextBox1.Text = "" AndAlso args.Length > 1 Then TextBox1.Text = args(1)
         If TextBox1.Text = "" Then Return
