@@ -76,45 +76,30 @@ Public Class JointExportTests
         Return CDbl(result.Descendants("SectionResultBase").First().Element("N").Value)
     End Function
 
-    <Fact>
-    Public Sub GenModeExportsTheSelectedJoint()
+    ' Gen mode: joint.mjd with joint.jalnodex (mm, HEB300 by name, two combinations ticked, N of
+    ' member 1 start 10 kN in newtons). Other mode: model.xml with model.mdgnresult (cm, IPE300 by
+    ' name, N of member M1 the larger of Left 10 and right 12). Node 3 is (5, 0, 3) m in both.
+    <Theory>
+    <InlineData("joint.mjd", 3, "HEB300", 0.3, 0.3, "sLCB1,sLCB2", "ECEN", 10000.0)>
+    <InlineData("model.xml", 2, "IPE300", 0.15, 0.3, "LC1", "American", 12.0)>
+    Public Sub ExportWritesTheJoint(input As String, members As Integer, profile As String, b As Double, h As Double,
+                                    loadCases As String, country As String, n As Double)
         Dim dir = NewFolder()
-        Dim messages = Export(Path.Combine(dir, "joint.mjd"))
+        Dim messages = Export(Path.Combine(dir, input))
 
         Assert.Empty(messages)
         Dim doc = XDocument.Load(Path.Combine(dir, "product1.xml"))
-        Assert.Equal(3, Items(doc, "Member1D").Count)
+        Assert.Equal(members, Items(doc, "Member1D").Count)
+        Assert.Equal(members, doc.Descendants("ConnectedMember").Count())
         Dim n3 = Items(doc, "Point3D").Single(Function(p) p.Element("Name").Value = "N3")
         Assert.Equal({5.0, 0.0, 3.0}, {CDbl(n3.Element("X").Value), CDbl(n3.Element("Y").Value), CDbl(n3.Element("Z").Value)})
         Dim section = Items(doc, "CrossSection").Single()
-        Assert.Equal("HEB300", section.Element("Name").Value)
-        Assert.Equal(0.3, Param(section, "B"), 6)
-        Assert.Equal(0.019, Param(section, "t"), 6)
-        Assert.Equal({"sLCB1", "sLCB2"}, Items(doc, "LoadCase").Select(Function(c) c.Element("Name").Value))
-        Assert.Equal(3, doc.Descendants("ConnectedMember").Count())
-        Assert.Equal("ECEN", doc.Descendants("CountryCode").Single().Value)
-        ' member 1, combination sLCB1, start: 10 kN in newtons
-        Assert.Equal(10000.0, FirstN(doc, "1"))
-    End Sub
-
-    <Fact>
-    Public Sub OtherModeExportsTheModelWithItsDesignResults()
-        Dim dir = NewFolder()
-        Dim messages = Export(Path.Combine(dir, "model.xml"))
-
-        Assert.Empty(messages)
-        Dim doc = XDocument.Load(Path.Combine(dir, "product1.xml"))
-        Assert.Equal(2, Items(doc, "Member1D").Count)
-        Dim n3 = Items(doc, "Point3D").Single(Function(p) p.Element("Name").Value = "N3")
-        Assert.Equal({5.0, 0.0, 3.0}, {CDbl(n3.Element("X").Value), CDbl(n3.Element("Y").Value), CDbl(n3.Element("Z").Value)})
-        Dim section = Items(doc, "CrossSection").Single()
-        Assert.Equal("IPE300", section.Element("Name").Value)
-        Assert.Equal(0.15, Param(section, "B"), 6)
-        Assert.Equal(0.3, Param(section, "H"), 6)
-        Assert.Single(Items(doc, "LoadCase"))
-        Assert.Equal("American", doc.Descendants("CountryCode").Single().Value)
-        ' member M1 axial force: the larger of Left 10 and right 12
-        Assert.Equal(12.0, FirstN(doc, "1"))
+        Assert.Equal(profile, section.Element("Name").Value)
+        Assert.Equal(b, Param(section, "B"), 6)
+        Assert.Equal(h, Param(section, "H"), 6)
+        Assert.Equal(loadCases.Split(","c), Items(doc, "LoadCase").Select(Function(c) c.Element("Name").Value))
+        Assert.Equal(country, doc.Descendants("CountryCode").Single().Value)
+        Assert.Equal(n, FirstN(doc, "1"))
     End Sub
 
     <Fact>
