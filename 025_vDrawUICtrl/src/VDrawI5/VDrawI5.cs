@@ -126,6 +126,14 @@ namespace VDrawI5 {
         /// Get the dimension length
         /// (Read Only)
         /// </summary>
+        /// <summary>
+        /// The dimension style the dimension is drawn with.
+        /// </summary>
+        vdDimstyle Style {
+            [return: MarshalAs(UnmanagedType.Interface)]
+            get;
+        }
+
         [DispId(28)]
         double DimLength {
             // There is no setter, so the length can only change through the definition points or

@@ -6,12 +6,10 @@ namespace VDrawI5
     using System.Runtime.InteropServices;
 
     /// <summary>
-    /// TypeIdentifier with the same scope and name lets this local copy be treated as equivalent to
-    /// the engine's own interop type, so the Guid and the type name string must stay in sync with
-    /// the engine.
+    /// Local copy of the engine's interop type, built into this assembly so that other assemblies
+    /// can use it; the Guid must stay in sync with the engine.
     /// </summary>
     [Guid("67CCAB60-4E3C-4B4A-BB5C-76F6C7DC96F3")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstAunits")]
     public enum VdConstAunits
     {
         au_Decdegrees = 0,
@@ -22,7 +20,6 @@ namespace VDrawI5
     }
 
     [Guid("327BEACF-1500-434E-A1FA-214E1C9E569B")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstAngDir")]
     public enum VdConstAngDir
     {
         COUNTER_CLOCKWISE = 0,
@@ -30,7 +27,6 @@ namespace VDrawI5
     }
 
     [Guid("4C688A01-E1FE-41E7-8014-A8F7A03B4E44")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstDimOverWrite")]
     public enum VdConstDimOverWrite
     {
         /// <summary>
@@ -66,7 +62,6 @@ namespace VDrawI5
     }
 
     [Guid("8D0BBF49-9A87-4AB2-ADB7-0E2AFDFC94A8")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstDimTextVerJust")]
     public enum VdConstDimTextVerJust
     {
         DIMTEXT_ABOVE = 1,
@@ -74,7 +69,6 @@ namespace VDrawI5
     }
 
     [Guid("7596E7A0-A3DD-49B8-8275-813A03617301")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstDimType")]
     public enum VdConstDimType
     {
         dim_Aligned = 1,
@@ -94,7 +88,6 @@ namespace VDrawI5
     }
 
     [Guid("C14B0350-659B-474B-AE29-FFB7442AC095")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstDrawMode")]
     public enum VdConstDrawMode
     {
         /// <summary>
@@ -116,7 +109,6 @@ namespace VDrawI5
     }
 
     [Guid("5AFCB0E8-69AE-46C0-89F3-95A9BF851FD3")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstFileVer")]
     public enum VdConstFileVer
     {
         DXF9 = 2,
@@ -162,7 +154,6 @@ namespace VDrawI5
     }
 
     [Guid("3CB62B15-727E-40E2-BFD3-926619695343")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstFill")]
     public enum VdConstFill
     {
         VdFillModeNone = 0,
@@ -181,7 +172,6 @@ namespace VDrawI5
     }
 
     [Guid("67CC729D-805F-40E2-82CF-BE6FC3C905E7")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstHighLight")]
     public enum VdConstHighLight
     {
         VdHightLightDot = 1,
@@ -190,7 +180,6 @@ namespace VDrawI5
     }
 
     [Guid("F56C2643-9281-45B0-8C4C-42AA15998B0C")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstHorJust")]
     public enum VdConstHorJust
     {
         VdTextHorCenter = 6,
@@ -205,7 +194,6 @@ namespace VDrawI5
     }
 
     [Guid("9B1442F6-49F8-4CCD-ABB4-FCC02DD2F5FC")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstInters")]
     public enum VdConstInters
     {
         VdIntOnBothOperands = 0,
@@ -215,7 +203,6 @@ namespace VDrawI5
     }
 
     [Guid("9300308D-6887-4295-96A0-05C82977CF7E")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstLWDisplay")]
     public enum VdConstLWDisplay
     {
         LWDispOFF = 0,
@@ -223,7 +210,6 @@ namespace VDrawI5
     }
 
     [Guid("9A2FCC8A-CDF5-4DC8-B0E3-272F0C41E2D1")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstLineWeight")]
     public enum VdConstLineWeight
     {
         /// <summary>
@@ -260,7 +246,6 @@ namespace VDrawI5
     }
 
     [Guid("689543FC-9B2E-4DD0-84AA-8380CD127217")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstLunits")]
     public enum VdConstLunits
     {
         lu_Architectural = 4,
@@ -272,7 +257,6 @@ namespace VDrawI5
     }
 
     [Guid("56E2423C-65CF-400D-99B0-3AEDB877273C")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstPen")]
     public enum VdConstPen
     {
         /// <summary>
@@ -318,7 +302,6 @@ namespace VDrawI5
     }
 
     [Guid("9BE69B06-5C70-4920-A917-25F6E448E9E5")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstPlineFlag")]
     public enum VdConstPlineFlag
     {
         PlFlagOPEN = 0,
@@ -326,7 +309,6 @@ namespace VDrawI5
     }
 
     [Guid("CB66D448-C085-4804-9D50-38C5BA2771C7")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstSplineFlag")]
     public enum VdConstSplineFlag
     {
         /// <summary>
@@ -340,7 +322,6 @@ namespace VDrawI5
     }
 
     [Guid("16843E82-768B-48EE-8BC3-96E0F9ADFE8F")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstTextstyleFlag")]
     public enum VdConstTextstyleFlag
     {
         BACKWARD = 2,
@@ -354,7 +335,6 @@ namespace VDrawI5
     }
 
     [Guid("253535E5-FD69-45C9-83B3-CDD3DD499E61")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstUCSIcon")]
     public enum VdConstUCSIcon
     {
         UCSICON_Hide = 0,
@@ -369,7 +349,6 @@ namespace VDrawI5
     }
 
     [Guid("409066FB-8F40-409A-A5EC-3FE791AA3E79")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstVerJust")]
     public enum VdConstVerJust
     {
         VdTextVerBaseLine = 0x18,
@@ -383,7 +362,6 @@ namespace VDrawI5
     }
 
     [Guid("A171263B-3547-4CC1-8E07-91850C8D3F44")]
-    [TypeIdentifier("2728e79c-b4f6-4823-b383-c873fe35fb97", "VDrawI5.VdConstXPropType")]
     public enum VdConstXPropType
     {
         /// <summary>
@@ -405,12 +383,12 @@ namespace VDrawI5
     }
 
     /// <summary>
-    /// Embedded COM interop type: the Guid and DispId values must match the engine's type library,
+    /// COM interop type: the Guid and DispId values must match the engine's type library,
     /// because calls are dispatched by these numbers and not by member name or declaration order.
     /// Renaming a member is harmless, but changing an id or a Guid silently binds to a different
     /// engine member.
     /// </summary>
-    [Guid("7479517A-07B7-4B00-AF05-6D8E18B4E85F"), ComImport, TypeIdentifier]
+    [Guid("7479517A-07B7-4B00-AF05-6D8E18B4E85F"), ComImport]
     public interface vdArc
     {
         /// <summary>
@@ -424,7 +402,7 @@ namespace VDrawI5
         double StartAngle { [DispId(26)] get; [DispId(26)] [param: In] set; }
     }
 
-    [Guid("C126E51C-2E93-429A-8119-4E1EBDCEA133"), ComImport, TypeIdentifier]
+    [Guid("C126E51C-2E93-429A-8119-4E1EBDCEA133"), ComImport]
     public interface vdBlock : IEnumerable
     {
         object WrapperObject { [return: MarshalAs(UnmanagedType.IDispatch)] [DispId(0x177a)] get; }
@@ -444,7 +422,7 @@ namespace VDrawI5
         bool RemoveItem([MarshalAs(UnmanagedType.Interface), In] vdFigure Object);
     }
 
-    [Guid("74BB0EC4-8E20-4857-947A-D42813105B12"), ComImport, TypeIdentifier]
+    [Guid("74BB0EC4-8E20-4857-947A-D42813105B12"), ComImport]
     public interface vdBlocks : IEnumerable
     {
         vdBlock this[[In] int Index] { [return: MarshalAs(UnmanagedType.Interface)] [DispId(0)] get; }
@@ -459,7 +437,7 @@ namespace VDrawI5
         vdBlock Add([MarshalAs(UnmanagedType.BStr), In] string Name, [In, MarshalAs(UnmanagedType.Struct)] object BasePoint);
     }
 
-    [Guid("38A7D12B-D3E1-43A9-95FA-7BAC7BA77283"), ComImport, TypeIdentifier]
+    [Guid("38A7D12B-D3E1-43A9-95FA-7BAC7BA77283"), ComImport]
     public interface vdCircle
     {
         object CenterPoint { [return: MarshalAs(UnmanagedType.Struct)] [DispId(20)] get; [DispId(20)] [param: In, MarshalAs(UnmanagedType.Struct)] set; }
@@ -467,7 +445,7 @@ namespace VDrawI5
         VdConstFill FillMode { [DispId(0x13b5)] get; [param: In] [DispId(0x13b5)] set; }
     }
 
-    [TypeIdentifier, DefaultMember("StringValue"), Guid("AC0869EA-4938-4EA5-A3BE-9CAA3FFBC894"), ComImport]
+    [DefaultMember("StringValue"), Guid("AC0869EA-4938-4EA5-A3BE-9CAA3FFBC894"), ComImport]
     public interface vdColor
     {
         object WrapperObject { [return: MarshalAs(UnmanagedType.IDispatch)] [DispId(0x177a)] get; }
@@ -481,7 +459,7 @@ namespace VDrawI5
         bool ByLayer { [DispId(7)] get; [param: In] [DispId(7)] set; }
     }
 
-    [Guid("BF7643C2-6EFE-4F2D-BD8A-07437995A92F"), ComImport, TypeIdentifier]
+    [Guid("BF7643C2-6EFE-4F2D-BD8A-07437995A92F"), ComImport]
     public interface vdActions
     {
         /// <summary>

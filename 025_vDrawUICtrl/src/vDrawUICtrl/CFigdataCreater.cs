@@ -38,7 +38,7 @@ namespace vDrawUICtrl
         {
             // Maps each figure type to a new empty data object; types with no branch, including
             // any added later, get null, so callers must check.
-            if (type == VDF_FigType.FIG_NONE)
+            if (type == VDF_FigType.FIG_NULL)
             {
                 // FIG_NONE still returns a base object rather than null.
                 return new VDF_FigBase();

@@ -1841,7 +1841,7 @@ namespace vDrawUICtrl
            if(vd == null || !(vd is vdDimension))
                return 0;
            vdDimension vdRepar = vd as vdDimension;
-           double dValue = vdRepar.GetDimOverWriteValue((VDrawI5.VdConstDimOverWrite)type);
+           double dValue = (double)vdRepar.GetDimOverWriteValue((VDrawI5.VdConstDimOverWrite)type);
            return dValue;
        }
 
@@ -1874,7 +1874,7 @@ namespace vDrawUICtrl
            if(vd == null || !(vd is vdDimension))
                return "";
            vdDimension vdRepar = vd as vdDimension;
-           string strVal = vdRepar.GetDimOverWriteValue((VDrawI5.VdConstDimOverWrite)type);
+           string strVal = (string)vdRepar.GetDimOverWriteValue((VDrawI5.VdConstDimOverWrite)type);
            return strVal;
        }
 
@@ -1991,7 +1991,7 @@ namespace vDrawUICtrl
            {
                // For plain text the array is replaced by the one GetTextBox returns. The preset
                // six zeros are kept only when the figure is neither kind of text.
-               dlimits = (vd as vdText).GetTextBox();
+               dlimits = (double[])(vd as vdText).GetTextBox();
            }
            else if(vd.Type == "VDMTEXT")
            {

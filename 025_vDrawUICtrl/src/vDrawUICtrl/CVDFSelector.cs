@@ -305,7 +305,7 @@ namespace vDrawUICtrl
             {
                 return false;
             }
-            arSize = pSel.GetBoundExtends();
+            arSize = (double[])pSel.GetBoundExtends();
             // Fewer than six values means no usable box; six values are expected, minimum and
             // maximum on each of three axes.
             if (arSize == null || arSize.Length < 6)

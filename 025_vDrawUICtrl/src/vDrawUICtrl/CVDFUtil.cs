@@ -6,7 +6,6 @@ using MiviTro.Professional.vdFigures;
 using System.Windows.Forms;
 using MiviTro.Serialize;
 using MiviTro.Geometry;
-using hatchingAT12;
 using VDrawI5;
 using MiviTro.Professional.Memory;
 
@@ -648,9 +647,9 @@ namespace vDrawUICtrl
         public void SetLineWeightDisplay(Boolean  bShow)
         {
             vdDocument doc=(vdDocument)PVDFCtrl().ActiveDocument ;
-            // true maps to vdLWDon and false to vdLWDoff. No other display state can be set
+            // true maps to LWDispON and false to LWDispOFF. No other display state can be set
             // through this method.
-            doc.LineWeightDisplay = bShow? VdConstLWDisplay.vdLWDon: VdConstLWDisplay.vdLWDoff;
+            doc.LineWeightDisplay = bShow? VdConstLWDisplay.LWDispON: VdConstLWDisplay.LWDispOFF;
         }
         /// <summary>
         /// 设置定时器

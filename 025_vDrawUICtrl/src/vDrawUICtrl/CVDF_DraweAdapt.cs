@@ -406,7 +406,7 @@ namespace vDrawUICtrl
 			bool flag;
 			if ((vdData == null ? false : color != null))
 			{
-				MiviTro.Professional.vdObjects.IvdColor pColor = vdData.WrapperObject;
+				MiviTro.Professional.vdObjects.IvdColor pColor = (MiviTro.Professional.vdObjects.IvdColor)vdData.WrapperObject;
 				flag = CVDF_DraweAdapt.GetFromVDColor(pColor, ref color);
 			}
 			else
@@ -425,7 +425,7 @@ namespace vDrawUICtrl
 			bool flag;
 			if ((vdData == null ? false : color != null))
 			{
-				MiviTro.Professional.vdObjects.IvdColor pColor = vdData.WrapperObject;
+				MiviTro.Professional.vdObjects.IvdColor pColor = (MiviTro.Professional.vdObjects.IvdColor)vdData.WrapperObject;
 				flag = CVDF_DraweAdapt.Convert2VDColor(color, ref pColor);
 			}
 			else
@@ -1306,7 +1306,7 @@ namespace vDrawUICtrl
 				{
 					vdBlock = doc.Blocks.FindName(HatchData.m_strHatchBlock);
 				}
-				hatchProperties.HatchBlock = (vdBlock == null ? null : vdBlock.WrapperObject);
+				hatchProperties.HatchBlock = (vdBlock == null ? null : (MiviTro.Professional.vdPrimaries.vdBlock)vdBlock.WrapperObject);
 				// FillMode is assigned a second time after the pattern, image and block are set,
 				// so the final mode is the requested one.
 				hatchProperties.FillMode = HatchData.m_FillMode;

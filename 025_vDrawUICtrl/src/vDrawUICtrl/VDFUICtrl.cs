@@ -12,7 +12,6 @@ using System.Windows;
 using MiviTro.Professional.CustomObjects;
 using MiviTro.Professional.Tools;
 using MiviTro.Render;
-using VDFUtility;
 
 
 namespace vDrawUICtrl
@@ -36,6 +35,8 @@ namespace vDrawUICtrl
             // The helper wraps vdProControl1, so it must be built after InitializeComponent
             // creates the control.
             m_pUtil = new CVDFUtil(vdProControl1);
+            // The drawing control exists now, so every manager can be set up.
+            m_pUtil.Initial();
             m_nHwnd = IntPtr.Zero;
         }
         /// <summary>

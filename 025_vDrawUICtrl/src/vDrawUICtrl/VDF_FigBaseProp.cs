@@ -1,5 +1,6 @@
 using System;
 using MiviTro.Render;
+using MiviTro.Professional.Constants;
 using MiviTro.Professional.ICollections;
 using MiviTro.Professional.ArgumentClasses;
 using MiviTro.Professional.vdCollections;

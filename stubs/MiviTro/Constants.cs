@@ -1,0 +1,20 @@
+// Stand-in for the drawing engine's managed constants (MiviTro.Professional.Constants); each enum has the
+// same names and values as the interop copy of the same name in 025 (VDrawI5), so the code can cast between them.
+namespace MiviTro.Professional.Constants
+{
+    public enum VdConstAunits { au_Decdegrees = 0, au_Degrees = 1, au_Gradians = 2, au_Radians = 3, au_Surveyor = 4 }
+    public enum VdConstDimOverWrite { VD_DIMOPROP_arrowSize = 2, VD_DIMOPROP_dimazin = 0x17, VD_DIMOPROP_dimclrd = 0x19, VD_DIMOPROP_dimdec = 13, VD_DIMOPROP_dimadec = 0x12, VD_DIMOPROP_dimtol = 0x13, VD_DIMOPROP_scale = 1, VD_DIMOPROP_dimlfac = 14, VD_DIMOPROP_lineIsInvisible = 15, VD_DIMOPROP_dimpost = 0x1a, VD_DIMOPROP_dimlunit = 0x10, VD_DIMOPROP_dimtm = 0x18, VD_DIMOPROP_dimtp = 20, VD_DIMOPROP_dimzin = 0x16, VD_DIMOPROP_dimaunit = 0x11, VD_DIMOPROP_ArrowName = 0x15, VD_DIMOPROP_extlinedist1 = 10, VD_DIMOPROP_extlinedist2 = 11, VD_DIMOPROP_extlineIsvisible = 12, VD_DIMOPROP_extlineColor = 9, VD_DIMOPROP_textColor = 8, VD_DIMOPROP_textIsHorizontal = 7, VD_DIMOPROP_textHorJust = 5, VD_DIMOPROP_textHeight = 3, VD_DIMOPROP_textVerJust = 6, VD_DIMOPROP_textDist = 4 }
+    public enum VdConstDimTextVerJust { DIMTEXT_ABOVE = 1, DIMTEXT_CENTER = 0 }
+    public enum VdConstDimType { dim_Aligned = 1, dim_Aligned_Tp = 0x81, dim_Angular = 5, dim_Angular_Tp = 0x85, dim_Diameter = 3, dim_Diameter_Tp = 0x83, dim_Radial = 4, dim_Radial_Tp = 0x84, dim_Rotated = 0, dim_Rotated_Tp = 0x80 }
+    public enum VdConstDrawMode { vdc_3D_NODEPTH = 2, vdc_HIDE = 0x10, vdc_PLANW = 4, vdc_RENDER = 0x40, vdc_SHADE = 0x20, vdc_SHADE_ON = 40, vdc_3D = 8 }
+    public enum VdConstFill { VdFillModeNone = 0, VdFillModeSolid = 1, VdFillModeHatchBDiagonal = 2, VdFillModeHatchCross = 3, VdFillModeHatchDiagCross = 4, VdFillModeHatchFDiagonal = 5, VdFillModeHatchHorizontal = 6, VdFillModeHatchVertical = 7, VdFillModeImage = 8, VdFillModeSingleHatch = 9, VdFillModeDoubleHatch = 10, VdFillModeHatchBlock = 11, VdFillModeUnknown = 12 }
+    public enum VdConstHighLight { VdHightLightDot = 1, VdHightLightInvisible = 2, VdHightLightShowNormal = 0 }
+    public enum VdConstHorJust { VdTextHorCenter = 6, VdTextHorLeft = 0, VdTextHorRight = 2, VdTextHorAligned = 0x67, VdTextHorFit = 0x69 }
+    public enum VdConstInters { VdIntOnBothOperands = 0, VdIntExtendThis = 1, VdIntExtendArg = 2, VdIntExtendBoth = 3 }
+    public enum VdConstLineWeight { LW_DOCUMENTDEFAULT = -3, LW_BYBLOCK = -2, LW_BYLAYER = -1, LW_0 = 0, LW_5 = 5, LW_9 = 9, LW_13 = 13, LW_15 = 15, LW_18 = 18, LW_20 = 20, LW_25 = 25, LW_30 = 30, LW_35 = 35, LW_40 = 40, LW_50 = 50, LW_53 = 53, LW_60 = 60, LW_70 = 70, LW_80 = 80, LW_90 = 90, LW_100 = 100, LW_106 = 106, LW_120 = 120, LW_140 = 140, LW_158 = 158, LW_200 = 200, LW_211 = 211 }
+    public enum VdConstLunits { lu_Architectural = 4, lu_Decimal = 2, lu_Engineering = 3, lu_Fractional = 5, lu_Scientific = 1, lu_windesk = 6 }
+    public enum VdConstPen { VdPenByBlock = 0x3e6, VdPenByLayer = 0x3e7, VdLineTypeCENTER = 100, VdLineTypeCENTER2 = 0x6c, VdLineTypeCENTERX2 = 0x6d, VdPenDash = 1, VdLineTypeDASHDOT = 0x65, VdLineTypeDASHDOT2 = 110, VdLineTypeDASHDOTX2 = 0x6f, VdLineTypeDASHED = 0x66, VdLineTypeDASHED2 = 0x70, VdLineTypeDASHEDX2 = 0x71, VdPenDashDotDot = 4, VdLineTypeDIVIDE = 0x72, VdLineTypeDIVIDE2 = 0x73, VdLineTypeDIVIDEX2 = 0x74, VdPenDot = 2, VdLineTypeDOT = 0x75, VdLineTypeDOT2 = 0x76, VdLineTypeDOTX2 = 0x77, VdPenDashDot = 3, VdLineTypeBORDER = 0x69, VdLineTypeBORDER2 = 0x6a, VdLineTypeBORDERX2 = 0x6b, VdLineTypeHIDDEN = 0x67, VdLineTypeHIDDEN2 = 0x68, VdLineTypeHIDDENX2 = 120, VdPenInvisible = 5, VdLineTypePHANTOM = 0x79, VdLineTypePHANTOM2 = 0x7a, VdLineTypePHANTOMX2 = 0x7b, VdPenSolid = 0 }
+    public enum VdConstSplineFlag { SFlagSTANDARD = 0, SFlagFITTING = 1, SFlagCONTROLPOINTS = 2, SFlagQUADRATIC = 4 }
+    public enum VdConstTextstyleFlag { BACKWARD = 2, BACKWARD_UPSIDEDOWN = 6, LEFTTORIGHT = 0, UPSIDEDOWN = 4 }
+    public enum VdConstVerJust { VdTextVerBaseLine = 0x18, VdTextVerBottom = 8, VdTextVerCen = 100, VdTextVerTop = 0 }
+}
