@@ -373,11 +373,23 @@ namespace MiviTro.Professional.vdFigures
                 }
             }
         }
+        /// <summary>
+        /// Linear dimensions: extension line, dimension line through LinePosition, extension line. Angular: the
+        /// two legs from the centre. Radial and diameter: the measured line.
+        /// </summary>
         public override List<gPoint> Outline()
         {
-            List<gPoint> pts = new List<gPoint> { DefPoint1, LinePosition, DefPoint2 };
-            if (TextPosition != null) pts.Add(TextPosition);
-            return pts;
+            VdConstDimType type = (VdConstDimType)((int)DimType & 0x7F);
+            if (type == VdConstDimType.dim_Angular) return new List<gPoint> { DefPoint2, DefPoint1, DefPoint4 };
+            if (type != VdConstDimType.dim_Aligned && type != VdConstDimType.dim_Rotated) return new List<gPoint> { DefPoint1, DefPoint2 };
+            double ang = type == VdConstDimType.dim_Rotated ? Rotation : Math.Atan2(DefPoint2.y - DefPoint1.y, DefPoint2.x - DefPoint1.x);
+            double nx = -Math.Sin(ang), ny = Math.Cos(ang);
+            Func<gPoint, gPoint> toLine = p =>
+            {
+                double d = (LinePosition.x - p.x) * nx + (LinePosition.y - p.y) * ny;
+                return new gPoint(p.x + nx * d, p.y + ny * d, p.z);
+            };
+            return new List<gPoint> { DefPoint1, toLine(DefPoint1), toLine(DefPoint2), DefPoint2 };
         }
         public override void Transform(Matrix m)
         {
