@@ -89,15 +89,24 @@ namespace VdProControl
         public void ClearUndoMem() { if (Ctrl != null) Ctrl.Command.ClearUndo(); }
         public VDrawI5.vdPrinter Printer { get; private set; }
         public VDrawI5.vdModel Model { get { return new ModelCom(this); } }
-        public VDrawI5.vdEntities Entities { get { return new EntitiesCom(this, () => M.Entities); } }
-        public VDrawI5.vdLayers Layers { get { return new LayersCom(this); } }
-        public dynamic TextStyles { get { return new TextstylesCom(this); } }
-        public VDrawI5.vdDimstyles DimStyles { get { return new DimstylesCom(this); } }
-        public VDrawI5.vdBlocks Blocks { get { return new BlocksCom(this); } }
-        public VDrawI5.vdLayouts LayOuts { get { return new LayoutsCom(this); } }
+        // One object per collection: each keeps the place of its Start/Next walk.
+        public VDrawI5.vdEntities Entities { get { return mEntities ?? (mEntities = new EntitiesCom(this, () => M.Entities)); } }
+        public VDrawI5.vdLayers Layers { get { return mLayers ?? (mLayers = new LayersCom(this)); } }
+        public dynamic TextStyles { get { return mTextStyles ?? (mTextStyles = new TextstylesCom(this)); } }
+        public VDrawI5.vdDimstyles DimStyles { get { return mDimStyles ?? (mDimStyles = new DimstylesCom(this)); } }
+        public VDrawI5.vdBlocks Blocks { get { return mBlocks ?? (mBlocks = new BlocksCom(this)); } }
+        public VDrawI5.vdLayouts LayOuts { get { return mLayouts ?? (mLayouts = new LayoutsCom(this)); } }
         public VDrawI5.vdSelections Selections { get { return mSelections; } }
-        public VDrawI5.vdHatchPatterns HatchPatterns { get { return new HatchPatternsCom(this); } }
-        public VDrawI5.vdImages Images { get { return new ImagesCom(this); } }
+        public VDrawI5.vdHatchPatterns HatchPatterns { get { return mPatterns ?? (mPatterns = new HatchPatternsCom(this)); } }
+        public VDrawI5.vdImages Images { get { return mImages ?? (mImages = new ImagesCom(this)); } }
+        private EntitiesCom mEntities;
+        private LayersCom mLayers;
+        private TextstylesCom mTextStyles;
+        private DimstylesCom mDimStyles;
+        private BlocksCom mBlocks;
+        private LayoutsCom mLayouts;
+        private HatchPatternsCom mPatterns;
+        private ImagesCom mImages;
         public string ActiveLayer
         {
             get { return M.ActiveLayer == null ? "" : M.ActiveLayer.Name; }
@@ -333,7 +342,8 @@ namespace VdProControl
         private readonly vdLayout L;
         public LayoutCom(DocumentCom doc, vdLayout l) : base(doc, l) { L = l; }
         public string Name { get { return L.Name; } }
-        public VDrawI5.vdEntities Entities { get { return new EntitiesCom(Doc, () => L.Entities); } }
+        private EntitiesCom mEntities;
+        public VDrawI5.vdEntities Entities { get { return mEntities ?? (mEntities = new EntitiesCom(Doc, () => L.Entities)); } }
         /// <summary>The stand-in has one coordinate system, so points keep their values.</summary>
         public void TransPoint(ref object point, int from, int to) { }
     }

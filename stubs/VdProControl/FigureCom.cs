@@ -109,7 +109,8 @@ namespace VdProControl
             get { return new[] { F.ExtrusionVector.x, F.ExtrusionVector.y, F.ExtrusionVector.z }; }
             set { gPoint p = gPoint.FromArray(value); if (p != null) F.ExtrusionVector = new Vector(p.x, p.y, p.z); }
         }
-        public VDrawI5.vdXProperties XProperties { get { return new XPropertiesCom(F); } }
+        private XPropertiesCom mXProperties;
+        public VDrawI5.vdXProperties XProperties { get { return mXProperties ?? (mXProperties = new XPropertiesCom(F)); } }
         public object Grips { get { return Pt.List(F.GripPoints()); } }
         public void Invalidate() { Doc.Changed(); }
         public void Update() { Doc.Changed(); }

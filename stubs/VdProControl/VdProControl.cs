@@ -46,7 +46,7 @@ namespace VdProControl
 
         public new event MouseEventHandler MouseDown, MouseMove, MouseUp;
         public new event KeyDownEventHandler KeyDown;
-        public new event DblClickEventHandler DblClick;
+        public event DblClickEventHandler DblClick;
         public event TimerEventHandler Timer;
         public event ChangeCoordEventHandler ChangeCoord;
         public event ProgressBarPercentEventHandler ProgressBarPercent;
