@@ -40,7 +40,7 @@ namespace vDrawUICtrl
             // any added later, get null, so callers must check.
             if (type == VDF_FigType.FIG_NULL)
             {
-                // FIG_NONE still returns a base object rather than null.
+                // FIG_NULL still returns a base object rather than null.
                 return new VDF_FigBase();
             }
             else if (type == VDF_FigType.FIG_ARC)
