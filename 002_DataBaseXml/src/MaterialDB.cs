@@ -709,7 +709,7 @@ namespace DataBaseXml
 		/// </summary>
 		/// <param name="sPath"></param>
 		/// <returns></returns>
-        private bool CheckPath(string sPath)
+        internal static bool CheckPath(string sPath)
         {
             // Only the text after the last dot is compared, and only the three listed spellings
             // pass. "a.xml" and "a.Xml" pass, but "a.xMl" fails.

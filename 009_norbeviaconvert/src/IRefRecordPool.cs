@@ -76,7 +76,7 @@ namespace norbevia.convert
         /// <summary>
         /// 寻找Data
         /// </summary>
-        bool FindData(String jalnodexRef, out RefRecord record);
+        bool FindData(String jalnodexRef, ref RefRecord record);
         
 
         /// <summary>

@@ -77,7 +77,7 @@ namespace norbevia.convert.jalnodex
         }
         public Element CreateElement(int id, ElementType elementType, int nodeId1, int nodeId2, int nodeId3, int nodeId4, double angle)
         {
-            return new Element(id, elementType, nodeId1, nodeId2, nodeId3, nodeId4, angle);
+            return new Element(id, elementType, 0, 0, nodeId1, nodeId2, nodeId3, nodeId4, 0, 0) { angle = angle };
         }
         #endregion Element
 

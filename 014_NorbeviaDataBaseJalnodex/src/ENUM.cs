@@ -4,24 +4,52 @@ namespace Norbevia.DataBase.Jalnodex
 {
 	/// <summary>
 	/// Explicit values; keep them stable if numbers are stored or exchanged.
+	/// Other parts name some members differently; those names are aliases of the same value.
+	/// Where a value has several names, the runtime's ToString finds the name by a binary search
+	/// over the members in declaration order, so each canonical name sits at the place that search
+	/// lands on (the aliases around it), which keeps the text written to model files canonical.
 	/// </summary>
 	public enum ElementType
 	{
+		UNDEFINED = 0,
 		NONE = 0,
 		TRUSS = 1,
 		BEAM = 2,
 		COLUMN = 3,
 		BRACE = 4,
 		TENSTR = 5,
+		TENSION_ONLY = TENSTR,
 		COMPTR = 6,
+		COMPRESSION_SOLT = COMPTR,
 		PLATE = 7,
+		PLANE_STRESS = 8,
 		PLSTRS = 8,		
 		PLSTRN = 9,
 		AXISYM = 10,
 		SOLID = 11,
 		WALL = 12,
 		NODE = 13,
-		SHELL = 14
+		SHELL = 14,
+		PLANE = 15,
+		AREA = 16,
+		QUAD = 17,
+		FLOOR = 18,
+		HWALL = 19,
+		PLATEWALL = 20,
+		SBCBRACE = 21,
+		TENSTRBRACE = 22,
+		COMPSTRBRACE = 23,
+		LINEARBRACE = 24,
+		VOIDELEMENT = 25,
+		PLANAR = 26,
+		General = 27,
+		eBeam = 28,
+		e2DBeam = 29,
+		/// <summary>
+		/// A line element, so below PLATE like the others; declared last because the runtime
+		/// orders the values unsigned.
+		/// </summary>
+		STIFF_BEAM = -1
 	}
 
     public enum BCType
@@ -51,32 +79,59 @@ namespace Norbevia.DataBase.Jalnodex
     /// </summary>
     public enum LoadType
 	{
+        POINT_LOAD = 0,
+        eConcentratedForce = 0,
 		[System.ComponentModel.Description("集中荷载")]
         CONLOAD = 0,
+        POINT_MOMENT = 1,
         [System.ComponentModel.Description("集中弯矩")]
-        CONMOMENT,
+        CONMOMENT = 1,
+        eConcentratedMoment = CONMOMENT,
 		[System.ComponentModel.Description("分布荷载")]
         UNILOAD,
+        LINE_LOAD = UNILOAD,
+        eConfiguredForce = UNILOAD,
+        BEAM = UNILOAD,
 		[System.ComponentModel.Description("分布弯矩")]
-        UNIMOMENT
+        UNIMOMENT,
+        LINE_MOMENT = UNIMOMENT,
+        eConfiguredMoment = UNIMOMENT,
+        BEAM_T = UNIMOMENT
 	}
 
     public enum SectionType
     {
+        STEEL = 0,
         DBUSER = 0,                   // Steel, Custom, SRC(DB USER) 
+        GENERAL = DBUSER,
+        BEAMCOLUMN = DBUSER,          // a catalogue section read from one record
         VALUE,                        // PSC, General, Tapered Steel
         SRC,                          
-        COMBINED,                     
+        COMPOSITE = 3,                // two catalogue parts (m_Sect1, m_Sect2)
+        COMBINED = 3,                     
         TAPERED,                      
+        BRACING,                      // a catalogue brace whose second name (strName2) gives sizes 4-7
     }
 
     public enum MaterialType
 	{
 		STEEL = 0,                          // Code-Based
-		CONC,                               // Code-Based
+		CONCRETE = 1,
+		CONC = 1,                           // Code-Based
 		SRC,                                // Composite (C+S)
-		USER                                // From SRC
+		USER,                               // From SRC
+		OTHER = USER
 	}
+
+    /// <summary>
+    /// How a MatlData is given, as MatlData.DBTypoe() returns it: by code and database names, or
+    /// by values.
+    /// </summary>
+    public enum MatType
+    {
+        DBName = 1,
+        Value = 2
+    }
 
     /// <summary>
     /// All = 0 is a filter value; new objects start as Original.
@@ -96,18 +151,23 @@ namespace Norbevia.DataBase.Jalnodex
     /// </summary>
     public enum LoadCaseType
     {
+        DEAD = 0,
         [System.ComponentModel.Description("恒荷载")]
         D = 0,
+        LIVE = 1,
         [System.ComponentModel.Description("活荷载")]
-        L,
+        L = 1,
         [System.ComponentModel.Description("屋面活荷载")]
         LR,
         [System.ComponentModel.Description("风荷载")]
         W,
+        WIND = W,
+        EARTHQUAKE = 4,
         [System.ComponentModel.Description("地震荷载")]
-        E,
+        E = 4,
+        SNOW = 5,
         [System.ComponentModel.Description("雪荷载")]
-        S,
+        S = 5,
         [System.ComponentModel.Description("雨荷载")]
         R,
         [System.ComponentModel.Description("冰压力")]
@@ -126,8 +186,9 @@ namespace Norbevia.DataBase.Jalnodex
         CR,
         [System.ComponentModel.Description("收缩")]
         SH,
+        TM = 15,
         [System.ComponentModel.Description("温度")]
-        T,
+        T = 15,
         [System.ComponentModel.Description("预应力")]
         PS,
         [System.ComponentModel.Description("施工阶段荷载")]
@@ -154,22 +215,30 @@ namespace Norbevia.DataBase.Jalnodex
         /// Fallback for unrecognised load case text.
         /// </summary>
         [System.ComponentModel.Description("用户自定义")]
-        USER
+        USER,
+        OTHER = USER
     }
 
     public enum LoadCombType
     {
+        LCCB_GENERAL = 0,
         GEN = 0,
         STEEL,
         CONC,
         SRC,
-        FDN
+        FDN,
+        // How the cases are combined, as the LOADCOMB kind field reads it.
+        ADD,
+        MIN,
+        ABS,
+        SRSS
     }
 
     public enum LoadCombActive
     {
         INACTIVE = 0,
         ACTIVE,
+        IsActive = ACTIVE,
         SERVICE,
         SPECIAL,
         VERTICAL,

@@ -2,7 +2,6 @@ using System;
 using System.Collections;
 using System.Text;
 
-using BELSAZO.Common.Tools;
 using BELSAZO.Common.Types;
 
 namespace Norbevia.DataBase.Jalnodex
