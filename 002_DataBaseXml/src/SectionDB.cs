@@ -58,12 +58,7 @@ namespace DataBaseXml
         public bool GetData(string sSectName, ref SectionData Data)
         {
             Data.Initial();
-            if (!File.Exists(m_sXmlFilePath))
-            {
-                return false;
-            }
-            XmlDocument XmlDoc = LoadDoc();
-            XmlElement DataElement = FindElement(XmlDoc, sSectName);
+            XmlElement DataElement = FindInFile(sSectName, out _);
             if (DataElement == null)
             {
                 return false;
@@ -111,12 +106,8 @@ namespace DataBaseXml
         /// </summary>
         public bool DeleteData(string sSectName)
         {
-            if (!File.Exists(m_sXmlFilePath))
-            {
-                return false;
-            }
-            XmlDocument XmlDoc = LoadDoc();
-            XmlElement DataElement = FindElement(XmlDoc, sSectName);
+            XmlDocument XmlDoc;
+            XmlElement DataElement = FindInFile(sSectName, out XmlDoc);
             if (DataElement == null)
             {
                 return false;
@@ -124,6 +115,20 @@ namespace DataBaseXml
             DataElement.ParentNode.RemoveChild(DataElement);
             XmlDoc.Save(m_sXmlFilePath);
             return true;
+        }
+
+        /// <summary>
+        /// The section's element in the catalogue file, or null (also when there is no file).
+        /// </summary>
+        private XmlElement FindInFile(string sSectName, out XmlDocument XmlDoc)
+        {
+            XmlDoc = null;
+            if (!File.Exists(m_sXmlFilePath))
+            {
+                return null;
+            }
+            XmlDoc = LoadDoc();
+            return FindElement(XmlDoc, sSectName);
         }
 
         private XmlDocument LoadDoc()

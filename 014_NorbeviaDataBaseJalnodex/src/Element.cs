@@ -68,14 +68,8 @@ namespace Norbevia.DataBase.Jalnodex
         /// </summary>
         public Element(int id, ElementType elementType, int matlId, int proId,
             int nodeId1, int nodeId2, int nodeId3, int nodeId4, int iSub, int iWallMembID)
-            : this()
+            : this(id, elementType, matlId, proId, nodeId1, nodeId2, 0.0)
         {
-            ID = id;
-            this.elementType = elementType;
-            this.matlId = matlId;
-            this.proId = proId;
-            this.nodeId1 = nodeId1;
-            this.nodeId2 = nodeId2;
             this.nodeId3 = nodeId3;
             this.nodeId4 = nodeId4;
             this.iSub = iSub;
