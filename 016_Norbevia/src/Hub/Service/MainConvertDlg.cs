@@ -226,7 +226,7 @@ namespace Norbevia.Hub.Service
             ReportPercentInt(0, sb);
 
             storyEvelMap = new Dictionary<string, double>();
-            storyList = jalnodexModel.GetJalnodexStorys(ref storyEvelMap);
+            storyList = jalnodexModel.GetJalnodexStorys(out storyEvelMap);
 
             Dictionary<string, double> storyMap = new Dictionary<string, double>();
             var listStoryName = new List<string>();
