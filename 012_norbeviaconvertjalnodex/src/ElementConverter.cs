@@ -99,7 +99,6 @@ namespace norbevia.convert.jalnodex
                         element.ID, ElementType.TRUSS.ToString(), element.matlId, element.proId,
                         element.nodeId1, element.nodeId2, dAngle);
                     break;
-                // PLANE_STRESS has no case here, so such elements produce no output line.
                 case ElementType.WALL:
                     modelBuilder.AppendFormat(new CultureInfo("en-US"),
                         "   {0},  {1},  {2},  {3}, {4}, {5}, {6}, {7}, {8}, {9}\n", element.ID,
@@ -107,6 +106,7 @@ namespace norbevia.convert.jalnodex
                         element.nodeId1, element.nodeId2, element.nodeId3, element.nodeId4,
                         element.iSub, element.iWallMembID);
                     break;
+                case ElementType.PLANE_STRESS:
                 case ElementType.PLATE:
                     modelBuilder.AppendFormat(new CultureInfo("en-US"),
                         "   {0},  {1},  {2},  {3}, {4}, {5}, {6}, {7}, {8}\n", element.ID,

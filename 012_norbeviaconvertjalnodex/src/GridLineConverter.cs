@@ -82,14 +82,13 @@ namespace norbevia.convert.jalnodex
 
         protected override void ExportData(IJalnodexObject item, ref StringBuilder modelBuilder)
         {
-            // The header line writes desciption, not the grid line's own strName.
+            GridLine line = item as GridLine;
             modelBuilder.AppendFormat(new CultureInfo("en-US"),
-                "   Name={0}\n", desciption);
+                "   NAME={0}\n", line.strName);
 
             modelBuilder.Append("  X=");
             // The flag is true before the first value so that no leading comma is written.
             bool bNotFirst = true;
-            GridLine line = item as GridLine;
             foreach (double num in line.xlist)
             {
                 if (bNotFirst)
@@ -101,7 +100,8 @@ namespace norbevia.convert.jalnodex
                     modelBuilder.Append(",");
                 }
 
-                // Values were already converted on import and are converted again here.
+                // Converted from the source units the model was filled in; after an import
+                // the service has made them the destination units, so nothing changes.
                 modelBuilder.AppendFormat(new CultureInfo("en-US"), "{0}",
                     IUnitMgr.Instance().GeomUnitMgr.ConvertLenth(num));
             }

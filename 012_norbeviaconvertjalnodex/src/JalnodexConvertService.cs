@@ -564,12 +564,14 @@ namespace norbevia.convert.jalnodex
             CheckMaterialDB();
             CheckSectionDB();
             CheckThickDB();
+
+            // The pools now hold destination units, so an export writes them unconverted.
+            InitialSrcUnit(strDes_Force, strDes_Length);
             return true;
         }
 
         /// <summary>
-        /// Reads only the first PROJECT= or REVISION= line inside *PROJINFO and then returns. If
-        /// PROJECT= comes first, REVISION= is never read, and the reverse also holds.
+        /// Reads the PROJECT= and REVISION= lines inside *PROJINFO.
         /// </summary>
         private void ReadProjectInfo(ref List<string> arrLine)
         {
@@ -594,12 +596,10 @@ namespace norbevia.convert.jalnodex
                     // Replace removes every occurrence of "PROJECT=", not just the prefix.
                     // Contains also matches the key anywhere in the line.
                     ProjectName = strLine.Trim().Replace("PROJECT=", "");
-                    return;
                 }
                 else if (bRead && strLine.Length > 0 && strLine.Contains("REVISION="))
                 {
                     ProjectVersion = strLine.Trim().Replace("REVISION=", "");
-                    return;
                 }
                 else if (strLine.StartsWith("*PROJINFO"))
                 {

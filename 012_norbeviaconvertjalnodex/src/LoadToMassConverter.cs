@@ -136,7 +136,7 @@ namespace norbevia.convert.jalnodex
                     if (bStart == true)
                     {
                         modelBuilder.AppendFormat(new CultureInfo("en-US"),
-                                "{0},  {1},   {2},   {3},   {4},   {5},   {6}\n",
+                                "{0}\n   {1},   {2},   {3},   {4},   {5},   {6}\n",
                                 command,
                                 load.strDir,
                                 load.bNodal ? "YES" : "NO",

@@ -116,7 +116,8 @@ namespace norbevia.convert.jalnodex
       }
 
       IJalnodexObject jalnodex = material;
-      // Units are converted on import before storing, and converted again on each export.
+      // Units are converted on import before storing. After the import the service makes the
+      // source units the destination units, so the export conversion changes nothing.
       ConvertUnit(ref jalnodex);
 
       AddData(material);

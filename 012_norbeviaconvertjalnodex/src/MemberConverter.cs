@@ -31,8 +31,7 @@ namespace norbevia.convert.jalnodex
       Member.bReverse = (list[1].ToString().Trim() == "NO") ? false : true;
 
       int nTemp = 0;
-      // Field 2 is skipped.
-      for (int i = 3; i < list.Length; i++)
+      for (int i = 2; i < list.Length; i++)
       {
         nTemp = int.Parse(list[i].ToString().Trim(), new CultureInfo("en-US"));
         Member.AddElemK(nTemp);

@@ -151,7 +151,7 @@ namespace norbevia.convert.jalnodex
                 // written.
                 if (10 == nIndex)
                 {
-                    modelBuilder.AppendFormat(new CultureInfo("en-US"), "  \\ \n");
+                    modelBuilder.AppendFormat(new CultureInfo("en-US"), "  \\\n");
                     nIndex = 0;
                 }
             }

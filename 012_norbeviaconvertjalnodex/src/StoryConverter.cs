@@ -31,8 +31,8 @@ namespace norbevia.convert.jalnodex
 
             IJalnodexObject item = importData;
 
-            // Elevation is converted on import and again on every export, so each pass applies the
-            // length factor once more.
+            // Elevation is converted on import. After the import the service makes the source
+            // units the destination units, so the export conversion changes nothing.
             ConvertUnit(ref item);
             AddData(importData);
         }
