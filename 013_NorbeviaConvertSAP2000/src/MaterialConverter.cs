@@ -4,7 +4,6 @@ using System.Linq;
 using System.Text;
 using System.Globalization;
 using Norbevia.DataBase.Jalnodex;
-using Norbevia.Convert.Base;
 using Norbevia.Convert.SAP2000;
 
 namespace Norbevia.Convert.SAP2000

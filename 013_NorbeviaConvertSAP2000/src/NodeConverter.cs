@@ -5,7 +5,6 @@ using System.Globalization;
 using norbevia.convert;
 
 using Norbevia.DataBase.Jalnodex;
-using Norbevia.Convert.Base;
 using Norbevia.Convert.SAP2000;
 using BELSAZO.Common;
 

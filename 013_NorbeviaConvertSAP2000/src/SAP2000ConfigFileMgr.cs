@@ -33,9 +33,10 @@ namespace Norbevia.Convert.SAP2000
 
             // The entry assembly path names the executable, so Parent is the application folder.
             DirectoryInfo fileInfo = new DirectoryInfo(entryAssembly.Location);
-            StreamReader sr = new StreamReader(fileInfo.Parent.FullName + "\\Config\\SAP2000Config.cfg");
-            if (sr == null)
+            string strFile = Path.Combine(fileInfo.Parent.FullName, "Config", "SAP2000Config.cfg");
+            if (!File.Exists(strFile))
                 return;
+            StreamReader sr = new StreamReader(strFile);
 
             string cfgAll = sr.ReadToEnd();
             sr.Close();
