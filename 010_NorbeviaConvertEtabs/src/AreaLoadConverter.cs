@@ -97,6 +97,9 @@ namespace Norbevia.Convert.Etabs
                 CurP.nElemK = m_A2APool[aa];
 
             Dictionary<string, string> dataMap = SplitToMap(strText);
+            // The load case, written back as LC on export.
+            if (dataMap.ContainsKey("LC"))
+                CurP.strGroup = dataMap["LC"];
            
             if (!dataMap.ContainsKey("TYPE"))
             {

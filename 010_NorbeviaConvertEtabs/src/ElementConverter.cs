@@ -235,8 +235,8 @@ namespace Norbevia.Convert.Etabs
 
                             // The last column written is the story offset of the first node,
                             // matching what import reads as ifLower. Example: low story ID 4, top
-                            // ID 5 gives a difference of 1 and writes -1, and a difference of -1
-                            // writes 1.
+                            // ID 5 gives a difference of 1 and writes 1 (first node one story
+                            // below), and a difference of -1 writes -1.
                             nStoryDiff = nTopStoryID - nLowStoryID;
                             // A span of more than one story writes no connectivity row.
                             if (nStoryDiff > 1 || nStoryDiff < -1)
@@ -249,11 +249,11 @@ namespace Norbevia.Convert.Etabs
                             }
                             else if (nStoryDiff == -1)
                             {
-                                m_sLconnect.AppendFormat(new CultureInfo("en-US"), "  LINE  \"{0}\"  {1}  \"{2}\"  \"{3}\"  1\r\n", ele.ID, strEleType, curPlaneNodes.n1, curPlaneNodes.n2);
+                                m_sLconnect.AppendFormat(new CultureInfo("en-US"), "  LINE  \"{0}\"  {1}  \"{2}\"  \"{3}\"  -1\r\n", ele.ID, strEleType, curPlaneNodes.n1, curPlaneNodes.n2);
                             }
                             else if (nStoryDiff == 1)
                             {
-                                m_sLconnect.AppendFormat(new CultureInfo("en-US"), "  LINE  \"{0}\"  {1}  \"{2}\"  \"{3}\"  -1\r\n", ele.ID, strEleType, curPlaneNodes.n1, curPlaneNodes.n2);
+                                m_sLconnect.AppendFormat(new CultureInfo("en-US"), "  LINE  \"{0}\"  {1}  \"{2}\"  \"{3}\"  1\r\n", ele.ID, strEleType, curPlaneNodes.n1, curPlaneNodes.n2);
                             }
                         }
                         #endregion

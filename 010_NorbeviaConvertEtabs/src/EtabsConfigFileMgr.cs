@@ -25,11 +25,11 @@ public class EtabsConfigFileMgr {
     System.IO.DirectoryInfo myDIinfo = new System.IO.DirectoryInfo(fileName);
     // The path is built from the directory holding the entry assembly, so the Config folder must
     // sit beside the executable.
-    fileName = myDIinfo.Parent.FullName + @"\Config\EtabsConfig.cfg";
+    fileName = System.IO.Path.Combine(myDIinfo.Parent.FullName, "Config", "EtabsConfig.cfg");
     //////////////////////////////////
-    System.IO.StreamReader sr = new System.IO.StreamReader(fileName);
-    if (sr == null)
+    if (!System.IO.File.Exists(fileName))
       return;
+    System.IO.StreamReader sr = new System.IO.StreamReader(fileName);
     string str = sr.ReadToEnd();
     sr.Close();
     // Splitting on both CR and LF leaves an empty entry between each CRLF pair; the length check

@@ -67,8 +67,16 @@ public class EtabsConvertService {
           continue;
         newLineList.Add(oneLine);
       }
-      // A section's lines are only flushed when the next known header is found, so lines after the
-      // last known header are not imported.
+      // The last section has no following header to flush it.
+      if (m_CurrentConvert != null) {
+        if (bIntData)
+          m_CurrentConvert.InitData();
+        EConventCmd ee = EConventCmd.None;
+        GetCommandKey(m_strCurrentConvertCmd, ref ee);
+        m_CurrentConvert.Command = ee;
+        m_CurrentConvert.ImportModel(ref newLineList, 0);
+        m_CurrentConvert = null;
+      }
       return true;
     } catch (Exception ex) {
       System.Diagnostics.Debug.Assert(false);
@@ -229,8 +237,7 @@ public class EtabsConvertService {
             MapMaterialService.INST.AddDataDB(mat);
         }
       }
-      // When the enumerator yields null, this check dereferences it and throws.
-      if (mat.strName != string.Empty && !arMap.ContainsKey(mat.strName)) {
+      if (mat != null && mat.strName != string.Empty && !arMap.ContainsKey(mat.strName)) {
         string otherName = MapMaterialService.INST.FindNorbeviaName(mat.strName);
         if (otherName == null || otherName == string.Empty) {
           MapMaterialService.INST.AddNameMap(mat.strName, mat.strName);
@@ -256,7 +263,7 @@ public class EtabsConvertService {
         }
         MapSectionService.INST.AddDataDB(sec);
       }
-      if (sec.strFullName != string.Empty && !arMap.ContainsKey(sec.strFullName)) {
+      if (sec != null && sec.strFullName != string.Empty && !arMap.ContainsKey(sec.strFullName)) {
         // 名字相同
         MapSectionService.INST.AddNameMap(sec.strFullName, sec.strFullName, ElementType.e2DBeam);
         string sNorbeviaS = MapSectionService.INST.FindNorbeviaName(sec.strFullName, Norbevia.DataBase.Jalnodex.ElementType.eBeam);

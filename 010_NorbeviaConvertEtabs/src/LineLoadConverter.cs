@@ -118,7 +118,8 @@ public class LineLoadConverter : AbsEtabsConverter {
       data.dVal4 *= -1;
     }
     ///////////////////////////////
-    sLCName = data.strGroup;
+    // Import keeps the load case in strDesc, the model side hands it over in strGroup.
+    sLCName = string.IsNullOrEmpty(data.strGroup) ? data.strDesc : data.strGroup;
     switch (data.nType) {
       case LoadType.eConcentratedForce:
       case LoadType.eConfiguredForce:

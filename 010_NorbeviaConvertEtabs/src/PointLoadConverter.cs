@@ -6,7 +6,6 @@ using norbevia.convert;
 using System.Globalization;
 using Norbevia.DataBase.Jalnodex;
 using BELSAZO.Common;
-using Norbevia.Convert.Base;
 namespace Norbevia.Convert.Etabs
 {
     /// <summary>

@@ -4,10 +4,6 @@ using System.Text;
 using norbevia.convert;
 using Norbevia.DataBase.Jalnodex;
 using BELSAZO.Common;
-using Norbevia.Convert.Base;
-using Norbevia.DataBase.Jalnodex.LoadDefine.AreaLoad;
-using Norbevia.DataBase.Jalnodex.LoadDefine.BeamLoad;
-using Norbevia.DataBase.Jalnodex.LoadDefine.NodeLoad;
 namespace Norbevia.Convert.Etabs
 {
     /// <summary>

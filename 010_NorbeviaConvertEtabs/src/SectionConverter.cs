@@ -5,8 +5,6 @@ using norbevia.convert;
 using System.Globalization;
 using Norbevia.DataBase.Jalnodex;
 using BELSAZO.Common;
-using Norbevia.Convert.Base;
-using Norbevia.DataBase.Jalnodex.LoadDefine.AreaLoad;
 namespace Norbevia.Convert.Etabs
 {
     /// <summary>
@@ -76,12 +74,12 @@ namespace Norbevia.Convert.Etabs
                         CurSect.m_Sect1.dSize[0] = 0.1;
                         CurSect.m_Sect1.dSize[1] = 0.1;
                         break;
-                    case "I/Wide"://bf tf tw
+                    case "I/Wide"://d bf tw tf
                        CurSect.strShape = "H";
                        CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(curData[8]);
                        CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(curData[10]);
-                       CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(curData[12]);
-                       CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(curData[14]);
+                       CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(curData[14]);
+                       CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(curData[12]);
                         break;
                     case "Pipe":
                         CurSect.strShape = "P";
@@ -94,18 +92,18 @@ namespace Norbevia.Convert.Etabs
                         CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(curData[9]);
                         break;
                     case "Box/Tube":
-                        CurSect.strShape = "B";//B H tf tw
+                        CurSect.strShape = "B";//H B tw tf
                         CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(curData[7]);
                         CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(curData[9]);
-                        CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(curData[11]);
-                        CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(curData[13]);
+                        CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(curData[13]);
+                        CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(curData[11]);
                         break;
-                     case "Channel"://d b tf tw
+                     case "Channel"://d b tw tf
                         CurSect.strShape = "C";
                         CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(curData[7]);
                         CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(curData[9]);
-                        CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(curData[11]);
-                        CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(curData[13]);
+                        CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(curData[13]);
+                        CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(curData[11]);
                         break;
                     case "Circle":
                         CurSect.strShape = "SR";
@@ -153,8 +151,7 @@ namespace Norbevia.Convert.Etabs
             {
                 case "H":
                 // A zero in any dimension makes the section fall back to fixed default sizes.
-                // Index 3 is written as TF and index 2 as TW, which swaps the order in which they
-                // were stored.
+                // Index 2 holds tw and index 3 tf, as import stores them.
                 if (dArr[0] != 0 && dArr[1] != 0 && dArr[2] != 0 && dArr[3] != 0)
                      modelBuilder.AppendFormat(new CultureInfo("en-US"),
                 "  FRAMESECTION  \"{0}\"  MATERIAL \"{1}\"  SHAPE \"I/Wide Flange\"  D {2}  B {3}  TF {4}  TW {5}\r\n",

@@ -64,7 +64,6 @@ namespace Norbevia.Convert.Etabs
         }
         /// <summary>
         /// 通过绝对标高获取层
-        /// 返回的是稍高一层的地方。
         /// </summary>
         /// <param name="dElev"></param>
         /// <returns></returns>
@@ -75,21 +74,15 @@ namespace Norbevia.Convert.Etabs
             for (int i = 0; i < iCount; i++)
             {
                 Norbevia.DataBase.Jalnodex.Story curNode = m_aSIObjects.GetByIndex(i) as Norbevia.DataBase.Jalnodex.Story;
-                // Matches within 1e-5 and returns the storey above it; the top storey, or an
-                // elevation that matches nothing, gives null.
+                // Matches within 1e-5; an elevation that matches nothing gives null.
                 if (Math.Abs(dElev - curNode.elevation) < 0.00001)
-                {
-                    if (i + 1 < iCount)
-                    {
-                        Norbevia.DataBase.Jalnodex.Story mStory = m_aSIObjects.GetByIndex(i + 1) as Norbevia.DataBase.Jalnodex.Story;
-                        return mStory;
-                    }
-                    else return null;
-                }
+                    return curNode;
             }
             return null;
         }
         bool bHadWriteHeader = false;
+        int m_nStoryPos = 0;
+        double m_dBelowElev = 0;
         protected override void ImportData(List<string> arrLine)
         {
             double dHigh = 0;//累积标高
@@ -132,26 +125,17 @@ namespace Norbevia.Convert.Etabs
             {
               modelBuilder.AppendFormat(new CultureInfo("en-US"),  "$ STORIES - IN SEQUENCE FROM TOP\r\n");
               bHadWriteHeader=true;
-            }    
-            double elev = jalnodexData.elevation;
-            // m_aSIObjects[ID-1] is the storey one above (index = ID-1). With the elevations
-            // above, storey 2 writes 6.5-3.5=3.0. For the top storey, elev stays its own
-            // elevation, so its height is written as 0.
-            if (jalnodexData.ID > 1 && jalnodexData.ID <= m_aSIObjects.Count)
-            {
-                Norbevia.DataBase.Jalnodex.Story strNext = (Norbevia.DataBase.Jalnodex.Story)m_aSIObjects[jalnodexData.ID - 1];
-                elev = strNext.elevation;
+              m_nStoryPos = modelBuilder.Length;
+              // Storeys come base first; the base gets its absolute ELEV, each one above the
+              // HEIGHT over the storey below, and each is put ahead of the one below it.
+              modelBuilder.Insert(m_nStoryPos, string.Format(new CultureInfo("en-US"),
+                "  STORY \"{0}\"  ELEV {1}\r\n", jalnodexData.name, jalnodexData.elevation));
             }
-            // Only a storey literally named BASE gets an absolute ELEV; the imported names like
-            // "1F" are written with HEIGHT.
-            if (jalnodexData.name == "BASE")
-                modelBuilder.AppendFormat(new CultureInfo("en-US"),
-                "  STORY \"{0}\"  ELEV {1}\r\n",
-                "BASE", jalnodexData.elevation);
             else
-                modelBuilder.AppendFormat(new CultureInfo("en-US"),
+                modelBuilder.Insert(m_nStoryPos, string.Format(new CultureInfo("en-US"),
                 "  STORY \"{0}\"  HEIGHT {1}  MASTERSTORY \"Yes\"\r\n",
-                jalnodexData.name, elev - jalnodexData.elevation);
+                jalnodexData.name, jalnodexData.elevation - m_dBelowElev));
+            m_dBelowElev = jalnodexData.elevation;
 
         }
     }

@@ -7,7 +7,6 @@ using System.Globalization;
 
 using BELSAZO.Common;
 using norbevia.convert;
-using Norbevia.Convert.Base;
 using Norbevia.DataBase.Jalnodex;
 #endregion
 

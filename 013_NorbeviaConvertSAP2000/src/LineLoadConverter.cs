@@ -128,6 +128,8 @@ namespace Norbevia.Convert.SAP2000
 
             // The table uses the element number, not the internal element ID.
             Int32 nK = SAP2000Service.GetElementMgr().GetNoById(jalnodexData.nElemK);
+            // Import keeps the load pattern in strDesc, the model side hands it over in strGroup.
+            string sPattern = string.IsNullOrEmpty(jalnodexData.strGroup) ? jalnodexData.strDesc : jalnodexData.strGroup;
 
             if (jalnodexData.nType == LoadType.POINT_LOAD || jalnodexData.nType == LoadType.POINT_MOMENT)//BeamLoad의 종류가 집중하중, 집중모멘트일때
             {
@@ -138,28 +140,28 @@ namespace Norbevia.Convert.SAP2000
                 {
                     m_sBeamPoint.AppendFormat(new CultureInfo("en-US"), "   Frame={0}   LoadPat={1}   CoordSys={2}   Type={3}   Dir={4}   DistType=RelDist   " +
                                                                       "RelDist={5}   Force={6}\r\n", nK,
-                                                                      jalnodexData.strGroup, sCoor, sUF, sAxis, jalnodexData.dDist1, jalnodexData.dVal1);
+                                                                      sPattern, sCoor, sUF, sAxis, jalnodexData.dDist1, jalnodexData.dVal1);
                 }
 
                 if (jalnodexData.dDist2 != 0 || jalnodexData.dVal2 != 0)
                 {
                     m_sBeamPoint.AppendFormat(new CultureInfo("en-US"), "   Frame={0}   LoadPat={1}   CoordSys={2}   Type={3}   Dir={4}   DistType=RelDist   " +
                                                                       "RelDist={5}   Force={6}\r\n", nK,
-                                                                      jalnodexData.strGroup, sCoor, sUF, sAxis, jalnodexData.dDist2, jalnodexData.dVal2);
+                                                                      sPattern, sCoor, sUF, sAxis, jalnodexData.dDist2, jalnodexData.dVal2);
                 }
 
                 if (jalnodexData.dDist3 != 0 || jalnodexData.dVal3 != 0)
                 {
                     m_sBeamPoint.AppendFormat(new CultureInfo("en-US"), "   Frame={0}   LoadPat={1}   CoordSys={2}   Type={3}   Dir={4}   DistType=RelDist   " +
                                                                       "RelDist={5}   Force={6}\r\n", nK,
-                                                                      jalnodexData.strGroup, sCoor, sUF, sAxis, jalnodexData.dDist3, jalnodexData.dVal3);
+                                                                      sPattern, sCoor, sUF, sAxis, jalnodexData.dDist3, jalnodexData.dVal3);
                 }
 
                 if (jalnodexData.dDist4 != 0 || jalnodexData.dVal4 != 0)
                 {
                     m_sBeamPoint.AppendFormat(new CultureInfo("en-US"), "   Frame={0}   LoadPat={1}   CoordSys={2}   Type={3}   Dir={4}   DistType=RelDist   " +
                                                                       "RelDist={5}   Force={6}\r\n", nK,
-                                                                      jalnodexData.strGroup, sCoor, sUF, sAxis, jalnodexData.dDist4, jalnodexData.dVal4);
+                                                                      sPattern, sCoor, sUF, sAxis, jalnodexData.dDist4, jalnodexData.dVal4);
                 }
             }
             else if (jalnodexData.nType == LoadType.LINE_LOAD || jalnodexData.nType == LoadType.LINE_MOMENT)//BeamLoad의 종류가 선하중, 선모멘트 일때
@@ -173,7 +175,7 @@ namespace Norbevia.Convert.SAP2000
                     {
                         m_sBeamLine.AppendFormat(new CultureInfo("en-US"), "   Frame={0}   LoadPat={1}   CoordSys={2}   Type={3} " +
                                                                          "  Dir={4}   DistType=RelDist   RelDistA={5}   RelDistB={6}   FOverLA={7} " +
-                                                                         "  FOverLB={8}\r\n", nK, jalnodexData.strGroup, sCoor, sUF, sAxis,
+                                                                         "  FOverLB={8}\r\n", nK, sPattern, sCoor, sUF, sAxis,
                                                                          jalnodexData.dDist1, jalnodexData.dDist2, jalnodexData.dVal1, jalnodexData.dVal2);
                     }
                 }
@@ -184,7 +186,7 @@ namespace Norbevia.Convert.SAP2000
                     {
                         m_sBeamLine.AppendFormat(new CultureInfo("en-US"), "   Frame={0}   LoadPat={1}   CoordSys={2}   Type={3} " +
                                                                          "  Dir={4}   DistType=RelDist   RelDistA={5}   RelDistB={6}   FOverLA={7} " +
-                                                                         "  FOverLB={8}\r\n", nK, jalnodexData.strGroup, sCoor, sUF, sAxis,
+                                                                         "  FOverLB={8}\r\n", nK, sPattern, sCoor, sUF, sAxis,
                                                                          jalnodexData.dDist2, jalnodexData.dDist3, jalnodexData.dVal2, jalnodexData.dVal3);
                     }
                 }
@@ -195,7 +197,7 @@ namespace Norbevia.Convert.SAP2000
                     {
                         m_sBeamLine.AppendFormat(new CultureInfo("en-US"), "   Frame={0}   LoadPat={1}   CoordSys={2}   Type={3} " +
                                                                          "  Dir={4}   DistType=RelDist   RelDistA={5}   RelDistB={6}   FOverLA={7} " +
-                                                                         "  FOverLB={8}\r\n", nK, jalnodexData.strGroup, sCoor, sUF, sAxis,
+                                                                         "  FOverLB={8}\r\n", nK, sPattern, sCoor, sUF, sAxis,
                                                                          jalnodexData.dDist3, jalnodexData.dDist4, jalnodexData.dVal3, jalnodexData.dVal4);
                     }
                 }

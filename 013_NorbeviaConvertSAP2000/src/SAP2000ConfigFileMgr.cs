@@ -26,14 +26,12 @@ namespace Norbevia.Convert.SAP2000
         {
             int nOptionValue = 0;
 
-            // Application directory.
+            // Application directory: the folder of the entry executable, or the domain's base
+            // folder where no executable started the domain (a host such as a test runner).
             Assembly entryAssembly = Assembly.GetEntryAssembly();
-            if (entryAssembly == null)
-                return;
-
-            // The entry assembly path names the executable, so Parent is the application folder.
-            DirectoryInfo fileInfo = new DirectoryInfo(entryAssembly.Location);
-            string strFile = Path.Combine(fileInfo.Parent.FullName, "Config", "SAP2000Config.cfg");
+            string strAppDir = entryAssembly != null ? new DirectoryInfo(entryAssembly.Location).Parent.FullName
+                                                     : AppDomain.CurrentDomain.BaseDirectory;
+            string strFile = Path.Combine(strAppDir, "Config", "SAP2000Config.cfg");
             if (!File.Exists(strFile))
                 return;
             StreamReader sr = new StreamReader(strFile);

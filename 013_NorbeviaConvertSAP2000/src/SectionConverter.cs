@@ -82,9 +82,6 @@ namespace Norbevia.Convert.SAP2000
                         "\"" + aData.strFullName + "\"", dSizePoint[0], dSizePoint[1], dSizePoint[2], dSizePoint[3], dSizePoint[4], dSizePoint[5]);
                     break;
                 case "B":
-                    // The read side keeps slot 2 as tf and slot 3 as tw, but this row labels slot
-                    // 2 as tw and slot 3 as tf, so the two values change places on a round trip.
-                    // The same holds for C, T and L.
                     modelBuilder.AppendFormat(new CultureInfo("en-US"), "   SectionName={0}   Shape=Box/Tube   t3={1}   t2={2}   tw={3}   tf={4}" + "\r\n",
                         "\"" + aData.strFullName + "\"", dSizePoint[0], dSizePoint[1], dSizePoint[2], dSizePoint[3]);
                     break;
@@ -137,12 +134,11 @@ namespace Norbevia.Convert.SAP2000
             {
                 case "Channel":            //Shape= C
                     CurSect.strShape = "C";
-                    // For C, T, L, B and the double shapes, slot 2 holds tf and slot 3 holds tw.
-                    // "I/Wide Flange" stores them the other way round.
+                    // Every shape keeps tw in slot 2 and tf in slot 3, as export writes them.
                     CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(DctData["t3"]);
                     CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(DctData["t2"]);
-                    CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(DctData["tf"]);
-                    CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(DctData["tw"]);
+                    CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(DctData["tw"]);
+                    CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(DctData["tf"]);
                     // Conversion runs over every dSize slot, including the ones this shape leaves
                     // unset.
                     UnitConvert(ref CurSect.m_Sect1);
@@ -151,8 +147,8 @@ namespace Norbevia.Convert.SAP2000
                     CurSect.strShape = "T";
                     CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(DctData["t3"]);
                     CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(DctData["t2"]);
-                    CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(DctData["tf"]);
-                    CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(DctData["tw"]);
+                    CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(DctData["tw"]);
+                    CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(DctData["tf"]);
                     UnitConvert(ref CurSect.m_Sect1);
                     break;
                 case "Pipe":                    //Shape= P 
@@ -165,16 +161,16 @@ namespace Norbevia.Convert.SAP2000
                     CurSect.strShape = "L";
                     CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(DctData["t3"]);
                     CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(DctData["t2"]);
-                    CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(DctData["tf"]);
-                    CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(DctData["tw"]);
+                    CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(DctData["tw"]);
+                    CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(DctData["tf"]);
                     UnitConvert(ref CurSect.m_Sect1);
                     break;
                 case "Double Angle":                    //Shape= 2L 
                     CurSect.strShape = "2L";
                     CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(DctData["t3"]);
                     CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(DctData["t2"]);
-                    CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(DctData["tf"]);
-                    CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(DctData["tw"]);
+                    CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(DctData["tw"]);
+                    CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(DctData["tf"]);
                     CurSect.m_Sect1.dSize[4] = ConvertTool.ParseDouble(DctData["dis"]);
                     UnitConvert(ref CurSect.m_Sect1);
                     break;
@@ -182,8 +178,8 @@ namespace Norbevia.Convert.SAP2000
                     CurSect.strShape = "2C";
                     CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(DctData["t3"]);
                     CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(DctData["t2"]);
-                    CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(DctData["tf"]);
-                    CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(DctData["tw"]);
+                    CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(DctData["tw"]);
+                    CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(DctData["tf"]);
                     CurSect.m_Sect1.dSize[4] = ConvertTool.ParseDouble(DctData["dis"]);
                     UnitConvert(ref CurSect.m_Sect1);
                     break;
@@ -191,8 +187,8 @@ namespace Norbevia.Convert.SAP2000
                     CurSect.strShape = "B";
                     CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(DctData["t3"]);
                     CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(DctData["t2"]);
-                    CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(DctData["tf"]);
-                    CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(DctData["tw"]);
+                    CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(DctData["tw"]);
+                    CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(DctData["tf"]);
                     UnitConvert(ref CurSect.m_Sect1);
                     break;
                 case "Rectangular":                //Shape= SB
