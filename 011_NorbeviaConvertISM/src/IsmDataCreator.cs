@@ -696,15 +696,15 @@ namespace Norbevia.Convert.ISM
                 elem.elementType = ElementType.COLUMN;
                 Node node1 = new Node(0, nodes[i].X, nodes[i].Y, nodes[i].Z);
                 Node node2 = new Node(0, nodes[i + 1].X, nodes[i + 1].Y, nodes[i + 1].Z);
-                // The whole pool is scanned without breaking, so when several nodes compare equal
+                // The whole pool is scanned without breaking, so when several nodes match
                 // the last one's ID is used.
                 foreach (Node node in ((SortedList<IJalnodexObject, int>)NodePool).Keys)
                 {
-                    if (((IJalnodexObject)node).CompareTo(node1) == 0)
+                    if (node.IsSame(node1))
                     {
                         elem.nodeId1 = ((IJalnodexObject)node).ID;
                     }
-                    if (((IJalnodexObject)node).CompareTo(node2) == 0)
+                    if (node.IsSame(node2))
                     {
                         elem.nodeId2 = ((IJalnodexObject)node).ID;
                     }
@@ -784,7 +784,7 @@ namespace Norbevia.Convert.ISM
                     Node node = new Node(0, nodes[i].X, nodes[i].Y, nodes[i].Z);
                     foreach (Node xxxx in ((SortedList<IJalnodexObject, int>)NodePool).Keys)
                     {
-                        if (((IJalnodexObject)xxxx).CompareTo(node) == 0)
+                        if (xxxx.IsSame(node))
                         {
                             // For a five-point boundary the fifth point matches no slot, but it
                             // still counts toward elemCnt, so all five must resolve.
@@ -906,7 +906,7 @@ namespace Norbevia.Convert.ISM
                 // duplicate loads.
                 foreach (Node key in ((SortedList<IJalnodexObject, int>)NodePool).Keys)
                 {
-                    if (((IJalnodexObject)key).CompareTo(node) == 0)
+                    if (key.IsSame(node))
                     {
                         ConLoad con = new ConLoad(((IJalnodexObject)key).ID, nodeForce.Force.X, nodeForce.Force.Y, nodeForce.Force.Z, nodeForce.Moment.X, nodeForce.Moment.Y, nodeForce.Moment.Z, "0");
                         ret.Add(con);
@@ -1110,11 +1110,11 @@ namespace Norbevia.Convert.ISM
                 // Edges are tried in the order 3, 1, 2, 4 and the first edge holding both load
                 // points wins, so a load lying on two edges at once (a degenerate quad) reports
                 // the earlier one.
-                if (BELSAZO.Common.MathTool.PointOnLine3D(startPoint.X, startPoint.Y, startPoint.Z, node3.X, node3.Y, node3.Z, node4.X, node4.Y, node4.Z, ref iWH))
+                if (BELSAZO.Common.MathTool.PointOnLine3D(startPoint.X, startPoint.Y, startPoint.Z, node3.X, node3.Y, node3.Z, node4.X, node4.Y, node4.Z, out iWH))
                 {
                     index++;
                 }
-                if (BELSAZO.Common.MathTool.PointOnLine3D(endPoint.X, endPoint.Y, endPoint.Z, node3.X, node3.Y, node3.Z, node4.X, node4.Y, node4.Z, ref iWH))
+                if (BELSAZO.Common.MathTool.PointOnLine3D(endPoint.X, endPoint.Y, endPoint.Z, node3.X, node3.Y, node3.Z, node4.X, node4.Y, node4.Z, out iWH))
                 {
                     index++;
                 }
@@ -1125,11 +1125,11 @@ namespace Norbevia.Convert.ISM
                 }
 
                 index = 0; iWH = 0d;
-                if (BELSAZO.Common.MathTool.PointOnLine3D(startPoint.X, startPoint.Y, startPoint.Z, node1.X, node1.Y, node1.Z, node2.X, node2.Y, node2.Z, ref iWH))
+                if (BELSAZO.Common.MathTool.PointOnLine3D(startPoint.X, startPoint.Y, startPoint.Z, node1.X, node1.Y, node1.Z, node2.X, node2.Y, node2.Z, out iWH))
                 {
                     index++;
                 }
-                if (BELSAZO.Common.MathTool.PointOnLine3D(endPoint.X, endPoint.Y, endPoint.Z, node1.X, node1.Y, node1.Z, node2.X, node2.Y, node2.Z, ref iWH))
+                if (BELSAZO.Common.MathTool.PointOnLine3D(endPoint.X, endPoint.Y, endPoint.Z, node1.X, node1.Y, node1.Z, node2.X, node2.Y, node2.Z, out iWH))
                 {
                     index++;
                 }
@@ -1140,11 +1140,11 @@ namespace Norbevia.Convert.ISM
                 }
 
                 index = 0; iWH = 0d;
-                if (BELSAZO.Common.MathTool.PointOnLine3D(startPoint.X, startPoint.Y, startPoint.Z, node2.X, node2.Y, node2.Z, node3.X, node3.Y, node3.Z, ref iWH))
+                if (BELSAZO.Common.MathTool.PointOnLine3D(startPoint.X, startPoint.Y, startPoint.Z, node2.X, node2.Y, node2.Z, node3.X, node3.Y, node3.Z, out iWH))
                 {
                     index++;
                 }
-                if (BELSAZO.Common.MathTool.PointOnLine3D(endPoint.X, endPoint.Y, endPoint.Z, node2.X, node2.Y, node2.Z, node3.X, node3.Y, node3.Z, ref iWH))
+                if (BELSAZO.Common.MathTool.PointOnLine3D(endPoint.X, endPoint.Y, endPoint.Z, node2.X, node2.Y, node2.Z, node3.X, node3.Y, node3.Z, out iWH))
                 {
                     index++;
                 }
@@ -1155,11 +1155,11 @@ namespace Norbevia.Convert.ISM
                 }
 
                 index = 0; iWH = 0d;
-                if (BELSAZO.Common.MathTool.PointOnLine3D(startPoint.X, startPoint.Y, startPoint.Z, node1.X, node1.Y, node1.Z, node4.X, node4.Y, node4.Z, ref iWH))
+                if (BELSAZO.Common.MathTool.PointOnLine3D(startPoint.X, startPoint.Y, startPoint.Z, node1.X, node1.Y, node1.Z, node4.X, node4.Y, node4.Z, out iWH))
                 {
                     index++;
                 }
-                if (BELSAZO.Common.MathTool.PointOnLine3D(endPoint.X, endPoint.Y, endPoint.Z, node1.X, node1.Y, node1.Z, node4.X, node4.Y, node4.Z, ref iWH))
+                if (BELSAZO.Common.MathTool.PointOnLine3D(endPoint.X, endPoint.Y, endPoint.Z, node1.X, node1.Y, node1.Z, node4.X, node4.Y, node4.Z, out iWH))
                 {
                     index++;
                 }
