@@ -82,8 +82,10 @@ namespace norbevia.convert.jalnodex
 
             switch (element.elementType)
             { 
-                // STIFF_BEAM is written out as BEAM, so the distinction is lost on export.
+                // STIFF_BEAM and COLUMN (a frame read from SAP2000) are written out as BEAM, so the
+                // distinction is lost on export.
                 case ElementType.BEAM:
+                case ElementType.COLUMN:
                 case ElementType.STIFF_BEAM:
                     modelBuilder.AppendFormat(new CultureInfo("en-US"),
                         "   {0},  {1},  {2},  {3}, {4}, {5}, {6}, 1, 0, 0, NO\n",

@@ -10,8 +10,8 @@ namespace norbevia.convert.jalnodex
     /// <summary>
     /// Sections, one line each: id, type, name, offset data, shape, then the section as "1, CODE,
     /// NAME" (catalogue) or "2, D1, ..., D10" (sizes). SRC and combined sections carry their second
-    /// part the same way after the first. Sizes are kept as the file gives them; the service
-    /// converts them only for the section database.
+    /// part the same way after the first. Sizes are read into the model's length unit, as
+    /// thicknesses are; the service converts a copy of them to metres for the section database.
     /// </summary>
     public class SectionConverter : AbsNorbeviaConverter
     {
@@ -44,7 +44,22 @@ namespace norbevia.convert.jalnodex
             {
                 ReadPart(args, nIndex, ref section.m_Sect2);
             }
+            IJalnodexObject item = section;
+            ConvertUnit(ref item);
+            IUnitMgr.Instance().GeomUnitMgr.SetSectUnit();
             AddData(section);
+        }
+
+        protected override void ConvertUnit(ref IJalnodexObject data)
+        {
+            Section section = (Section)data;
+            foreach (T_SECTBASE_D part in new[] { section.m_Sect1, section.m_Sect2 })
+            {
+                if (part.DBType() == 1)
+                    continue;
+                for (int i = 0; i < part.dSize.Length; i++)
+                    part.dSize[i] = IUnitMgr.Instance().GeomUnitMgr.ConvertLenth(part.dSize[i]);
+            }
         }
 
         /// <summary>

@@ -6,10 +6,8 @@ using System.Collections.Specialized;
 using System.ComponentModel;
 using System.Windows.Forms;
 using Syncfusion.Windows.Forms.Grid;
-using Norbevia.Plugin;
 using Norbevia.Convert.SAP2000;
 using Norbevia.Convert;
-using Norbevia.Gen;
 using norbevia.convert;
 
 namespace Norbevia.Hub.Service {

@@ -7,7 +7,6 @@ using Syncfusion.Windows.Forms.Grid;
 using System.Collections.Specialized;
 using System.Collections.Generic;
 
-using Norbevia.Convert.Jalnodex;
 using Midioz=Norbevia.DataBase.Jalnodex;
 using norbevia.convert;
 using norbevia.util;
@@ -940,16 +939,16 @@ namespace Norbevia.Hub.Service
             }
             string sJalnodexSectName = "";
             // The Norbevia-side name is taken from whichever column header, 2, 3 or 5, contains
-            // "NORBEVIA". If none does, an empty name is previewed.
-            if (matlGrid[0, 2].FormattedText.Contains("NORBEVIA"))
+            // "MIDAS" (the Jalnodex side). If none does, an empty name is previewed.
+            if (matlGrid[0, 2].FormattedText.Contains("MIDAS"))
             {
                 sJalnodexSectName = matlGrid[e.RowIndex, 2].FormattedText.Trim();
             }
-            else if (matlGrid[0, 3].FormattedText.Contains("NORBEVIA"))
+            else if (matlGrid[0, 3].FormattedText.Contains("MIDAS"))
             {
                 sJalnodexSectName = matlGrid[e.RowIndex, 3].FormattedText.Trim();
             }
-            else if (matlGrid[0, 5].FormattedText.Contains("NORBEVIA"))
+            else if (matlGrid[0, 5].FormattedText.Contains("MIDAS"))
             {
                 sJalnodexSectName = matlGrid[e.RowIndex, 5].FormattedText.Trim();
             }

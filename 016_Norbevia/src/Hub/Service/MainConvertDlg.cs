@@ -257,7 +257,10 @@ namespace Norbevia.Hub.Service
             mSAP2000Converter = new Norbevia.Convert.SAP2000.SAP2000ConvertService();
             string strErrInfo = "";
             // AppFilePth must be set by the host before the dialog is shown.
-            mSAP2000Converter.ImportModel(AppFilePth, ref strErrInfo);
+            if (!mSAP2000Converter.ImportModel(AppFilePth, ref strErrInfo))
+            {
+                return false;
+            }
             
             sb.Remove(0, sb.Length);
             sb.Append("正在进行材料、截面、楼层映射......\n");
@@ -322,7 +325,7 @@ namespace Norbevia.Hub.Service
            else
             {
                 MessageBox.Show("写入S2K文件出错在:\n" + strErrInfo, "S2K文件写入", MessageBoxButtons.OK, MessageBoxIcon.Error);
-                return true;
+                return false;
             }
 
             sb.Remove(0, sb.Length);
@@ -690,11 +693,11 @@ namespace Norbevia.Hub.Service
 
         /// <summary>
         /// The hosted controls are added without docking, so they are resized here to follow their
-        /// panels. This handler is attached after InitializeComponent sets ClientSize, so it never
-        /// fires before the controls exist.
+        /// panels. Font scaling inside InitializeComponent can raise this before the controls exist.
         /// </summary>
         private void MainConvertDlg_SizeChanged(object sender, EventArgs e)
         {
+            if (MaterialWizard == null) return;
             ((Control)MaterialWizard).Size = this.panelMaterial.Size;
             ((Control)SectionSizeWizard).Size = this.panelSectSize.Size;
             ((Control)SectionWizard).Size = this.panelSection.Size;

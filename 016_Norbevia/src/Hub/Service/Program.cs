@@ -35,7 +35,7 @@ namespace Norbevia.Hub.Service
 
                 Application.EnableVisualStyles();
                 Application.SetCompatibleTextRenderingDefault(false);
-                Application.Run(new MainConvertDlg("s2k", IsTrial ) { AppFilePth = AppPath, m_Hwnd = CallHwnd,JalnodexFilePath=Application.StartupPath+ @"\Test1.jalnodex" });
+                Application.Run(new MainConvertDlg("s2k", IsTrial ) { AppFilePth = AppPath, m_Hwnd = CallHwnd,JalnodexFilePath=System.IO.Path.Combine(Application.StartupPath, "Test1.jalnodex") });
                
             }
             catch

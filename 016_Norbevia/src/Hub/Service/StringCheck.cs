@@ -38,7 +38,7 @@ namespace Norbevia.Hub.Service
             double result = 0;
             try
             {
-                result = Convert.ToDouble(str);
+                result = System.Convert.ToDouble(str);
 
                 // Clear removes the marks from every control that shares this provider, not just
                 // this one.
@@ -70,7 +70,7 @@ namespace Norbevia.Hub.Service
             double result = 0;
             try
             {
-                result = Convert.ToDouble(str);
+                result = System.Convert.ToDouble(str);
 
                 errorShow.Clear();
 
@@ -94,7 +94,7 @@ namespace Norbevia.Hub.Service
             int result = 0;
             try
             {
-                result = Convert.ToInt32(str);
+                result = System.Convert.ToInt32(str);
 
                 errorShow.Clear();
 
@@ -122,7 +122,7 @@ namespace Norbevia.Hub.Service
             int result = 0;
             try
             {
-                result = Convert.ToInt32(str);
+                result = System.Convert.ToInt32(str);
 
                 errorShow.Clear();
 
