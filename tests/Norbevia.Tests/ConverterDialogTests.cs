@@ -7,6 +7,7 @@ using Norbevia.Convert.SAP2000;
 using Norbevia.DataBase.Jalnodex;
 using Norbevia.Hub.Service;
 using norbevia.convert.jalnodex;
+using norbevia.convert;
 using norbevia.util;
 using Syncfusion.Windows.Forms.Grid;
 using WindowTests;
@@ -37,7 +38,7 @@ public class ConverterDialogTests : IDisposable
             MainConvertDlg dlg = new MainConvertDlg("s2k", toJalnodex) { AppFilePth = s2k, m_Hwnd = IntPtr.Zero, JalnodexFilePath = jalnodex };
             dlg.FormClosed += (s, e) => result = dlg.DialogResult;
             dlg.Show();
-            Sta.Until(() => Find<Button>(dlg, "buttonOK").Enabled || result != DialogResult.None);
+            Sta.Until(() => result != DialogResult.None || Find<Button>(dlg, "buttonOK").Enabled);
             if (result == DialogResult.None)
                 user(dlg);
             if (!dlg.IsDisposed) dlg.Close();
@@ -64,6 +65,13 @@ public class ConverterDialogTests : IDisposable
     {
         typeof(DataGridView).GetMethod("OnCellClick", BindingFlags.Instance | BindingFlags.NonPublic)
             .Invoke(View(grid), new object[] { new DataGridViewCellEventArgs(col - 1, row - 1) });
+    }
+
+    /// <summary>The section sizes the dialog shows, as "label=mm".</summary>
+    static string[] Sizes(MainConvertDlg dlg)
+    {
+        GridControl sizes = Grid(dlg, "panelSectSize");
+        return Enumerable.Range(1, sizes.RowCount).Select(r => sizes[r, 1].Text + "=" + sizes[r, 2].Text).ToArray();
     }
 
     static void PressOK(MainConvertDlg dlg) { Find<Button>(dlg, "buttonOK").PerformClick(); }
@@ -106,6 +114,8 @@ public class ConverterDialogTests : IDisposable
             Assert.Equal(new[] { "梁柱", "梁柱", "墙", "墙" }, Enumerable.Range(1, 4).Select(r => sect[r, 1].Text));
             for (int r = 1; r <= 4; r++)
                 Edit(sect, r, 3, "SAP-" + sect[r, 2].Text + r);
+            Click(sect, 2, 2);
+            Assert.Equal(new[] { "H=300.00", "B1=150.00", "tw=6.50" }, Sizes(dlg).Take(3));
             PressOK(dlg);
         });
         Assert.Equal(DialogResult.OK, result);
@@ -115,5 +125,96 @@ public class ConverterDialogTests : IDisposable
         Assert.Equal(5, sap.GetNodeMgr().Count);
         Assert.Equal(3, sap.GetElementMgr().Count);
         Assert.Equal(0.5, sap.GetSectionMgr().GetByName("COL1", true).m_Sect1.dSize[0], 6);   // read back in m
+    }
+
+    [Theory]
+    [InlineData("panelMaterial", 1, 2, "", new[] { 1 })]        // a blank target
+    [InlineData("panelSection", 2, 5, "R1", new[] { 1, 2 })]    // two sections onto one target
+    [InlineData("panelStory", 1, 3, "2", new[] { 1 })]          // a height that misses the storey below
+    public void AWrongMappingTurnsItsRowsRedAndNothingIsWritten(string panel, int row, int col, string text, int[] red)
+    {
+        string output = Tmp("out.jalnodex");
+        GridControl grid = null;
+        DialogResult result = Run(true, Data("model.s2k"), output, dlg =>
+        {
+            grid = Grid(dlg, panel);
+            if (panel == "panelStory") grid[row, col].Text = text;   // shown read-only: the data is wrong
+            else Edit(grid, row, col, text);
+            PressOK(dlg);
+        });
+        Assert.Equal(DialogResult.OK, result);   // the dialog closes with OK either way
+        Assert.False(File.Exists(output));
+        Assert.Equal(red, Enumerable.Range(1, grid.RowCount).Where(r => grid.RowStyles[r].BackColor == System.Drawing.Color.Red));
+    }
+
+    [Theory]
+    [InlineData(true)]
+    [InlineData(false)]
+    public void AMissingModelFileClosesTheDialogWithReadFailed(bool toJalnodex)
+    {
+        Assert.Equal(DialogResult.Abort, Run(toJalnodex, Tmp("none.s2k"), Tmp("none.jalnodex"), dlg => { }));
+    }
+
+    [Fact]
+    public void PickingOrClickingASectionShowsItsSizesAndSketch()
+    {
+        Run(true, Data("model.s2k"), Tmp("out.jalnodex"), dlg =>
+        {
+            GridControl sect = Grid(dlg, "panelSection");
+            Click(sect, 1, 2);
+            Assert.Equal(new[] { "H=500.00", "B=300.00" }, Sizes(dlg));
+            Assert.NotNull(Find<PictureBox>(dlg, "pictureBoxSectShape").Image);
+            Edit(sect, 1, 5, "BX1");
+            Assert.Equal(new[] { "H=300.00", "B=200.00", "tw=8.00", "tf=12.00", "C=0.00", "tf2=0.00" }, Sizes(dlg));
+        });
+    }
+
+    [Fact]
+    public void AUserSectionJoinsTheCatalogueAndItsShapesList()
+    {
+        string output = Tmp("out.jalnodex");
+        Run(true, Data("model.s2k"), output, dlg =>
+        {
+            Find<Button>(dlg, "buttonUserDefSect").PerformClick();
+            UserDefSection form = Application.OpenForms.OfType<UserDefSection>().Single();
+            Assert.Equal("H", Find<ComboBox>(form, "comboBoxSectShape").Text);
+            Find<TextBox>(form, "textBoxSectName").Text = "UH1";
+            GridControl sizes = Find<GridControl>(form, "SizeGrid");
+            string[] mm = { "400", "200", "8", "12", "200", "12", "0", "0" };
+            for (int r = 1; r <= mm.Length; r++)
+                Edit(sizes, r, 2, mm[r - 1]);
+            Find<Button>(form, "buttonApply").PerformClick();
+            Assert.True(MapSectionService.INST.ExitDataDB("UH1"));
+
+            GridControl sect = Grid(dlg, "panelSection");
+            Edit(sect, 1, 4, "H");            // R1 becomes an H section: the H list now holds UH1
+            Edit(sect, 1, 5, "UH1");
+            Assert.Equal("H=400.00", Sizes(dlg)[0]);
+            PressOK(dlg);
+        });
+        JalnodexConvertService model = new JalnodexConvertService();
+        Assert.True(model.ImportModel(output));
+        Section uh1 = model.GetAllSections().Single(s => s.strFullName == "UH1");
+        Assert.Equal(new[] { 400.0, 200.0, 8.0 }, uh1.m_Sect1.dSize.Take(3).Select(d => Math.Round(d, 6)));   // read back in mm
+    }
+
+    [Fact]
+    public void TheMapsChosenAreSavedOnOkAndOfferedOnTheNextRun()
+    {
+        Run(true, Data("model.s2k"), Tmp("out.jalnodex"), dlg =>
+        {
+            GridControl matl = Grid(dlg, "panelMaterial");
+            Edit(matl, 1, 2, "C30");
+            Edit(matl, 2, 2, "S1");
+            PressOK(dlg);
+        });
+        Assert.True(File.Exists(AppPathService.INST.DefaultS2kMaterialMapFile));
+        MapMaterialService.INST.MapFileName = Tmp("other.map");   // forget the maps held in memory
+        MapMaterialService.INST.LoadNameMap();
+        Run(true, Data("model.s2k"), Tmp("out2.jalnodex"), dlg =>
+        {
+            GridControl matl = Grid(dlg, "panelMaterial");
+            Assert.Equal(new[] { "C30", "S1" }, new[] { matl[1, 2].Text, matl[2, 2].Text });
+        });
     }
 }

@@ -182,7 +182,7 @@ namespace Norbevia.Hub.Service
             jalnodexModel = new JalnodexConvertService();
             // JalnodexFilePath must be set by the host before the dialog is shown, since the
             // constructor clears it to "".
-            if (!jalnodexModel.ImportModel(JalnodexFilePath))
+            if (!System.IO.File.Exists(JalnodexFilePath) || !jalnodexModel.ImportModel(JalnodexFilePath))
             {
                 return false;
             }
