@@ -937,21 +937,10 @@ namespace Norbevia.Hub.Service
             {
                 return;
             }
-            string sJalnodexSectName = "";
-            // The Norbevia-side name is taken from whichever column header, 2, 3 or 5, contains
-            // "MIDAS" (the Jalnodex side). If none does, an empty name is previewed.
-            if (matlGrid[0, 2].FormattedText.Contains("MIDAS"))
-            {
-                sJalnodexSectName = matlGrid[e.RowIndex, 2].FormattedText.Trim();
-            }
-            else if (matlGrid[0, 3].FormattedText.Contains("MIDAS"))
-            {
-                sJalnodexSectName = matlGrid[e.RowIndex, 3].FormattedText.Trim();
-            }
-            else if (matlGrid[0, 5].FormattedText.Contains("MIDAS"))
-            {
-                sJalnodexSectName = matlGrid[e.RowIndex, 5].FormattedText.Trim();
-            }
+            // The Jalnodex-side name is in the last column (the mapped-to header) when converting to
+            // Jalnodex, and in column 2 (the mapped-from header) otherwise.
+            int nNameCol = (bool)matlGrid.Tag ? matlGrid.ColCount : 2;
+            string sJalnodexSectName = matlGrid[e.RowIndex, nNameCol].FormattedText.Trim();
             ChangeSectSize(sJalnodexSectName);
         }
 
