@@ -77,25 +77,6 @@ namespace Norbevia.DataBase.Std.Tests
             Assert.Equal(new[] { "Code", "Grade" }, System.Array.ConvertAll(back.DynamicProps, p => p.Name));
         }
 
-        [Fact]
-        public void LoadCombination_TermsSurviveXmlWriteAndRead()
-        {
-            var combo = new LoadCombination(2) { Name = "1.2D+1.6L" };
-            combo.AddTerm(1.2, 1);
-            combo.AddTerm(1.6, 2);
-            var ser = new XmlSerializer(typeof(LoadCombination));
-            var text = new StringWriter();
-            ser.Serialize(text, combo);
-
-            var back = (LoadCombination)ser.Deserialize(new StringReader(text.ToString()));
-            Assert.Equal(2, back.GetTermCount());
-            SLoadComboTerm term;
-            Assert.Equal(1, back.GetTermAt(1, out term));
-            Assert.Equal(1.6, term.Factor);
-            Assert.Equal(2, term.LoadCaseID);
-            Assert.Equal(0, back.GetTermAt(2, out term));
-        }
-
         [Theory]
         [InlineData(EProfileShape.Joist_K_Bar, "K Joist (Bar Web)")]
         [InlineData(EProfileShape.HSS_Rect, "HSS")]

@@ -6,7 +6,7 @@ namespace Geometry
 	/// A point in model space. Nodes, footings and applied loads hold one each and copy it
 	/// through the ref constructor.
 	/// </summary>
-	public class PointXYZ : IComparable
+	public class PointXYZ
 	{
 		private double	m_dX;
 		private double	m_dY;
@@ -37,11 +37,6 @@ namespace Geometry
 		/// <summary>
 		/// Orders points by X, then Y, then Z, exactly.
 		/// </summary>
-		public int CompareTo(object oObj)
-		{
-			return CompareTo(oObj as PointXYZ, 0.0);
-		}
-
 		public int CompareTo(PointXYZ oPoint)
 		{
 			return CompareTo(oPoint, 0.0);

@@ -9,9 +9,7 @@ namespace BELSAZO.Common.Geometry3D
 		/// </summary>
 		public static double GetAngle(Vector v1, Vector v2)
 		{
-			double cos = (v1 * v2) / (~v1 * ~v2);
-			cos = Math.Max(-1.0, Math.Min(1.0, cos));
-			return Math.Acos(cos);
+			return UserDefineMath.Acos((v1 * v2) / (~v1 * ~v2));
 		}
 
 		/// <summary>

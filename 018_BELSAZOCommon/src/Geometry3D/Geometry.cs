@@ -1,5 +1,3 @@
-using System;
-
 namespace BELSAZO.Common.Geometry3D
 {
 	/// <summary>

@@ -1,4 +1,3 @@
-using System;
 using System.Collections;
 
 namespace BELSAZO.Common.Geometry3D
@@ -18,7 +17,6 @@ namespace BELSAZO.Common.Geometry3D
 		public Line3D this[int index]
 		{
 			get { return (Line3D)arrayList[index]; }
-			set { arrayList[index] = value; }
 		}
 
 		public void Add(Line3D line)

@@ -36,7 +36,7 @@ namespace BELSAZO.Common.Types
 
 		public static bool EqualWithinTolerance(double a, double b, double tol)
 		{
-			return Math.Abs(a - b) < tol;
+			return MathTool.DoubleEquel(a, b, tol);
 		}
 
 		public static bool EqualWithinLowTolerance(double a, double b)
