@@ -15,7 +15,6 @@ namespace norbevia.convert
         internal readonly DataDB<T> dataDB;
         private readonly Func<T, string> nameOf;
         private string mapFileName;
-        private string dataDBFileName;
 
         protected MapDataService(Func<T, T> copy, Func<T, string> nameOf)
         {
@@ -24,7 +23,11 @@ namespace norbevia.convert
         }
 
         protected abstract string DefaultMapFileName { get; }
-        protected abstract string DefaultDataDBFileName { get; }
+
+        /// <summary>
+        /// The DB file as AppPathService names it (.mdb); the data is kept in the .xml beside it.
+        /// </summary>
+        protected abstract string DataDBFileName { get; }
 
         /// <summary>
         /// The name map file; until set, the one AppPathService names for this kind.
@@ -33,15 +36,6 @@ namespace norbevia.convert
         {
             get { return mapFileName ?? DefaultMapFileName; }
             set { mapFileName = value; }
-        }
-
-        /// <summary>
-        /// The DB file as AppPathService names it (.mdb); the data is kept in the .xml beside it.
-        /// </summary>
-        public string DataDBFileName
-        {
-            get { return dataDBFileName ?? DefaultDataDBFileName; }
-            set { dataDBFileName = value; }
         }
 
         public void LoadNorbeviaDataDB()
@@ -120,7 +114,7 @@ namespace norbevia.convert
             get { return AppPathService.INST.DefaultPdmsMaterialMapFile; }
         }
 
-        protected override string DefaultDataDBFileName
+        protected override string DataDBFileName
         {
             get { return AppPathService.INST.DefaultMaterialDBFile; }
         }
@@ -167,7 +161,7 @@ namespace norbevia.convert
             get { return AppPathService.INST.DefaultPdmsSectionMapFile; }
         }
 
-        protected override string DefaultDataDBFileName
+        protected override string DataDBFileName
         {
             get { return AppPathService.INST.DefaultSectionDBFile; }
         }
@@ -189,7 +183,7 @@ namespace norbevia.convert
     }
 
     /// <summary>
-    /// The section map and DB of the files AppPathService names by NameMapFileName and DbFileName.
+    /// A section map and DB of their own, read from MapSectionService's default files.
     /// </summary>
     public class MapParamSectionService : MapSectionService
     {
@@ -202,16 +196,6 @@ namespace norbevia.convert
         public static new MapParamSectionService INST
         {
             get { return instance; }
-        }
-
-        protected override string DefaultMapFileName
-        {
-            get { return AppPathService.INST.DataPath + AppPathService.INST.NameMapFileName; }
-        }
-
-        protected override string DefaultDataDBFileName
-        {
-            get { return AppPathService.INST.DataPath + AppPathService.INST.DbFileName; }
         }
 
         public List<string> GetNorbeviaNameList()

@@ -1,4 +1,3 @@
-using System;
 using Norbevia.DataBase.Jalnodex;
 using norbevia.util;
 
@@ -18,8 +17,6 @@ namespace norbevia.convert
         private readonly DataDB<Thickness> wallDB = new DataDB<Thickness>(t => new Thickness(t));
         private string slabMapFileName;
         private string wallMapFileName;
-        private string slabDBFileName;
-        private string wallDBFileName;
 
         private MapThicknessService()
         {
@@ -43,30 +40,19 @@ namespace norbevia.convert
         }
 
         /// <summary>
-        /// The DB files as AppPathService names them (.mdb); the data is kept in the .xml beside.
+        /// The DB files are the ones AppPathService names (.mdb); the data is kept in the .xml
+        /// beside each.
         /// </summary>
-        public string SlabDBFileName
-        {
-            get { return slabDBFileName ?? AppPathService.INST.DefaultSlabThickDBFile; }
-            set { slabDBFileName = value; }
-        }
-
-        public string WallDBFileName
-        {
-            get { return wallDBFileName ?? AppPathService.INST.DefaultWallThickDBFile; }
-            set { wallDBFileName = value; }
-        }
-
         public void LoadNorbeviaDataDB()
         {
-            slabDB.Load(SlabDBFileName);
-            wallDB.Load(WallDBFileName);
+            slabDB.Load(AppPathService.INST.DefaultSlabThickDBFile);
+            wallDB.Load(AppPathService.INST.DefaultWallThickDBFile);
         }
 
         public void SaveNorbeviaDataDB()
         {
-            slabDB.Save(SlabDBFileName);
-            wallDB.Save(WallDBFileName);
+            slabDB.Save(AppPathService.INST.DefaultSlabThickDBFile);
+            wallDB.Save(AppPathService.INST.DefaultWallThickDBFile);
         }
 
         public void LoadNameMap()

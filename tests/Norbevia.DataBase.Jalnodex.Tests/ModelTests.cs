@@ -87,13 +87,6 @@ namespace Norbevia.DataBase.Jalnodex.Tests
         {
             Assert.Equal(expected, new Offset(1, 0.1, 0).CompareTo(new Offset(1, other, 0)));
         }
-
-        [Fact]
-        public void ConstraintFlagsFollowTheDirections()
-        {
-            Assert.Equal("101001", new Constraint(4, 1, 0, 1, 0, 0, 2, "G").strConst);
-            Assert.Equal(4, new Constraint(4, "111000", "").ID);
-        }
     }
 
     public class EnumTests

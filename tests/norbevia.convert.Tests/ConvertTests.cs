@@ -2,6 +2,7 @@ using System;
 using System.IO;
 using Norbevia.DataBase.Jalnodex;
 using norbevia.convert;
+using norbevia.util;
 using Xunit;
 
 namespace norbevia.convert.Tests
@@ -70,14 +71,14 @@ namespace norbevia.convert.Tests
     public class MapServiceTests : IDisposable
     {
         private readonly TempFolder temp = new TempFolder();
-        public void Dispose() { temp.Dispose(); }
+        public MapServiceTests() { AppPathService.INST.AppPath = temp.Path + System.IO.Path.DirectorySeparatorChar; }
+        public void Dispose() { AppPathService.INST.AppPath = null; temp.Dispose(); }
 
         [Fact]
         public void MaterialMapAndDbRoundTrip()
         {
             MapMaterialService svc = MapMaterialService.INST;
             svc.MapFileName = temp.File("S2kMaterial.map");
-            svc.DataDBFileName = temp.File("NorbeviaMaterial.mdb");
             svc.LoadNameMap();
             svc.LoadNorbeviaDataDB();
             Assert.False(svc.ExitDataDB("C30"));
@@ -87,7 +88,7 @@ namespace norbevia.convert.Tests
             svc.AddNameMap("CONC30", "C30");
             svc.SaveNorbeviaDataDB();
             svc.SaveNameMap();
-            Assert.True(File.Exists(temp.File("NorbeviaMaterial.xml")));
+            Assert.True(File.Exists(System.IO.Path.Combine(temp.Path, "Data", "NorbeviaMaterial.xml")));
             svc.AddNameMap("X", "Y");
             svc.LoadNameMap();
             svc.LoadNorbeviaDataDB();
@@ -104,7 +105,6 @@ namespace norbevia.convert.Tests
         {
             MapSectionService svc = MapSectionService.INST;
             svc.MapFileName = temp.File("S2kSection.map");
-            svc.DataDBFileName = temp.File("NorbeviaSection.mdb");
             svc.LoadNameMap();
             svc.LoadNorbeviaDataDB();
             Assert.Empty(svc.GetNorbeviaMaps());
@@ -135,8 +135,6 @@ namespace norbevia.convert.Tests
             MapThicknessService svc = MapThicknessService.INST;
             svc.SlabMapFileName = temp.File("slab.map");
             svc.WallMapFileName = temp.File("wall.map");
-            svc.SlabDBFileName = temp.File("NorbeviaSlabThickness.mdb");
-            svc.WallDBFileName = temp.File("NorbeviaWallThickness.mdb");
             svc.LoadNameMap();
             svc.LoadNorbeviaDataDB();
             Assert.False(svc.ExitDataDB("Thick:0.2", true));
