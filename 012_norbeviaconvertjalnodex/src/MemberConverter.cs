@@ -11,7 +11,7 @@ namespace norbevia.convert.jalnodex
 {
   /// <summary>
   /// Converts member records: an element number, a reverse flag, then the element numbers from
-  /// field 3 onward.
+  /// field 2 onward.
   /// </summary>
   public class MemberConverter : AbsNorbeviaConverter
   {

@@ -51,11 +51,8 @@ namespace norbevia.convert.jalnodex
     /// </summary>
     public struct ConvertResult
     {
-        public int nErrorCount;
-
         public void Initialize()
         {
-            nErrorCount = 0;
         }
     }
 }

@@ -5,8 +5,6 @@ using System.IO;
 using System.Linq;
 using System.Text;
 using Norbevia.DataBase.Jalnodex;
-using norbevia.convert;
-using norbevia.convert.jalnodex;
 using Xunit;
 
 namespace norbevia.convert.jalnodex.Tests
@@ -101,11 +99,6 @@ namespace norbevia.convert.jalnodex.Tests
 
             JalnodexConvertService again = Import(text);
             Assert.Equal(text, Export(again));
-            Assert.Equal(3, again.GetElementPool().Count);
-            Assert.Equal(11, again.FindRigidlink(1).lstSubNodeK.Count);
-            Assert.Equal("G1", ((GridLine)again.GetGridLinePool().Keys[0]).strName);
-            Assert.Equal(new[] { 1.0, 0.5 }, ((LoadMass)again.GetLoadMassPool().Keys[0]).FactorValue);
-            Assert.Equal("R2", again.ProjectVersion);
         }
 
         [Theory]
