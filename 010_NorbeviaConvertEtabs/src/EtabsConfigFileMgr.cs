@@ -27,9 +27,9 @@ public class EtabsConfigFileMgr {
     // sit beside the executable.
     fileName = System.IO.Path.Combine(myDIinfo.Parent.FullName, "Config", "EtabsConfig.cfg");
     //////////////////////////////////
-    if (!System.IO.File.Exists(fileName))
-      return;
     System.IO.StreamReader sr = new System.IO.StreamReader(fileName);
+    if (sr == null)
+      return;
     string str = sr.ReadToEnd();
     sr.Close();
     // Splitting on both CR and LF leaves an empty entry between each CRLF pair; the length check

@@ -26,15 +26,16 @@ namespace Norbevia.Convert.SAP2000
         {
             int nOptionValue = 0;
 
-            // Application directory: the folder of the entry executable, or the domain's base
-            // folder where no executable started the domain (a host such as a test runner).
+            // Application directory.
             Assembly entryAssembly = Assembly.GetEntryAssembly();
-            string strAppDir = entryAssembly != null ? new DirectoryInfo(entryAssembly.Location).Parent.FullName
-                                                     : AppDomain.CurrentDomain.BaseDirectory;
-            string strFile = Path.Combine(strAppDir, "Config", "SAP2000Config.cfg");
-            if (!File.Exists(strFile))
+            if (entryAssembly == null)
                 return;
-            StreamReader sr = new StreamReader(strFile);
+
+            // The entry assembly path names the executable, so Parent is the application folder.
+            DirectoryInfo fileInfo = new DirectoryInfo(entryAssembly.Location);
+            StreamReader sr = new StreamReader(Path.Combine(fileInfo.Parent.FullName, "Config", "SAP2000Config.cfg"));
+            if (sr == null)
+                return;
 
             string cfgAll = sr.ReadToEnd();
             sr.Close();

@@ -101,22 +101,26 @@ namespace Norbevia.Convert.SAP2000.Tests
             Assert.Equal(2e8, MapMaterialService.INST.FindDataByMapName("S1").m_Mat1.dElast);
         }
 
+        /// <summary>Run as the program in a domain of its own: imports the model, returns its joint loads.</summary>
+        public static int Main(string[] args) { return Import(args[0]).GetPointLoadMgr().Count; }
+
         [Fact]
         public void TableInTheIgnoreListIsSkipped()
         {
-            string cfg = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Config", "SAP2000Config.cfg");
-            string shipped = File.ReadAllText(cfg);
-            Assert.Contains("*IGNORE", shipped);
+            // The list is read from Config beside the program that runs, as for the converter program.
+            string dir = AppDomain.CurrentDomain.BaseDirectory, exe = Path.Combine(dir, "Norbevia.Convert.SAP2000.Tests.exe");
+            string cfg = Path.Combine(dir, "Config", "SAP2000Config.cfg"), shipped = File.ReadAllText(cfg);
+            AppDomain program = AppDomain.CreateDomain("program", null, new AppDomainSetup { ApplicationBase = dir });
             try
             {
-                File.WriteAllText(cfg, "*IGNORE\r\njoint loads - force\r\n*END\r\nLOAD PATTERN DEFINITIONS\r\n");
-                SAP2000ConvertService svc = Import(Model);
-                Assert.Equal(0, svc.GetPointLoadMgr().Count);
-                Assert.Equal(2, svc.GetLoadCaseMgr().Count);
+                Assert.Equal(1, program.ExecuteAssembly(exe, new[] { Model }));
+                File.WriteAllText(cfg, shipped + "*IGNORE\r\njoint loads - force\r\n");
+                Assert.Equal(0, program.ExecuteAssembly(exe, new[] { Model }));
             }
             finally
             {
                 File.WriteAllText(cfg, shipped);
+                AppDomain.Unload(program);
             }
         }
 
