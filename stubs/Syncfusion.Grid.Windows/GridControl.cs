@@ -19,7 +19,6 @@ namespace Syncfusion.Windows.Forms.Grid
         private readonly Dictionary<long, GridStyleInfo> cells = new Dictionary<long, GridStyleInfo>();
         private readonly Dictionary<int, GridStyleInfo> rowStyles = new Dictionary<int, GridStyleInfo>();
         private readonly Dictionary<int, GridStyleInfo> colStyles = new Dictionary<int, GridStyleInfo>();
-        private readonly Dictionary<int, int> colWidths = new Dictionary<int, int>();
         private readonly HashSet<Control> hookedEditors = new HashSet<Control>();
         private int colCount, rowCount, initDepth;
         private bool syncing, editorStarting;
@@ -55,7 +54,7 @@ namespace Syncfusion.Windows.Forms.Grid
             view.CellValidating += View_CellValidating;
             view.CellValueChanged += View_CellValueChanged;
             view.CellEndEdit += (s, e) => CurrentCellEditingComplete?.Invoke(this, EventArgs.Empty);
-            view.CellClick += (s, e) => CellClick?.Invoke(this, new GridCellClickEventArgs(e.RowIndex + 1, e.ColumnIndex + 1));
+            view.CellClick += (s, e) => CellClick?.Invoke(this, new GridCellClickEventArgs(e.RowIndex + 1));
         }
 
         #region model

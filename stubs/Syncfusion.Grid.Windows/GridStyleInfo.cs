@@ -42,8 +42,6 @@ namespace Syncfusion.Windows.Forms.Grid
         private readonly Action changed;
         private readonly GridFontInfo font = new GridFontInfo();
 
-        public GridStyleInfo() : this(null) { }
-
         internal GridStyleInfo(Action changed, params GridStyleInfo[] fallbacks)
         {
             this.changed = changed;
@@ -85,8 +83,8 @@ namespace Syncfusion.Windows.Forms.Grid
         public GridFontInfo Font { get { return font; } }
 
         /// <summary>Cells of this grid host no controls of their own.</summary>
-        public bool HasControl { get { return Control != null; } }
-        public System.Windows.Forms.Control Control { get { return Get<System.Windows.Forms.Control>("Control", null); } set { Set("Control", value); } }
+        public bool HasControl { get { return false; } }
+        public System.Windows.Forms.Control Control { get { return null; } }
 
         internal bool IsList
         {
@@ -124,7 +122,7 @@ namespace Syncfusion.Windows.Forms.Grid
     {
         public int Col { get; set; }
         public int Row { get; set; }
-        public GridStyleInfo StyleInfo { get; } = new GridStyleInfo();
+        public GridStyleInfo StyleInfo { get; } = new GridStyleInfo(null);
     }
 
     public class GridColWidth
@@ -144,13 +142,12 @@ namespace Syncfusion.Windows.Forms.Grid
     public class GridRangeInfo
     {
         public int Top { get; private set; }
-        public int Left { get; private set; }
         public int Bottom { get; private set; }
-        public int Right { get; private set; }
 
+        /// <summary>Only the rows are read.</summary>
         public static GridRangeInfo Cells(int top, int left, int bottom, int right)
         {
-            return new GridRangeInfo { Top = top, Left = left, Bottom = bottom, Right = right };
+            return new GridRangeInfo { Top = top, Bottom = bottom };
         }
     }
 
@@ -161,25 +158,21 @@ namespace Syncfusion.Windows.Forms.Grid
 
     public class GridCellClickEventArgs : EventArgs
     {
-        public GridCellClickEventArgs(int rowIndex, int colIndex) { RowIndex = rowIndex; ColIndex = colIndex; }
+        public GridCellClickEventArgs(int rowIndex) { RowIndex = rowIndex; }
         public int RowIndex { get; }
-        public int ColIndex { get; }
     }
 
     public delegate void GridCellClickEventHandler(object sender, GridCellClickEventArgs e);
 
     public class GridCurrentCellMovingEventArgs : System.ComponentModel.CancelEventArgs
     {
-        public GridCurrentCellMovingEventArgs(int rowIndex, int colIndex) { RowIndex = rowIndex; ColIndex = colIndex; }
         public int RowIndex { get; }
-        public int ColIndex { get; }
     }
 
     public delegate void GridCurrentCellMovingEventHandler(object sender, GridCurrentCellMovingEventArgs e);
 
     public class GridCutPasteEventArgs : EventArgs
     {
-        public GridCutPasteEventArgs(GridRangeInfoList rangeList) { RangeList = rangeList; }
         public bool Handled { get; set; }
         public bool Result { get; set; }
         public GridRangeInfoList RangeList { get; }
