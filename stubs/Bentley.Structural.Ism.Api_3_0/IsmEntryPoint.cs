@@ -53,9 +53,6 @@ namespace Bentley.Structural.Ism.Api_3_0
     {
         private static readonly Dictionary<string, IIsmModel> repositories = new Dictionary<string, IIsmModel>();
 
-        public string ApplicationName;
-        public IsmUserUnits UserUnits;
-
         /// <summary>The stand-in caches nothing.</summary>
         public void ClearCaches() { }
 
@@ -69,10 +66,7 @@ namespace Bentley.Structural.Ism.Api_3_0
 
         public void CreateRepositoryWithoutUi(string repositoryPath, IIsmModel model, string historyMessage)
         {
-            if (model == null)
-                throw new ArgumentNullException("model");
-            lock (repositories)
-                repositories[Path.GetFullPath(repositoryPath)] = model;
+            repositories[Path.GetFullPath(repositoryPath)] = model;
         }
 
         public IIsmModel ReadRepositoryWithUi(string repositoryPath, string modelFilterPath, string modelFilterClassName,
@@ -85,9 +79,8 @@ namespace Bentley.Structural.Ism.Api_3_0
             string productVersionName)
         {
             IIsmModel model;
-            lock (repositories)
-                if (repositories.TryGetValue(Path.GetFullPath(repositoryPath), out model))
-                    return model;
+            if (repositories.TryGetValue(Path.GetFullPath(repositoryPath), out model))
+                return model;
             throw new FileNotFoundException("No ISM repository at this path.", repositoryPath);
         }
 
@@ -98,8 +91,8 @@ namespace Bentley.Structural.Ism.Api_3_0
         public void SetApiUnits(IsmLengthUnit length, IsmForceUnit force, IsmMassUnit mass, IsmAngleUnit angle,
             IsmTemperatureUnit temperature) { }
 
-        public void SetUserUnits(IsmUserUnits units) { UserUnits = units; }
+        public void SetUserUnits(IsmUserUnits units) { }
 
-        public void SetApplicationName(string name) { ApplicationName = name; }
+        public void SetApplicationName(string name) { }
     }
 }

@@ -265,21 +265,16 @@ namespace Bentley.Structural.Ism.Api_3_0
         public IsmPlacementSurface PlacementSurface { get; set; }
         public IsmSurfaceMemberUse Use { get; set; }
 
-        /// <summary>One value per boundary vertex (the closing repeat not counted).</summary>
-        private static IList<double> Uniform(IList<double> values, int vertices, double value)
+        /// <summary>Sets every value the list holds.</summary>
+        private static void Fill(IList<double> values, double value)
         {
-            int count = values != null && values.Count > 0 ? values.Count : vertices;
-            List<double> list = new List<double>();
-            for (int i = 0; i < count; i++)
-                list.Add(value);
-            return list;
+            for (int i = 0; i < values.Count; i++)
+                values[i] = value;
         }
 
-        private int Vertices { get { return Boundary == null ? 0 : Boundary.ControlPoints().Count - 1; } }
+        public void SetUniformThickness(double thickness) { Fill(Thickness, thickness); }
 
-        public void SetUniformThickness(double thickness) { Thickness = Uniform(Thickness, Vertices, thickness); }
-
-        public void SetUniformOffset(double offset) { Offset = Uniform(Offset, Vertices, offset); }
+        public void SetUniformOffset(double offset) { Fill(Offset, offset); }
 
         /// <summary>The stand-in's surface members have one region: the whole boundary.</summary>
         public IList<IIsmSurfaceMemberRegion> AllRegions

@@ -60,9 +60,7 @@ namespace Tekla.Structures.Analysis
 
         public bool SelectInstances { get; set; }
 
-        public int Count { get { return items.Count; } }
-
-        public void Add(AnalysisObject item)
+        internal void Add(AnalysisObject item)
         {
             items.Add(item);
         }

@@ -47,7 +47,7 @@ namespace TSCommon.Tests
 
         private static AnalysisNode AddNode(double x)
         {
-            var node = new AnalysisNode { AnalysisModelName = Anl, Position = new Vector(x, 0, 0) };
+            var node = new AnalysisNode { AnalysisModelName = Anl, Position = new Vector { X = x } };
             node.Insert();
             return node;
         }
@@ -68,7 +68,7 @@ namespace TSCommon.Tests
             bar.Positions.Add(new AnalysisPosition { Node = start });
             bar.Positions.Add(new AnalysisPosition { Node = end });
             bar.Members.Add(new AnalysisMember { ID = new Identifier(memberId) });
-            var part = new AnalysisPart { AnalysisModelName = Anl, PartID = beam.Identifier, UpDirection = new Vector(0, 0, 1) };
+            var part = new AnalysisPart { AnalysisModelName = Anl, PartID = beam.Identifier, UpDirection = new Vector { Z = 1 } };
             part.Material = new AnalysisMaterial
             {
                 ID = new Identifier(5), Name = "S235", MaterialType = AnalysisMaterial.MaterialTypeEnum.STEEL,

@@ -1,4 +1,3 @@
-using System;
 using System.Drawing;
 using System.Windows.Forms;
 
@@ -23,16 +22,13 @@ namespace TSCommon.View
             m_Bar = new ProgressBar();
             m_Bar.Dock = DockStyle.Fill;
             m_Bar.Minimum = 0;
-            m_Bar.Maximum = Math.Max(max, 0);
+            m_Bar.Maximum = max;
             this.Controls.Add(m_Bar);
         }
 
-        /// <summary>
-        /// Positions outside 0..max are clamped.
-        /// </summary>
         public void setPos(int pos)
         {
-            m_Bar.Value = Math.Min(Math.Max(pos, 0), m_Bar.Maximum);
+            m_Bar.Value = pos;
             m_Bar.Refresh();
         }
     }
