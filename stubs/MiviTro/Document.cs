@@ -34,22 +34,15 @@ namespace MiviTro.Professional.vdObjects
         public bool OsnapModePreserve { get; set; }
         [NonSerialized] public string FileName = "";
 
-        public vdDocument() { New(); }
-
-        /// <summary>Empties the document: layer "0", styles "Standard", the Model layout.</summary>
-        public void New()
+        /// <summary>An empty document: layer "0", styles "Standard", the Model layout.</summary>
+        public vdDocument()
         {
-            foreach (FieldInfo f in Fields()) f.SetValue(this, f.GetValue(new vdDocument(true)));
-            Groups = new vdGroups();
             ActiveLayer = AddTableItem(Layers, new vdLayer { Name = "0" });
             ActiveTextStyle = AddTableItem(TextStyles, new vdTextstyle { Name = "Standard" });
             ActiveDimStyle = AddTableItem(DimStyles, new vdDimstyle { Name = "Standard" });
             Model = AddTableItem(LayOuts, new vdLayout { Name = "Model" });
             ActiveLayOut = Model;
-            Model.Entities.Owner = this;
-            FileName = "";
         }
-        private vdDocument(bool bare) { }
 
         public vdEntities Entities { get { return Model.Entities; } }
 

@@ -159,9 +159,8 @@ namespace MiviTro.Professional.vdPrimaries
     public class vdLayout : vdNamedPrimary
     {
         public vdEntities Entities = new vdEntities();
-        /// <summary>Name of the coordinate system last chosen with UCS.</summary>
-        public string UCSName = "WORLD";
-        public void UCS(string type) { UCSName = type; }
+        /// <summary>The stand-in has one coordinate system: choosing another changes nothing.</summary>
+        public void UCS(string type) { }
     }
 
     /// <summary>One line family of a hatch pattern: angle, origin, offset and dash lengths.</summary>

@@ -1,12 +1,10 @@
 // Stand-in for the drawing engine's interop document and tables: a VDrawI5 view of the managed engine document
-// (MiviTro), with named selections, the view settings and a printer; figures are shown through FigureCom.
+// (MiviTro), with named selections and the view settings; figures are shown through FigureCom.
 using System;
 using System.Collections;
 using System.Collections.Generic;
-using System.Drawing.Printing;
 using System.Linq;
 using System.Runtime.CompilerServices;
-using System.Windows.Forms;
 using MiviTro.Geometry;
 using MiviTro.Professional.vdCollections;
 using MiviTro.Professional.vdObjects;
@@ -26,7 +24,7 @@ namespace VdProControl
         public vdColor BkColor = new vdColor { RGB = 0 };
         public gPoint ViewCenter = new gPoint();
 
-        public DocumentCom(VdProControl ctrl) { Ctrl = ctrl; mSelections = new SelectionsCom(this); Printer = new PrinterCom(this); }
+        public DocumentCom(VdProControl ctrl) { Ctrl = ctrl; mSelections = new SelectionsCom(this); Printer = new PrinterCom(); }
 
         private class RefEq : IEqualityComparer<object>
         {
@@ -86,7 +84,7 @@ namespace VdProControl
         }
         public void Purge(string className) { M.Purge(); }
         public void GarbageCollector() { M.Purge(); }
-        public void ClearUndoMem() { if (Ctrl != null) Ctrl.Command.ClearUndo(); }
+        public void ClearUndoMem() { }
         public VDrawI5.vdPrinter Printer { get; private set; }
         public VDrawI5.vdModel Model { get { return new ModelCom(this); } }
         // One object per collection: each keeps the place of its Start/Next walk.
@@ -533,25 +531,16 @@ namespace VdProControl
         IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
     }
 
-    /// <summary>Prints the model figures on a System.Drawing printer, fitted to the page.</summary>
+    /// <summary>The printer settings; the stand-in does not print.</summary>
     internal class PrinterCom : VDrawI5.vdPrinter
     {
-        private readonly DocumentCom mDoc;
-        public PrinterCom(DocumentCom doc) { mDoc = doc; }
         public string PrinterName { get; set; } = "";
         public int Resolution { get; set; } = 300;
         public int ActivePaperHeight { get; set; } = 1169;
         public int ActivePaperWidth { get; set; } = 827;
         public void PrintExtends() { }
         public void PrintScaleToFit() { }
-        private PrintDocument MakeDocument()
-        {
-            PrintDocument pd = new PrintDocument();
-            if (PrinterName.Length > 0) pd.PrinterSettings.PrinterName = PrinterName;
-            pd.PrintPage += (s, e) => { ViewPainter.Paint(e.Graphics, mDoc, e.MarginBounds, System.Drawing.Color.White); };
-            return pd;
-        }
-        public void PrintOut() { MakeDocument().Print(); }
-        public void Preview() { using (PrintPreviewDialog d = new PrintPreviewDialog { Document = MakeDocument() }) d.ShowDialog(); }
+        public void PrintOut() { }
+        public void Preview() { }
     }
 }

@@ -171,11 +171,8 @@ namespace VdProControl
         public VDrawI5.VdConstSplineFlag SPlineFlag { get { return (VDrawI5.VdConstSplineFlag)P.SPlineFlag; } set { P.SPlineFlag = (MC.VdConstSplineFlag)value; } }
         public VDrawI5.VdConstPlineFlag flag { get { return P.Closed ? VDrawI5.VdConstPlineFlag.PlFlagCLOSE : VDrawI5.VdConstPlineFlag.PlFlagOPEN; } set { P.Closed = value == VDrawI5.VdConstPlineFlag.PlFlagCLOSE; } }
         public VDrawI5.VdConstFill FillMode { get { return Hatch.Get(P); } set { Hatch.Set(P, value); } }
-        public bool Union(VDrawI5.vdFigure other)
-        {
-            FigureCom o = other as FigureCom;
-            return o != null && Geometry2D.Join(P, o.F.Outline(), 1e-6);
-        }
+        /// <summary>Joining figures is the engine's geometry, not the stand-in's: nothing is joined.</summary>
+        public bool Union(VDrawI5.vdFigure other) { return false; }
     }
 
     /// <summary>The fill mode the interop figures show is the mode of the managed figure's hatch properties.</summary>

@@ -1,4 +1,4 @@
-// Stand-in for the drawing engine's plane geometry: picking, intersections and joining, worked on the figures'
+// Stand-in for the drawing engine's plane geometry: picking and intersections, worked on the figures'
 // outlines (curves as fine point chains) in the x-y plane.
 using System;
 using System.Collections.Generic;
@@ -52,25 +52,6 @@ namespace VdProControl
             const double e = 1e-12;
             if ((!extAB && (t < -e || t > 1 + e)) || (!extCD && (u < -e || u > 1 + e))) return null;
             return new gPoint(a.x + t * rx, a.y + t * ry, a.z + t * (b.z - a.z));
-        }
-
-        /// <summary>Appends (or prepends) a point chain whose end meets an end of the polyline; false if none meets.</summary>
-        public static bool Join(M.vdPolyline pl, List<gPoint> pts, double tol)
-        {
-            if (pts.Count < 2) return false;
-            if (pl.VertexList.Count == 0) { foreach (gPoint p in pts) { pl.VertexList.Add(p); pl.Bulges.Add(0); } return true; }
-            gPoint first = pl.VertexList[0], last = pl.VertexList[pl.VertexList.Count - 1];
-            List<gPoint> add = new List<gPoint>(pts);
-            bool atEnd;
-            if (add[0].Distance3D(last) <= tol) atEnd = true;
-            else if (add[add.Count - 1].Distance3D(last) <= tol) { add.Reverse(); atEnd = true; }
-            else if (add[add.Count - 1].Distance3D(first) <= tol) atEnd = false;
-            else if (add[0].Distance3D(first) <= tol) { add.Reverse(); atEnd = false; }
-            else return false;
-            while (pl.Bulges.Count < pl.VertexList.Count) pl.Bulges.Add(0);
-            if (atEnd) for (int i = 1; i < add.Count; i++) { pl.VertexList.Add(add[i]); pl.Bulges.Add(0); }
-            else for (int i = add.Count - 2; i >= 0; i--) { pl.VertexList.Insert(0, add[i]); pl.Bulges.Insert(0, 0); }
-            return true;
         }
     }
 }

@@ -1,18 +1,14 @@
 // Stand-in for the drawing engine's control (VdProControl.VdProControl): a plain WinForms control over one
-// in-memory document. It paints the figures' outlines and texts, turns mouse, key and timer events into the
-// engine's events with drawing coordinates, waits for picked points when a command asks for one (Escape cancels),
-// and runs simple commands.
+// in-memory document. It paints the figures' outlines and turns mouse, key and timer events into the engine's
+// events with drawing coordinates; it runs no commands of its own.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
-using System.Drawing.Drawing2D;
 using System.Globalization;
 using System.Linq;
-using System.Threading;
 using System.Windows.Forms;
 using MiviTro.Geometry;
 using MiviTro.Professional.vdPrimaries;
-using M = MiviTro.Professional.vdFigures;
 
 namespace VdProControl
 {
@@ -29,11 +25,9 @@ namespace VdProControl
     public class VdProControl : UserControl
     {
         private readonly DocumentCom mDoc;
-        internal readonly CommandCom Command;
+        private readonly CommandCom Command;
         private readonly Dictionary<int, System.Windows.Forms.Timer> mTimers = new Dictionary<int, System.Windows.Forms.Timer>();
-        private int mLoops;
-        private bool mWaiting;
-        private gPoint mPicked, mCursor = new gPoint();
+        private gPoint mCursor = new gPoint();
 
         public VdProControl()
         {
@@ -103,30 +97,8 @@ namespace VdProControl
             if (mTimers.TryGetValue(id, out t)) { t.Dispose(); mTimers.Remove(id); }
         }
 
-        /// <summary>Queues a command by name (line, circle, rect, erase, zoom, regen, undo, redo); false for a name it does not know.</summary>
-        public bool PostCommandString(string command)
-        {
-            string[] words = (command ?? "").Trim().Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
-            if (words.Length == 0 || !Command.Knows(words[0])) return false;
-            BeginInvoke(new MethodInvoker(delegate { Command.Run(words); }));
-            return true;
-        }
-
-        internal int Loops { get { return mLoops; } }
-
-        /// <summary>Waits for the user to pick a point with the left button; null when cancelled or nobody can pick.</summary>
-        internal gPoint WaitPoint()
-        {
-            if (!IsHandleCreated || !Visible) return null;
-            mLoops++;
-            mWaiting = true;
-            mPicked = null;
-            try { while (mWaiting && !IsDisposed) { Application.DoEvents(); Thread.Sleep(10); } }
-            finally { mLoops--; mWaiting = false; }
-            return mPicked;
-        }
-
-        internal void CancelWait() { mWaiting = false; }
+        /// <summary>The stand-in runs no commands of its own: every command string is refused.</summary>
+        public bool PostCommandString(string command) { return false; }
 
         internal double PixelSizeValue { get { return mDoc.ViewSize / Math.Max(1, ClientSize.Height); } }
 
@@ -160,7 +132,6 @@ namespace VdProControl
             base.OnMouseDown(e);
             Focus();
             gPoint p = PixelToView(e.X, e.Y);
-            if (mWaiting && e.Button == MouseButtons.Left) { mPicked = p; mWaiting = false; return; }
             if (MouseDown != null) MouseDown(Buttons(e.Button), ShiftState(), p.x, p.y);
         }
 
@@ -171,7 +142,6 @@ namespace VdProControl
             string s = string.Format(CultureInfo.InvariantCulture, "{0:0.0000}, {1:0.0000}", mCursor.x, mCursor.y);
             if (ChangeCoord != null) ChangeCoord(0, mCursor.x, mCursor.y, 0, ref s);
             if (MouseMove != null) MouseMove(Buttons(e.Button), ShiftState(), mCursor.x, mCursor.y);
-            if (StatusBar) Invalidate(new Rectangle(0, ClientSize.Height - 20, ClientSize.Width, 20));
         }
 
         protected override void OnMouseUp(MouseEventArgs e)
@@ -179,13 +149,6 @@ namespace VdProControl
             base.OnMouseUp(e);
             gPoint p = PixelToView(e.X, e.Y);
             if (MouseUp != null) MouseUp(Buttons(e.Button), ShiftState(), p.x, p.y);
-        }
-
-        protected override void OnMouseWheel(MouseEventArgs e)
-        {
-            base.OnMouseWheel(e);
-            mDoc.ViewSize *= e.Delta > 0 ? 0.8 : 1.25;
-            Invalidate();
         }
 
         protected override void OnDoubleClick(EventArgs e)
@@ -206,83 +169,32 @@ namespace VdProControl
         protected override void OnPaint(PaintEventArgs e)
         {
             base.OnPaint(e);
-            ViewPainter.Paint(e.Graphics, mDoc, ClientRectangle, null);
-            if (StatusBar)
-                e.Graphics.DrawString(string.Format(CultureInfo.InvariantCulture, "{0:0.0000}, {1:0.0000}", mCursor.x, mCursor.y), Font, Brushes.Gray, 2, ClientSize.Height - 18);
+            ViewPainter.Paint(e.Graphics, mDoc);
         }
 
         protected override void Dispose(bool disposing)
         {
             if (disposing) foreach (int id in mTimers.Keys.ToList()) KillTimer(id);
-            mWaiting = false;
             base.Dispose(disposing);
         }
     }
 
-    /// <summary>Draws the model figures: outlines in their colours, texts, solid fills, highlights and grips.</summary>
+    /// <summary>Draws the outlines of the shown model figures in their colours.</summary>
     internal static class ViewPainter
     {
-        /// <summary>Paints in the control's view, or fitted into the bounds when a paper colour is given.</summary>
-        public static void Paint(Graphics g, DocumentCom doc, Rectangle bounds, Color? paper)
+        public static void Paint(Graphics g, DocumentCom doc)
         {
-            Func<gPoint, PointF> map;
-            double pixel;
-            if (paper == null)
-            {
-                g.Clear(doc.BkColor.SystemColor);
-                map = doc.Ctrl.ViewToPixel;
-                pixel = doc.Ctrl.PixelSizeValue;
-            }
-            else
-            {
-                g.FillRectangle(new SolidBrush(paper.Value), bounds);
-                Box b = DocumentCom.Extents(doc.M.Entities.Where(DocumentCom.IsShown));
-                if (b.IsEmpty) return;
-                pixel = Math.Max((b.Max.x - b.Min.x) / Math.Max(1, bounds.Width), (b.Max.y - b.Min.y) / Math.Max(1, bounds.Height));
-                pixel = Math.Max(pixel, 1e-12);
-                map = p => new PointF((float)(bounds.Left + (p.x - b.Min.x) / pixel), (float)(bounds.Bottom - (p.y - b.Min.y) / pixel));
-            }
-            g.SmoothingMode = SmoothingMode.AntiAlias;
-            Color fallback = paper == null ? Color.White : Color.Black;
+            g.Clear(doc.BkColor.SystemColor);
             foreach (vdFigure f in doc.M.Entities.Where(DocumentCom.IsShown))
             {
                 MiviTro.Professional.vdObjects.vdColor c = f.PenColor.ByLayer && f.Layer != null ? f.Layer.PenColor : f.PenColor;
-                Color color = c.ByLayer || c.ByBlock ? fallback : c.SystemColor;
-                if (paper != null && color.ToArgb() == Color.White.ToArgb()) color = Color.Black;
-                PointF[] pts = f.Outline().Select(map).ToArray();
-                M.vdCurve curve = f as M.vdCurve;
-                if (curve != null && curve.HatchProperties != null && curve.HatchProperties.FillMode != MiviTro.Professional.Constants.VdConstFill.VdFillModeNone && pts.Length > 2)
+                PointF[] pts = f.Outline().Select(doc.Ctrl.ViewToPixel).ToArray();
+                using (Pen pen = new Pen(c.ByLayer || c.ByBlock ? Color.White : c.SystemColor))
                 {
-                    MiviTro.Professional.vdObjects.vdColor fc = curve.HatchProperties.FillColor;
-                    using (Brush br = new SolidBrush(Color.FromArgb(curve.HatchProperties.Solid2dTransparency, fc == null || fc.ByLayer || fc.ByBlock ? color : fc.SystemColor)))
-                        g.FillPolygon(br, pts);
-                }
-                using (Pen pen = new Pen(color))
-                {
-                    if (f.HighLight == MiviTro.Professional.Constants.VdConstHighLight.VdHightLightDot) pen.DashStyle = DashStyle.Dot;
-                    M.vdText t = f as M.vdText;
-                    if (t != null) DrawText(g, t, map, pixel, color);
-                    else if (pts.Length > 1) g.DrawLines(pen, pts);
+                    if (pts.Length > 1) g.DrawLines(pen, pts);
                     else if (pts.Length == 1) g.DrawRectangle(pen, pts[0].X, pts[0].Y, 1, 1);
                 }
-                if (f.ShowGrips && paper == null)
-                    foreach (PointF p in f.GripPoints().Select(map)) g.FillRectangle(Brushes.Blue, p.X - 3, p.Y - 3, 6, 6);
             }
-        }
-
-        private static void DrawText(Graphics g, M.vdText t, Func<gPoint, PointF> map, double pixel, Color color)
-        {
-            float size = (float)(t.Height / pixel);
-            if (size < 1 || size > 2000) return;
-            List<gPoint> box = t.Outline();
-            PointF corner = map(box[3]);
-            GraphicsState state = g.Save();
-            g.TranslateTransform(corner.X, corner.Y);
-            g.RotateTransform((float)(-t.Rotation * 180 / Math.PI));
-            using (Font font = new Font(FontFamily.GenericSansSerif, size, GraphicsUnit.Pixel))
-            using (Brush br = new SolidBrush(color))
-                g.DrawString((t.TextString ?? "").Replace("\\P", "\n"), font, br, 0, 0);
-            g.Restore(state);
         }
     }
 

@@ -148,7 +148,7 @@ public class DrawingControlTests
 
             VDF_FigPolyLine poly = new VDF_FigPolyLine { m_bClose = true };
             poly.m_arrPoint.AddRange(new[] { P(0, 0), P(4, 0), P(4, 3) });
-            poly.m_Hatch.m_FillMode = VdConstFill.VdFillModeHatchBlock - 2;  // a single-hatch fill
+            poly.m_Hatch.m_FillMode = VdConstFill.VdFillModeSingleHatch;
             poly.m_Hatch.m_strHatchPatten = "Brick";
             VDF_FigPolyLine read = (VDF_FigPolyLine)u.FigMgr().ReadFigData(u.FigMgr().DrawEntity(poly), false, false);
             Assert.Equal("Brick", read.m_Hatch.m_strHatchPatten);

@@ -123,10 +123,6 @@ namespace VDrawI5 {
         }
 
         /// <summary>
-        /// Get the dimension length
-        /// (Read Only)
-        /// </summary>
-        /// <summary>
         /// The dimension style the dimension is drawn with.
         /// </summary>
         vdDimstyle Style {
@@ -134,6 +130,10 @@ namespace VDrawI5 {
             get;
         }
 
+        /// <summary>
+        /// Get the dimension length
+        /// (Read Only)
+        /// </summary>
         [DispId(28)]
         double DimLength {
             // There is no setter, so the length can only change through the definition points or

@@ -53,8 +53,7 @@ namespace MiviTro.Professional.vdCommandLine
 
         /// <summary>
         /// Reads the commands file: one command a line, its name then its shortcuts, separated by commas; empty
-        /// lines and lines starting with ';' are skipped. An image named after the command (.png, .bmp or .ico)
-        /// in the same folder becomes its icon. False when the file is missing.
+        /// lines and lines starting with ';' are skipped. False when the file is missing.
         /// </summary>
         public bool LoadCommands(string path, string filename)
         {
@@ -66,13 +65,7 @@ namespace MiviTro.Professional.vdCommandLine
                 string text = line.Trim();
                 if (text.Length == 0 || text.StartsWith(";")) continue;
                 string[] parts = Array.ConvertAll(text.Split(','), p => p.Trim());
-                Command cmd = new Command { MainCommand = parts[0], ShortCuts = parts.Skip(1).Where(s => s.Length > 0).ToArray() };
-                foreach (string ext in new[] { ".png", ".bmp", ".ico" })
-                {
-                    string icon = Path.Combine(Path.GetDirectoryName(file), cmd.MainCommand + ext);
-                    if (File.Exists(icon)) { cmd.Icon = Image.FromFile(icon); break; }
-                }
-                mcommands.Add(cmd);
+                mcommands.Add(new Command { MainCommand = parts[0], ShortCuts = parts.Skip(1).Where(s => s.Length > 0).ToArray() });
             }
             mPopup.LoadImages(mcommands);
             return true;
