@@ -126,7 +126,7 @@ Partial Public Class Form1
         If TextBox1.Text = "" AndAlso args.Length > 1 Then TextBox1.Text = args(1)
         If TextBox1.Text = "" Then Return
         TextBox1.Text = Path.GetFullPath(TextBox1.Text)
-        If TextBox2.Text = "" Then TextBox2.Text = Path.GetDirectoryName(TextBox1.Text)
+        TextBox2.Text = Path.GetDirectoryName(TextBox1.Text)
 
         dtOriginSettings = New DataTable : dtPoint3D = New DataTable : dtNewPoint3D = New DataTable
         dtLineSegment3D = New DataTable : dtMergedLineSegment3D = New DataTable : dtPolyLine3D = New DataTable

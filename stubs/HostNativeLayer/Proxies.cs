@@ -45,16 +45,7 @@ namespace Autodesk.Revit.Proxy.Exceptions
   /// <summary>Where in the host's source an exception was raised.</summary>
   public class FunctionIdProxy
   {
-    public FunctionIdProxy(string file, int line, string function)
-    {
-      File = file;
-      Line = line;
-      Function = function;
-    }
-
-    public string File { get; }
-    public int Line { get; }
-    public string Function { get; }
+    public FunctionIdProxy(string file, int line, string function) { }
   }
 
   public class ArgumentNullExceptionProxy : ArgumentNullException
@@ -64,10 +55,7 @@ namespace Autodesk.Revit.Proxy.Exceptions
     public ArgumentNullExceptionProxy(FunctionIdProxy functionId, string argName, string message)
       : base(argName, message ?? "Value cannot be null.")
     {
-      FunctionId = functionId;
     }
-
-    public FunctionIdProxy FunctionId { get; }
   }
 }
 

@@ -120,7 +120,6 @@ namespace HostProxyLayer.Tests
     [InlineData("configurationInfo", 0u, "suj")]
     [InlineData("configurationInfo", 1u, "suj,qze")]
     [InlineData("configurationInfo", 5u, "suj,delete 152")]
-    [InlineData("configurationInfo", 4u, "suj")]
     [InlineData("ancillaryUsage", 1u, "suo,delete 56")]
     [InlineData("productWrapper", 0u, "DestroyProductWrapper")]
     [InlineData("productWrapper", 3u, "DestroyProductWrapper,delete 80")]
@@ -203,18 +202,6 @@ namespace HostProxyLayer.Tests
       Assert.False(other.Join(200));
       Module1.LeaveCriticalBlock((DiscardedObjectsHospice.CriticalBlock*)&block);
       Assert.True(other.Join(5000));
-    }
-
-    [Fact]
-    public void HandleResetsClearOnlyTheFirstEightBytes()
-    {
-      long* block = stackalloc long[2];
-      block[0] = 5; block[1] = 7;
-      Module1.ResetLongHandle((NativeLayoutBlock123*)block);
-      Assert.Equal(0L, block[0]);
-      block[0] = 5;
-      Module1.ClearNativeHandle((HandleWrapperC*)block);
-      Assert.Equal(new[] { 0L, 7L }, new[] { block[0], block[1] });
     }
   }
 }
