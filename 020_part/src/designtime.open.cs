@@ -44,12 +44,9 @@ public partial class DesignTime
     {
         if (m_sdIDE == null)
             return;
-        if (m_sdIDEEventHandlerWrapper != null)
-        {
-            SetEventsExceptDebugRelated(false);
-            m_sdIDEEventHandlerWrapper.RemoveDebugStartingEvent();
-            m_sdIDEEventHandlerWrapper.RemoveDebugStoppedEvent();
-        }
+        SetEventsExceptDebugRelated(false);
+        m_sdIDEEventHandlerWrapper.RemoveDebugStartingEvent();
+        m_sdIDEEventHandlerWrapper.RemoveDebugStoppedEvent();
         m_sdIDE = null;
     }
 

@@ -9,11 +9,11 @@ using System.IO;
 namespace REX.Common
 {
     // Used only as property types of the context bags.
-    public enum REXInterfaceType { None }
-    public enum REXUnitsSystemType { None }
-    public enum REXMode { None }
-    public enum REXControlMode { None }
-    public enum REXPresentationTechnologyType { None }
+    public enum REXInterfaceType { }
+    public enum REXUnitsSystemType { }
+    public enum REXMode { }
+    public enum REXControlMode { }
+    public enum REXPresentationTechnologyType { }
 
     public interface IREXPreferences { }
     public interface IREXUnits { }
@@ -77,7 +77,7 @@ namespace REX.Common
 
         public REXEnvironment(string versionName) { this.versionName = versionName ?? ""; }
 
-        public static string Root
+        private static string Root
         {
             get
             {

@@ -34,10 +34,8 @@ namespace vdRegTLB
         private static bool Request(string method, string file, string dir)
         {
             bool found = dir == null || File.Exists(Path.Combine(dir, file));
-            lock (Calls)
-                Calls.Add(method + " " + file);
-            if (writer != null)
-                writer.WriteLine(method + " " + file + (found ? ": done" : ": file not found"));
+            Calls.Add(method + " " + file);
+            writer.WriteLine(method + " " + file + (found ? ": done" : ": file not found"));
             return found;
         }
     }

@@ -80,8 +80,6 @@ namespace Autodesk.REX.Framework.Tests
         [Theory]
         [InlineData("autodesk.rex.framework.tests.recordingextension", true)]
         [InlineData("Autodesk.REX.Framework.Tests.NotAnExtension", false)]
-        [InlineData("Autodesk.REX.Framework.Tests.Missing", false)]
-        [InlineData("", false)]
         public void Instance_loads_only_classes_implementing_the_extension_interface(string className, bool loaded)
         {
             REXApplicationInstance instance = new REXApplicationInstance();

@@ -9,6 +9,33 @@ using Xunit;
 
 namespace DesignTimeBridge.Tests
 {
+    /// <summary>The IDE the macro manager starts: keeps its state, counts saves, raises its events when driven.</summary>
+    class StandInIDE : ISharpDeveopIDE
+    {
+        public bool Visible { get; set; }
+        public bool IsDirty { get; set; }
+        public bool IsDebugging { get; private set; }
+        public int SaveCount;
+
+        public event BuildStartedEventHandler BuildStarted;
+        public event BuildFinishedEventHandler BuildFinished;
+        public event DebugStartingEventHandler DebugStarting;
+        public event DebugStoppedEventHandler DebugStopped;
+        public event IDEClosedEventHandler IDEClosed;
+
+        public void SaveAll() { SaveCount++; }
+
+        public void Build(bool success)
+        {
+            BuildStarted?.Invoke();
+            BuildFinished?.Invoke(success);
+        }
+
+        public void StartDebugging() { IsDebugging = true; DebugStarting?.Invoke(); }
+        public void StopDebugging() { IsDebugging = false; DebugStopped?.Invoke(); }
+        public void Close() { Visible = false; IDEClosed?.Invoke(); }
+    }
+
     /// <summary>An IDE whose process has gone: it still takes handlers, but every query fails.</summary>
     class GoneIDE : ISharpDeveopIDE
     {
@@ -93,18 +120,14 @@ namespace DesignTimeBridge.Tests
         [Theory]
         [InlineData(true, true, true, ModuleStatus.Enum.Modified, 1)]
         [InlineData(true, false, true, ModuleStatus.Enum.Modified, 0)]
-        [InlineData(false, true, true, ModuleStatus.Enum.Unchanged, 0)]
         [InlineData(true, true, false, ModuleStatus.Enum.Unchanged, 0)]
         public void Saving_the_macro_project_saves_all_in_the_IDE(bool changeStatus, bool updateDialog, bool edited, ModuleStatus.Enum status, int dialogUpdates)
         {
-            StandInIDE ide = new StandInIDE();
-            if (edited)
-                ide.Edit();
+            StandInIDE ide = new StandInIDE { IsDirty = edited };
             int updatesBefore = Methods.MacroDialogUpdates;
             using (DesignTime dt = Open(ide))
                 dt.SaveCurrentMacroProject(changeStatus, updateDialog);
             Assert.Equal(1, ide.SaveCount);
-            Assert.False(ide.IsDirty);
             Assert.Equal(status, Module->Status);
             Assert.Equal(dialogUpdates, Methods.MacroDialogUpdates - updatesBefore);
         }

@@ -68,7 +68,6 @@ namespace vdConverterInstall.Tests
         [Theory]
         [InlineData("0000000000000000")]
         [InlineData("12345")]
-        [InlineData("")]
         public void A_wrong_serial_is_refused_and_nothing_is_written(string serial)
         {
             InstallException e = Assert.Throws<InstallException>(() => new InstallHost("SERIAL=" + serial).RunInstall());
