@@ -784,9 +784,11 @@ namespace vdConverterInstall
 					foreach (System.Diagnostics.Process process in allprocesses)
 					{
 						bool bProcessNotFound = false;
+						string processName;
+						try { processName = process.ProcessName; } catch (InvalidOperationException) { continue; } // it has ended
 						foreach (string procname in ProcessNames)
 						{
-							if (process.ProcessName.StartsWith(procname, StringComparison.InvariantCultureIgnoreCase))
+							if (processName.StartsWith(procname, StringComparison.InvariantCultureIgnoreCase))
 							{
 								// Despite its name, this is set true when the process name
 								// matches.
