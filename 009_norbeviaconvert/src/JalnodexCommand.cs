@@ -45,10 +45,11 @@ namespace norbevia.convert
         public const String ENDFLAG = "*END";
 
         /// <summary>
-        /// Markers that bracket a sub-pool block inside the record file.
+        /// Markers that bracket a sub-pool block inside the record file; not commands, so
+        /// internal and given no pool.
         /// </summary>
-        public const String BEGINSUBFLAG = "*BEGINSUB";
-        public const String ENDSUBFLAG = "*ENDSUB";
+        internal const String BEGINSUBFLAG = "*BEGINSUB";
+        internal const String ENDSUBFLAG = "*ENDSUB";
         
      }
 }

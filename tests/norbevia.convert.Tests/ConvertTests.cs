@@ -24,10 +24,12 @@ namespace norbevia.convert.Tests
         {
             RefRecordService svc = RefRecordService.INST;
             svc.RecordPath = temp.Path;
+            // Pools made in JalnodexCommand order, the order a load rebuilds them in.
             svc.FindRecordPool("*NODE").AddData("1", "N-1");
-            svc.FindRecordPool("*CONLOAD").AddData("3", "top");
+            svc.FindSubRecordPool("*STLDCASE", "LL", "*CONLOAD").AddData("7", "P-7", "GX");
             svc.FindSubRecordPool("*STLDCASE", "DL", "*CONLOAD").AddData("3", "P-3", "GZ");
             svc.FindSubRecordPool("*STLDCASE", "DL", "*CONLOAD").FindSubPool("3", "*NODE").AddData("9", "deep");
+            svc.FindRecordPool("*CONLOAD").AddData("3", "top");
 
             string version = svc.CreateNewRecordVersion();
             Assert.Matches(@"^\d{4}-\d\d-\d\d-v1$", version);
@@ -47,7 +49,10 @@ namespace norbevia.convert.Tests
             Assert.True(loads.FindSubPool("3", "*NODE").ExitData("9"));
             Assert.Single(loads.DataPool);
             Assert.Contains(version, svc.VersionNames);
-            Assert.Equal(version.Replace("v1", "v2"), svc.CreateNewRecordVersion());
+            string again = svc.CreateNewRecordVersion();
+            Assert.Equal(version.Replace("v1", "v2"), again);
+            Assert.True(svc.SaveRefRecordPool(again));
+            Assert.Equal(File.ReadAllText(temp.File(version + ".rcd")), File.ReadAllText(temp.File(again + ".rcd")));
         }
 
         [Fact]
