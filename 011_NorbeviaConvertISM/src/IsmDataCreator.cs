@@ -850,12 +850,8 @@ namespace Norbevia.Convert.ISM
                 totalThickness += thick / thicknessList.Count;
             }
 
-            // Thickness ID 2 is chosen whenever the boundary's end direction has any Y component,
-            // which ties to the wall and slab IDs tested in CreateElement.
-            int thicknessId = 1;
-            IIsmPoint3D direction = data.AllRegions[0].Boundary.EndDirection;
-            if (direction.Y != 0)
-                thicknessId = 2;
+            // The member's use gives the wall (1) or slab (2) thickness ID that CreateElement tests.
+            int thicknessId = data.Use == IsmSurfaceMemberUse.Wall ? 1 : 2;
 
             Thickness ret = new Thickness(thicknessId, "VALUE", true, totalThickness, totalThickness);
             // A non-centred surface is exported with an offset; the sign is flipped unless it sits
@@ -1189,8 +1185,9 @@ namespace Norbevia.Convert.ISM
         {
             IIsmConcrete concrete = obj as IIsmConcrete;
             IIsmSteel steel = obj as IIsmSteel;
-            // When the object is neither concrete nor steel, this empty material is compared
-            // against the pool.
+            // Pool materials are matched by the name of the DB's material (its copy has no ID, so
+            // CompareTo never matches); when the object is neither concrete nor steel, this empty
+            // material's name is used.
             Material mat = new Material();
             if (concrete != null)
             {
@@ -1202,7 +1199,7 @@ namespace Norbevia.Convert.ISM
             }
             foreach (Material key in ((SortedList<IJalnodexObject, int>)MaterialPool).Keys)
             {
-                if (((IJalnodexObject)key).CompareTo(mat) == 0)
+                if (key.strName == mat.strName)
                 {
                     return ((IJalnodexObject)key).ID;
                 }

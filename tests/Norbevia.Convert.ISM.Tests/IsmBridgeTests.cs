@@ -55,7 +55,7 @@ namespace Norbevia.Convert.ISM.Tests
             Dictionary<int, IIsmCurveMember> members = new Dictionary<int, IIsmCurveMember>();
             foreach (Element e in model.GetElementPool().Keys)
             {
-                if (e.elementType == ElementType.PLATE)
+                if (e.elementType >= ElementType.PLATE)
                 {
                     c.CreateSurfaceMember(e.elementType, Corners(e, nodes), mats[e.matlId], model.FindThickness(e.proId));
                     continue;
@@ -161,12 +161,16 @@ namespace Norbevia.Convert.ISM.Tests
 
             Func<JalnodexConvertService, int[]> counts = s => new[] { s.GetNodePool().Count, s.GetElementPool().Count,
                 s.GetMatlPool().Count, s.GetSectionPool().Count, s.GetThicknessPool().Count, s.GetStoryPool().Count, s.GetSTLDCasePool().Count };
-            Assert.Equal(new[] { 5, 3, 2, 2, 1, 2, 1 }, counts(back));
+            Assert.Equal(new[] { 6, 4, 2, 2, 2, 2, 1 }, counts(back));
             Assert.Equal(Coords(model.GetNodePool().Keys.Cast<Node>()), Coords(back.GetNodePool().Keys.Cast<Node>()));
             Assert.Equal(new[] { "1F", "BASE" }, Names<Story>(back.GetStoryPool(), s => s.name));
             Assert.Equal(new[] { "C30", "Q345" }, Names<Material>(back.GetMatlPool(), m => m.strName));
             Assert.Equal(new[] { "B1", "H1" }, Names<Section>(back.GetSectionPool(), s => s.strFullName));
             Assert.Equal("DL", back.FindSTLDCase("DL").strName);
+            Element[] elements = back.GetElementPool().Keys.Cast<Element>().ToArray();
+            Assert.Equal(new[] { "B1 C30", "H1 Q345" }, elements.Where(e => e.elementType == ElementType.COLUMN)
+                .Select(e => back.FindSection(e.proId).strFullName + " " + back.FindMatl(e.matlId)?.strName).OrderBy(s => s));
+            Assert.Equal(new[] { 200.0, 300.0 }, new[] { ElementType.PLANE, ElementType.WALL }.Select(t => back.FindThickness(elements.Single(e => e.elementType == t).proId).dThickIn));
 
             ConLoad con = back.GetConLoadMap()["DL"].Single();
             Assert.Equal(Coords(new[] { model.FindNode(3) }), Coords(new[] { back.FindNode(con.nNodeK) }));
