@@ -110,10 +110,11 @@ public class ConverterDialogTests : IDisposable
             GridControl matl = Grid(dlg, "panelMaterial"), sect = Grid(dlg, "panelSection"), story = Grid(dlg, "panelStory");
             Assert.Equal(new[] { "C30", "NORBEVIA-C30" }, new[] { matl[1, 1].Text, matl[1, 2].Text });
             Assert.Equal(new[] { "1F", "3", "0" }, Enumerable.Range(1, 3).Select(c => story[1, c].Text));
-            // Each section shows as a beam-column row and as a wall row, both without a target: type them.
-            Assert.Equal(new[] { "梁柱", "梁柱", "墙", "墙" }, Enumerable.Range(1, 4).Select(r => sect[r, 1].Text));
-            for (int r = 1; r <= 4; r++)
-                Edit(sect, r, 3, "SAP-" + sect[r, 2].Text + r);
+            // One beam-column row per section, its own name offered and filled in as the target.
+            Assert.Equal(2, sect.RowCount);
+            Assert.Equal(new[] { "梁柱", "梁柱" }, Enumerable.Range(1, 2).Select(r => sect[r, 1].Text));
+            foreach (int c in new[] { 2, 3 })
+                Assert.Equal(new[] { "COL1", "H300" }, Enumerable.Range(1, 2).Select(r => sect[r, c].Text));
             Click(sect, 2, 2);
             Assert.Equal(new[] { "H=300.00", "B1=150.00", "tw=6.50" }, Sizes(dlg).Take(3));
             PressOK(dlg);

@@ -220,7 +220,7 @@ namespace Norbevia.Hub.Service
             }
             Dictionary<string, string> Sap2000NorbeviaSectionNameMaps = new Dictionary<string, string>();
             Dictionary<string, string> Sap2000NorbeviaSectionTypeNameMaps = new Dictionary<string, string>();
-            ((CheckSectionCtrl)SectionWizard).InitialData(false, "MIDAS截面", "映射截面", Norbevia2Sap2000SectionMaps, Sap2000NorbeviaSectionMaps, Norbevia2Sap2000SectionTypeMaps, Sap2000NorbeviaSectionTypeMaps, Sap2000NorbeviaSectionNameMaps, Sap2000NorbeviaSectionTypeNameMaps);
+            ((CheckSectionCtrl)SectionWizard).InitialData(false, "MIDAS截面", "映射截面", Norbevia2Sap2000SectionMaps, Sap2000NorbeviaSectionMaps, Sap2000NorbeviaSectionTypeMaps, Norbevia2Sap2000SectionTypeMaps, Sap2000NorbeviaSectionNameMaps, Sap2000NorbeviaSectionTypeNameMaps);
             sb.Remove(0, sb.Length);
             sb.Append("映射截面完成\n");
             ReportPercentInt(0, sb);
