@@ -841,7 +841,7 @@ Partial Public Class Form1
                                     Dim bf As Double = 0.0
                                     Dim hw As Double = 0.0
                                     If (ArrField.Length = 16) Then
-                                        GetCorrectDimensionfromDB(d, db, dbl, b, h, hw)
+                                        GetCorrectDimensionfromDB(d, dbl, db, b, h, hw)
                                     Else
                                         dbl = ArrField(15).ToString()
                                         db = ArrField(14).ToString()
@@ -867,7 +867,7 @@ Partial Public Class Form1
                                     Dim hw As Double = 0.0
                                     Dim iRot As Boolean = False
                                     If (ArrField.Length = 16) Then
-                                        GetCorrectDimensionfromDB(d, db, dbl, b, h, hw)
+                                        GetCorrectDimensionfromDB(d, dbl, db, b, h, hw)
                                     Else
                                         dbl = ArrField(15).ToString()
                                         db = ArrField(14).ToString()
@@ -892,7 +892,7 @@ Partial Public Class Form1
                                     Dim bf As Double = 0.0
                                     Dim iRot As Boolean = False
                                     If (ArrField.Length = 16) Then
-                                        GetCorrectDimensionfromDB(d, db, dbl, b, h, bf)
+                                        GetCorrectDimensionfromDB(d, dbl, db, b, h, bf)
                                     Else
                                         dbl = ArrField(15).ToString()
                                         db = ArrField(14).ToString()
@@ -936,7 +936,7 @@ Partial Public Class Form1
                                     Dim bf As Double = 0.0
                                     Dim iRot As Boolean = False
                                     If (ArrField.Length = 16) Then
-                                        GetCorrectDimensionfromDB(d, db, dbl, b, h, bf)
+                                        GetCorrectDimensionfromDB(d, dbl, db, b, h, bf)
                                     Else
                                         dbl = ArrField(15).ToString()
                                         db = ArrField(14).ToString()
@@ -993,7 +993,7 @@ Partial Public Class Form1
                                     If (ArrField.Length = 16) Then
                                         Dim d4 As String = d
                                         Dim hw As Double = 0.0
-                                        GetCorrectDimensionfromDB(d4, db, dbl, b, h, hw)
+                                        GetCorrectDimensionfromDB(d4, dbl, db, b, h, hw)
                                     Else
                                         dbl = ArrField(15).ToString()
                                         db = ArrField(14).ToString()
