@@ -59,15 +59,17 @@ namespace TSCommon.Tests
             return profile;
         }
 
-        // A beam in the model and its analysis part: one bar, one member, steel.
-        private static Beam AddBar(int memberId, AnalysisNode start, AnalysisNode end, AnalysisCrossSection profile)
+        // A beam in the model and its analysis part: one bar, steel, a member (memberId, memberId + 1, ...)
+        // between each two positions that follow each other.
+        private static Beam AddBar(int memberId, AnalysisNode start, AnalysisNode end, AnalysisCrossSection profile, params AnalysisNode[] more)
         {
             var beam = new Beam();
             beam.Insert();
             var bar = new AnalysisBar { AnalysisType = (int)AnalysisEntity.TypeEnum.ANALYSIS_TYPE_BEAM, ProfileStart = profile };
-            bar.Positions.Add(new AnalysisPosition { Node = start });
-            bar.Positions.Add(new AnalysisPosition { Node = end });
-            bar.Members.Add(new AnalysisMember { ID = new Identifier(memberId) });
+            foreach (var node in new[] { start, end }.Concat(more))
+                bar.Positions.Add(new AnalysisPosition { Node = node });
+            for (int i = 0; i <= more.Length; i++)
+                bar.Members.Add(new AnalysisMember { ID = new Identifier(memberId + i) });
             var part = new AnalysisPart { AnalysisModelName = Anl, PartID = beam.Identifier, UpDirection = new Vector { Z = 1 } };
             part.Material = new AnalysisMaterial
             {
@@ -105,11 +107,17 @@ namespace TSCommon.Tests
         public void ReadAnalysis_FillsThePoolsFromTheOpenAnalysisModel()
         {
             var nodes = OpenSmallModel();
+            // A bar through 1-2-2-3: only its zero-length member 32 is dropped.
+            var n3 = AddNode(9000);
+            AddBar(31, nodes[0], nodes[1], Profile(7, SubType.HSection, 300, 150, 6.5, 9), nodes[1], n3);
 
             Assert.Equal(1, Run(() => TSManager.INST.ReadAnalysis()));
 
             var pool = TSManager.INST.m_CAnlEntity.m_TsTeklaPool;
-            Assert.Equal(2, pool.m_TsNodePool.Count);
+            Assert.Equal(3, pool.m_TsNodePool.Count);
+            Assert.Null(pool.m_TsMembPool[32]);
+            var last = Assert.IsType<Member>(pool.m_TsMembPool[33]);
+            Assert.Equal(new[] { nodes[1].ID.ID, n3.ID.ID }, new[] { last.StartNodeID, last.EndNodeID });
             Assert.Equal(6000, ((Node)pool.m_TsNodePool[nodes[1].ID.ID]).Pos.X);
             var support = (Node)Assert.Single(pool.m_TsConstraintPool.Values.Cast<Node>());
             Assert.Equal(nodes[0].ID.ID, support.ID);

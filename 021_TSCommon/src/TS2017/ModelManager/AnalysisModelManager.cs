@@ -104,6 +104,7 @@ namespace TS2017.ModelManager
                     // so no member, release or offset entry is stored for it.
                     if (membTemp.StartNodeID == membTemp.EndNodeID)
                     {
+                        nodeCount++;
                         continue;
                     }
 
