@@ -109,6 +109,22 @@ public class DrawingControlTests
     }
 
     [Fact]
+    public void GroupMadeFromIdsHoldsTheFiguresWithItsDescriptionAndSelectability()
+    {
+        WithControl((c, u) =>
+        {
+            int line = u.FigMgr().DrawEntity(new VDF_FigLine { m_PointI = P(0, 0), m_PointJ = P(1, 0) });
+            int circle = u.FigMgr().DrawEntity(new VDF_FigCircle { m_ptCent = P(5, 5), m_dRadius = 2 });
+            Assert.True(u.StyleMgr().MakeGroupByID("G1", new List<int> { line, circle }, false, false, "pair", false));
+            VDF_FigGroup group;
+            Assert.True(u.StyleMgr().ReadGroup("G1", out group, false, false));
+            Assert.Equal(2, group.m_Entitys.GetEntitySize());
+            Assert.Equal("pair", group.m_strDes);
+            Assert.False(group.m_SelectEnable);
+        });
+    }
+
+    [Fact]
     public void NamedSelectionHoldsTheFiguresAndIsFreed()
     {
         WithControl((c, u) =>

@@ -958,6 +958,8 @@ namespace vDrawUICtrl
                {
                    return false;
                }
+               oGroup.Selectable = bSlectEnable;
+               oGroup.Description = strDes;
 
                // IDs that do not resolve to a figure are skipped, so the group can hold fewer
                // items than the list, and can even be empty.
