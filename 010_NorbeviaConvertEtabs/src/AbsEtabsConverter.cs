@@ -370,7 +370,8 @@ namespace Norbevia.Convert.Etabs
         #region <!--平面节点-->
         public struct PlaneNode
         {
-            public int n1, n2, n3, n4;
+            // nStoryDiff is a line's storey offset, 0 for areas.
+            public int n1, n2, n3, n4, nStoryDiff;
         }
         public static Dictionary<PlaneNode, int> m_PlaneNodeElementPool = new Dictionary<PlaneNode, int>();
         #endregion

@@ -69,8 +69,11 @@ namespace Norbevia.Convert.Etabs
             else
                 return;
 
-            // The sign is flipped back, undoing the negation done on import.
-            modelBuilder.AppendFormat(new CultureInfo("en-US"), "  AREALOAD  \"{0}\"  \"{1}\"  TYPE \"UNIFF\"  DIR \"GRAV\"  LC \"{2}\"  FVAL {3}\r\n", outElementNum, sGName, iPress.strGroup, (-1) * iPress.dPU);
+            // GZ is written as downward GRAV, negated as on import; the other directions keep
+            // their sign.
+            string sDir = "GRAV";
+            switch (iPress.strDir) { case "GX": sDir = "X"; break; case "GY": sDir = "Y"; break; case "LX": sDir = "1"; break; case "LY": sDir = "2"; break; case "LZ": sDir = "3"; break; }
+            modelBuilder.AppendFormat(new CultureInfo("en-US"), "  AREALOAD  \"{0}\"  \"{1}\"  TYPE \"UNIFF\"  DIR \"{2}\"  LC \"{3}\"  FVAL {4}\r\n", outElementNum, sGName, sDir, iPress.strGroup, (sDir == "GRAV" ? -1 : 1) * iPress.dPU);
 
 
         }
@@ -142,9 +145,9 @@ namespace Norbevia.Convert.Etabs
                     iferror = true;
                     return;
             }
-            // Stored negated so a downward gravity value in the file becomes a load in the
-            // database sign convention.
-            CurP.dPU = (-1) * System.Convert.ToDouble(dataMap["FVAL"]);
+            // GRAV is downward, so its value is stored negated in the database sign convention;
+            // the other directions keep their sign.
+            CurP.dPU = (dataMap["DIR"] == "GRAV" ? -1 : 1) * System.Convert.ToDouble(dataMap["FVAL"]);
 
 
 

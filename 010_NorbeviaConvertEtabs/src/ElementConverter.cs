@@ -203,41 +203,42 @@ namespace Norbevia.Convert.Etabs
                         curPlaneNodes.n1 = m_N2NPool[ele.nodeId1];
                         curPlaneNodes.n2 = m_N2NPool[ele.nodeId2];
                         // Line elements have no third or fourth node, so these normally become 0
-                        // and the key reduces to (n1, n2, 0, 0).
+                        // and the key reduces to (n1, n2, 0, 0, storey offset).
                         curPlaneNodes.n3 = (m_N2NPool.ContainsKey(ele.nodeId3)) ? m_N2NPool[ele.nodeId3] : 0;
                         curPlaneNodes.n4 = (m_N2NPool.ContainsKey(ele.nodeId4)) ? m_N2NPool[ele.nodeId4] : 0;
+
+                        int nLowStoryID = 0;
+                        int nTopStoryID = 0;
+                        // m_Node2StoryPool must hold both end nodes. A missing node throws
+                        // here.
+                        string sLowStoryName = m_Node2StoryPool[ele.nodeId1];
+                        string sTopStoryName = m_Node2StoryPool[ele.nodeId2];
+
+                        var storLow = ((StoryConverter)EtabsService.FindConvert("STORY")).GetByName(sLowStoryName);
+                        var storTop = ((StoryConverter)EtabsService.FindConvert("STORY")).GetByName(sTopStoryName);
+                        // If either story cannot be found by name, the method returns before
+                        // the final-count check. If that element is the last one, nothing at
+                        // all is appended to the model.
+                        if (storLow != null && storTop != null)
+                        {
+                            nLowStoryID = storLow.ID;
+                            nTopStoryID = storTop.ID;
+                        }
+                        else return;
+
+                        // The last column written is the story offset of the first node,
+                        // matching what import reads as ifLower. Example: low story ID 4, top
+                        // ID 5 gives a difference of 1 and writes 1 (first node one story
+                        // below), and a difference of -1 writes -1.
+                        nStoryDiff = nTopStoryID - nLowStoryID;
+                        curPlaneNodes.nStoryDiff = nStoryDiff;
                         #region pharse1
-                        // Elements with the same plane node numbers on different stories share one
-                        // connectivity record. Only the first such element writes a LINE row, and
-                        // the later ones only get an assign.
+                        // Elements with the same plane node numbers and storey offset on different
+                        // stories share one connectivity record. Only the first such element
+                        // writes a LINE row, and the later ones only get an assign.
                         if (!m_PlaneNodeElementPool.ContainsKey(curPlaneNodes))
                         {
                             m_PlaneNodeElementPool.Add(curPlaneNodes, ele.ID);
-
-                            int nLowStoryID = 0;
-                            int nTopStoryID = 0;
-                            // m_Node2StoryPool must hold both end nodes. A missing node throws
-                            // here.
-                            string sLowStoryName = m_Node2StoryPool[ele.nodeId1];
-                            string sTopStoryName = m_Node2StoryPool[ele.nodeId2];
-
-                            var storLow = ((StoryConverter)EtabsService.FindConvert("STORY")).GetByName(sLowStoryName);
-                            var storTop = ((StoryConverter)EtabsService.FindConvert("STORY")).GetByName(sTopStoryName);
-                            // If either story cannot be found by name, the method returns before
-                            // the final-count check. If that element is the last one, nothing at
-                            // all is appended to the model.
-                            if (storLow != null && storTop != null)
-                            {
-                                nLowStoryID = storLow.ID;
-                                nTopStoryID = storTop.ID;
-                            }
-                            else return;
-
-                            // The last column written is the story offset of the first node,
-                            // matching what import reads as ifLower. Example: low story ID 4, top
-                            // ID 5 gives a difference of 1 and writes 1 (first node one story
-                            // below), and a difference of -1 writes -1.
-                            nStoryDiff = nTopStoryID - nLowStoryID;
                             // A span of more than one story writes no connectivity row.
                             if (nStoryDiff > 1 || nStoryDiff < -1)
                             {
@@ -264,9 +265,7 @@ namespace Norbevia.Convert.Etabs
 
                         if (m_E2EPool.ContainsKey(ele.ID) && m_Node2StoryPool.ContainsKey(ele.nodeId2))
                         {
-                            // nStoryDiff is only computed when this element created the record.
-                            // For elements that reuse a record it stays 0, so they always get an
-                            // assign.
+                            // A line spanning more than one story has no record and gets no assign.
                             if (nStoryDiff > 1 || nStoryDiff < -1)
                             {
                             }
@@ -916,6 +915,17 @@ namespace Norbevia.Convert.Etabs
                 }
             }
             return null;
+        }
+        /// <summary>
+        /// The material of the first line (bLine) or area element that uses property proId; 1
+        /// when no such element has one.
+        /// </summary>
+        public int GetMatlIdByProId(int proId, bool bLine)
+        {
+            foreach (Element curele in m_aSIObjects.Values)
+                if (curele.proId == proId && curele.IsLineElem() == bLine && curele.matlId != 0)
+                    return curele.matlId;
+            return 1;
         }
         #endregion
 

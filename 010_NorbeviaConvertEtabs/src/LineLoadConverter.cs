@@ -109,14 +109,8 @@ public class LineLoadConverter : AbsEtabsConverter {
       default:
         return;
     }
-    if (sDir == "GRAV") {
-      // GRAV values are negated in place on the stored object, so exporting the same data twice
-      // flips the sign back.
-      data.dVal1 *= -1;
-      data.dVal2 *= -1;
-      data.dVal3 *= -1;
-      data.dVal4 *= -1;
-    }
+    // GRAV values are written negated; the stored load keeps its sign.
+    double dSign = sDir == "GRAV" ? -1 : 1;
     ///////////////////////////////
     // Import keeps the load case in strDesc, the model side hands it over in strGroup.
     sLCName = string.IsNullOrEmpty(data.strGroup) ? data.strDesc : data.strGroup;
@@ -137,31 +131,31 @@ public class LineLoadConverter : AbsEtabsConverter {
     if (data.nType == LoadType.eConfiguredMoment || data.nType == LoadType.eConfiguredForce) {
       sFormat = ("  LINELOAD  \"{0}\"  \"{1}\"  TYPE \"{2}\"  DIR \"{3}\"  LC \"{4}\"  {5} {6}\r\n");
       modelBuilder.AppendFormat(new System.Globalization.CultureInfo("en-US"), sFormat,
-          nID, sStory, sType, sDir, sLCName, sLoadType, data.dVal1);
+          nID, sStory, sType, sDir, sLCName, sLoadType, dSign * data.dVal1);
     } else {
       // A slot whose distance and value are both zero is taken as unused and not written.
       if (data.dDist1 != 0 || data.dVal1 != 0) {
         sFormat = ("  LINELOAD  \"{0}\"  \"{1}\"  TYPE \"{2}\"  DIR \"{3}\"  LC \"{4}\"  FVAL {5}  RDIST {6}\r\n");
         modelBuilder.AppendFormat(new System.Globalization.CultureInfo("en-US"), sFormat,
-            nID, sStory, sType, sDir, sLCName, data.dVal1, data.dDist1);
+            nID, sStory, sType, sDir, sLCName, dSign * data.dVal1, data.dDist1);
       }
       ///////////////////////////////
       if (data.dDist2 != 0 || data.dVal2 != 0) {
         sFormat = ("  LINELOAD  \"{0}\"  \"{1}\"  TYPE \"{2}\"  DIR \"{3}\"  LC \"{4}\"  FVAL {5}  RDIST {6}\r\n");
         modelBuilder.AppendFormat(new System.Globalization.CultureInfo("en-US"), sFormat,
-            nID, sStory, sType, sDir, sLCName, data.dVal2, data.dDist2);
+            nID, sStory, sType, sDir, sLCName, dSign * data.dVal2, data.dDist2);
       }
       ///////////////////////////////
       if (data.dDist3 != 0 || data.dVal3 != 0) {
         sFormat = ("  LINELOAD  \"{0}\"  \"{1}\"  TYPE \"{2}\"  DIR \"{3}\"  LC \"{4}\"  FVAL {5}  RDIST {6}\r\n");
         modelBuilder.AppendFormat(new System.Globalization.CultureInfo("en-US"), sFormat,
-            nID, sStory, sType, sDir, sLCName, data.dVal3, data.dDist3);
+            nID, sStory, sType, sDir, sLCName, dSign * data.dVal3, data.dDist3);
       }
       ///////////////////////////////
       if (data.dDist4 != 0 || data.dVal4 != 0) {
         sFormat = ("  LINELOAD  \"{0}\"  \"{1}\"  TYPE \"{2}\"  DIR \"{3}\"  LC \"{4}\"  FVAL {5}  RDIST {6}\r\n");
         modelBuilder.AppendFormat(new System.Globalization.CultureInfo("en-US"), sFormat,
-            nID, sStory, sType, sDir, sLCName, data.dVal4, data.dDist4);
+            nID, sStory, sType, sDir, sLCName, dSign * data.dVal4, data.dDist4);
       }
     }
 
@@ -295,15 +289,17 @@ public class LineLoadConverter : AbsEtabsConverter {
   }
   private void UnitConvert(ref BeamLoad data)
   {
-    // Only values are converted to the current force unit; the relative distances stay unitless.
-    data.dVal1 = IUnitMgr.Instance().GeomUnitMgr.ConvertUnitForce(data.dVal1) ;
-    data.dVal2 = IUnitMgr.Instance().GeomUnitMgr.ConvertUnitForce(data.dVal2);
-    data.dVal3 = IUnitMgr.Instance().GeomUnitMgr.ConvertUnitForce(data.dVal3);
-    data.dVal4 = IUnitMgr.Instance().GeomUnitMgr.ConvertUnitForce(data.dVal4);
+    // Only values are converted, a point force as a force and the others per length; the
+    // relative distances stay unitless.
+    CUnitConvert u = IUnitMgr.Instance().GeomUnitMgr;
+    Func<double, double> f = data.nType == LoadType.eConcentratedForce ? (Func<double, double>)u.ConvertForce : u.ConvertUnitForce;
+    data.dVal1 = f(data.dVal1);
+    data.dVal2 = f(data.dVal2);
+    data.dVal3 = f(data.dVal3);
+    data.dVal4 = f(data.dVal4);
   }
 /// <summary>
-/// Finds the load by element and LC text; sType only needs to be a known type name and is not
-/// compared with the stored type.
+/// Finds the load by element, LC text and type; an unknown type name finds nothing.
 /// </summary>
 public BeamLoad GetByKey(int nKey, string strDesc, string sType)
 {
@@ -316,7 +312,7 @@ dic.Add("UNIFM",LoadType.eConfiguredMoment);
   int nCount = m_aSIObjects.Count;
   for (int i = 0; i < nCount; i++) {
     BeamLoad curLoadData = m_aSIObjects.GetByIndex(i) as BeamLoad;
-    if (dic.ContainsKey(sType))
+    if (dic.ContainsKey(sType) && curLoadData.nType == dic[sType])
     {
     if (curLoadData.nElemK == nKey && curLoadData.strDesc == strDesc) {
       return curLoadData;

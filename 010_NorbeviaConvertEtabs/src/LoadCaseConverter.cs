@@ -71,8 +71,10 @@ namespace Norbevia.Convert.Etabs
 					break;
 			}
 
-			// SELFWEIGHT is always written as 1, whatever strDesc holds from import.
-			modelBuilder.AppendFormat(new CultureInfo("en-US"), "  LOADCASE \"{0}\"  TYPE  \"{1}\"  SELFWEIGHT  1\r\n", thisStld.strName, loadCaseType);
+			// SELFWEIGHT is the multiplier that import kept in strDesc as "SELFWEIGHT = n", or 1
+			// for a case that has none.
+			string sSelfWeight = (thisStld.strDesc ?? "").StartsWith("SELFWEIGHT = ") ? thisStld.strDesc.Substring(13) : "1";
+			modelBuilder.AppendFormat(new CultureInfo("en-US"), "  LOADCASE \"{0}\"  TYPE  \"{1}\"  SELFWEIGHT  {2}\r\n", thisStld.strName, loadCaseType, sSelfWeight);
 		}
 
 		/// <summary>

@@ -52,8 +52,8 @@ namespace Norbevia.Convert.Etabs
 						curMat.matType = MaterialType.STEEL;
 						curMat.m_Mat1.strCodeName = "GB12(S)";
 
-						// 获取设计人员输入的钢材等级
-						double dStlLevel = ConvertTool.ParseDouble(data2["FY"]) / 1000.0;
+						// 获取设计人员输入的钢材等级: FY in kN/m², so the grade in MPa is FY / 1000
+						double dStlLevel = norbevia.convert.IUnitMgr.Instance().GeomUnitMgr.ConvertPressLoad(ConvertTool.ParseDouble(data2["FY"])) / 1000.0;
 
 						if ((229 <= dStlLevel) && (dStlLevel <= 426))
 						{
@@ -68,8 +68,8 @@ namespace Norbevia.Convert.Etabs
 						curMat.matType = MaterialType.CONCRETE;
 						curMat.m_Mat1.strCodeName = "GB10(RC)";
 
-						// 获取设计人员输入的混凝土等级
-						double dConLevel = ConvertTool.ParseDouble(data2["FC"]) / 1000.0;
+						// 获取设计人员输入的混凝土等级: FC in kN/m², so the grade in MPa is FC / 1000
+						double dConLevel = norbevia.convert.IUnitMgr.Instance().GeomUnitMgr.ConvertPressLoad(ConvertTool.ParseDouble(data2["FC"])) / 1000.0;
 
 						if ((13 <= dConLevel) && (dConLevel <= 86))
 						{
@@ -140,8 +140,6 @@ namespace Norbevia.Convert.Etabs
 					dDesign = dmatLevel * 1000;
 				}
 			}
-
-			UnitConvert(ref thisMat);
 
 			switch (thisMat.matType)
 			{
@@ -304,9 +302,16 @@ namespace Norbevia.Convert.Etabs
 			return null;
 		}
 
+		/// <summary>
+		/// From the file's units to kN and m: E is a force per area, W a force per volume and M a
+		/// mass (force by s² per length) per volume.
+		/// </summary>
 		private void UnitConvert(ref Material data)
 		{
-
+			norbevia.convert.CUnitConvert u = norbevia.convert.IUnitMgr.Instance().GeomUnitMgr;
+			data.m_Mat1.dElast = u.ConvertPressLoad(data.m_Mat1.dElast);
+			data.m_Mat1.dMass = u.ConvertDesityLoad(data.m_Mat1.dMass);
+			data.m_Mat1.dDen = u.ConvertDesityLoad(data.m_Mat1.dDen) / u.LegthSrc2Des;
 		}
 	}
 }

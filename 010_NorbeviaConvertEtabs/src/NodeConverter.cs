@@ -85,8 +85,7 @@ namespace Norbevia.Convert.Etabs
 						if (!m_NodeMapPool.ContainsKey(nodeInfo))
 							m_NodeMapPool.Add(nodeInfo, thisNode.ID);
 
-						// Units are converted after the storey elevation is set, so Z is converted
-						// along with X and Y.
+						// X and Y are converted here; Z is the storey elevation, already converted.
 						UnitConvert(ref thisNode);
 						Add(thisNode);
 
@@ -227,7 +226,6 @@ namespace Norbevia.Convert.Etabs
 		{
 			data.X = IUnitMgr.Instance().GeomUnitMgr.ConvertLenth(data.X);
 			data.Y = IUnitMgr.Instance().GeomUnitMgr.ConvertLenth(data.Y);
-			data.Z = IUnitMgr.Instance().GeomUnitMgr.ConvertLenth(data.Z);
 		}
 		/// <summary>
 		/// 根据id得到节点

@@ -140,8 +140,8 @@ namespace Norbevia.Convert.Etabs
               bHadWriteHeader=true;
             }
             Norbevia.DataBase.Jalnodex.Section jalnodexData=(Norbevia.DataBase.Jalnodex.Section)item;
-            //该截面所需要的材料。
-            Material mat=((MaterialConverter)EtabsService.FindConvert("MATERIAL")).GetByID(1);
+            // The material of the line elements that use this section.
+            Material mat=((MaterialConverter)EtabsService.FindConvert("MATERIAL")).GetByID(((ElementConverter)EtabsService.FindConvert("ELEMENT")).GetMatlIdByProId(jalnodexData.ID, true));
             string strMaterialName=mat.strName.ToUpper();
             double[] dArr = jalnodexData.m_Sect1.dSize;
             // The export name is the ID plus the shape code, for example ID 12 of shape H gives

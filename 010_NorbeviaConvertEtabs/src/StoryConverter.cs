@@ -113,7 +113,7 @@ namespace Norbevia.Convert.Etabs
                     //积累标高
                     dHigh += ConvertTool.ParseDouble(curData[3]);
                 }
-                curStory.elevation = dHigh;
+                curStory.elevation = norbevia.convert.IUnitMgr.Instance().GeomUnitMgr.ConvertLenth(dHigh);
                 Add(curStory);
             }
         }

@@ -107,9 +107,9 @@ namespace Norbevia.Convert.Etabs
             // The written name joins ID and type, e.g. ID 3 of type VALUE becomes "3VALUE".
             string sid = dataItem.ID + dataItem.strType;
 
-            // Every exported shell uses the name of material ID 1, upper-cased, regardless of the
-            // item.
-            Material data = ((MaterialConverter)EtabsService.FindConvert("MATERIAL")).GetByID(1);
+            // Each shell is written with the material of the area elements that use it,
+            // upper-cased.
+            Material data = ((MaterialConverter)EtabsService.FindConvert("MATERIAL")).GetByID(((ElementConverter)EtabsService.FindConvert("ELEMENT")).GetMatlIdByProId(dataItem.ID, false));
             string sMaterial = data.strName.ToUpper();
             switch (dataItem.strType)
             {

@@ -66,9 +66,8 @@ namespace Norbevia.Convert.Etabs
                 bHadWriteHeader = true;
             }
 
-            Unit dataItem = (Unit)item;
-            modelBuilder.AppendFormat(new CultureInfo("en-US"),
-                "  UNITS  \"{0}\"  \"{1}\"\r\n", dataItem.strForce.ToUpper(), dataItem.strLength.ToUpper());
+            // The model is held in kN and m whatever the file read, so these are the units written.
+            modelBuilder.AppendFormat(new CultureInfo("en-US"), "  UNITS  \"KN\"  \"M\"\r\n");
         }
         #endregion
     }

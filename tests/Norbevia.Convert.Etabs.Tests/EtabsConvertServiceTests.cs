@@ -14,7 +14,7 @@ namespace Norbevia.Convert.Etabs.Tests
 {
     public class EtabsConvertServiceTests : IDisposable
     {
-        private static readonly string Model = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "model.e2k");
+        private static string Data(string file) => Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", file);
         private readonly string temp = Path.Combine(Path.GetTempPath(), "e2k-" + Guid.NewGuid().ToString("N") + ".e2k");
 
         public void Dispose() { File.Delete(temp); }
@@ -35,7 +35,7 @@ namespace Norbevia.Convert.Etabs.Tests
 
         /// <summary>
         /// The model as text, one line per object. Names are left out: the writer names sections
-        /// and shells by ID and shape and gives them the first material.
+        /// and shells by ID and shape.
         /// </summary>
         private static List<string> Describe(EtabsConvertService s)
         {
@@ -46,46 +46,53 @@ namespace Norbevia.Convert.Etabs.Tests
             d.AddRange(All<Material>(s, "MATERIAL").Select(m => FormattableString.Invariant($"mat {m.ID} {m.strName} {m.matType} {m.m_Mat1.strDBName} {m.m_Mat1.dElast} {m.m_Mat1.dPoisn}")));
             d.AddRange(All<Section>(s, "SECTION").Select(c => FormattableString.Invariant($"sect {c.ID} {c.strShape} {string.Join(",", c.m_Sect1.dSize.Take(4))}")));
             d.AddRange(All<Thickness>(s, "THICKNESS").Select(t => FormattableString.Invariant($"thick {t.ID} {t.dThickIn}")));
-            d.AddRange(All<Element>(s, "ELEMENT").Select(e => $"elem {e.ID} {e.elementType} {string.Join(",", e.GetNodeList())} sect {e.proId}"));
-            d.AddRange(All<STLDCase>(s, "LOADCASE").Select(c => $"case {c.strName} {c.nType}"));
+            d.AddRange(All<Element>(s, "ELEMENT").Select(e => $"elem {e.ID} {e.elementType} {string.Join(",", e.GetNodeList())} sect {e.proId} mat {e.matlId}"));
+            d.AddRange(All<STLDCase>(s, "LOADCASE").Select(c => $"case {c.strName} {c.nType} {c.strDesc}"));
             d.AddRange(All<ConLoad>(s, "POINTLOAD").Select(l => FormattableString.Invariant($"nodal {l.nNodeK} {l.strGroup} {l.dFx} {l.dFy} {l.dFz}")));
-            d.AddRange(All<BeamLoad>(s, "LINELOAD").Select(l => FormattableString.Invariant($"beam {l.nElemK} {l.strDesc} {l.nType} {l.strDir} {l.dVal1}/{l.dVal2}")));
+            d.AddRange(All<BeamLoad>(s, "LINELOAD").Select(l => FormattableString.Invariant($"beam {l.nElemK} {l.strDesc} {l.nType} {l.strDir} {l.dDist1}:{l.dVal1}/{l.dVal2}")));
             d.AddRange(All<Pressure>(s, "AREALOAD").Select(l => FormattableString.Invariant($"area {l.nElemK} {l.strGroup} {l.strDir} {l.dPU}")));
             return d;
         }
 
         private static readonly string[] Expected =
         {
-            "story 1 1F 0", "story 2 2F 3",
-            "node 1 0 0 0", "node 2 0 0 3", "node 3 4 0 3", "node 4 4 4 3", "node 5 0 4 3",
+            "story 1 1F 0", "story 2 2F 4", "story 3 3F 8",
+            "node 1 0 0 0", "node 2 0 0 4", "node 3 4 0 4", "node 4 4 4 4", "node 5 0 4 4", "node 6 0 0 8", "node 7 4 0 8",
             "support 1 111111",
             "mat 1 ST STEEL Q345 200000000 0.3", "mat 2 C30 CONC C30 30000000 0.2",
-            "sect 1 H 0.3,0.15,0.006,0.01", "sect 2 SB 0.5,0.3,0,0",
+            "sect 1 H 0.3,0.15,0.006,0.01", "sect 2 SB 0.5,0.3,0,0", "sect 3 B 0.2,0.2,0.008,0.01",
             "thick 1 0.12",
-            "elem 1 BEAM 1,2 sect 2", "elem 2 BEAM 2,3 sect 1", "elem 3 FLOOR 2,3,4,5 sect 1",
-            "case DEAD D", "case LIVE L",
+            "elem 1 BEAM 1,2 sect 2 mat 2", "elem 2 BEAM 2,6 sect 2 mat 2", "elem 3 BEAM 2,3 sect 1 mat 1",
+            "elem 4 BEAM 6,7 sect 1 mat 1", "elem 5 TENSTRBRACE 1,3 sect 3 mat 1", "elem 6 FLOOR 2,3,4,5 sect 1 mat 2",
+            "case DEAD D SELFWEIGHT = 1", "case SDEAD D SELFWEIGHT = 0", "case LIVE L SELFWEIGHT = 0", "case WIND W SELFWEIGHT = 0",
             "nodal 4 LIVE 0 0 -10",
-            "beam 2 DEAD UNILOAD GZ -5/-5",
-            "area 3 LIVE GZ -2",
+            "beam 3 SDEAD UNILOAD GZ 0:-8/-8", "beam 3 SDEAD CONLOAD GZ 0.5:-20/0",
+            "area 6 LIVE GZ -2", "area 6 WIND GZ 0.6", "area 6 WIND GX 0.5",
         };
 
-        [Fact]
-        public void ImportReadsEverySectionUpToTheLast()
+        // The N, MM file is the same model as the KN, M one and reads into the same values.
+        [Theory]
+        [InlineData("model.e2k")]
+        [InlineData("model-nmm.e2k")]
+        public void ImportReadsEverySectionUpToTheLast(string file)
         {
-            EtabsConvertService svc = Import(Model);
+            EtabsConvertService svc = Import(Data(file));
             Assert.Equal(Expected, Describe(svc));
 
-            Assert.Equal(new[] { "level2", "level1" }, svc.GetJalnodexStorys(out Dictionary<string, double> levels));
-            Assert.Equal(3, levels["level2"]);
+            Assert.Equal(new[] { "level3", "level2", "level1" }, svc.GetJalnodexStorys(out Dictionary<string, double> levels));
+            Assert.Equal(8, levels["level3"]);
         }
 
-        [Fact]
-        public void ExportImportsBackToTheSameModel()
+        [Theory]
+        [InlineData("model.e2k")]
+        [InlineData("model-nmm.e2k")]
+        public void ExportImportsBackToTheSameModel(string file)
         {
-            EtabsConvertService svc = Import(Model);
+            EtabsConvertService svc = Import(Data(file));
             string err = null;
             Assert.True(svc.ExportModel(temp, ref err));
-            Assert.Contains("$ STORIES - IN SEQUENCE FROM TOP\r\n  STORY \"2F\"  HEIGHT 3  MASTERSTORY \"Yes\"\r\n  STORY \"1F\"  ELEV 0\r\n", File.ReadAllText(temp));
+            Assert.Equal(Expected, Describe(svc));
+            Assert.Contains("$ STORIES - IN SEQUENCE FROM TOP\r\n  STORY \"3F\"  HEIGHT 4  MASTERSTORY \"Yes\"\r\n  STORY \"2F\"  HEIGHT 4  MASTERSTORY \"Yes\"\r\n  STORY \"1F\"  ELEV 0\r\n", File.ReadAllText(temp));
             Assert.Equal(Expected, Describe(Import(temp)));
         }
 
