@@ -237,14 +237,14 @@ namespace Norbevia.Convert.SAP2000
             CurAreaLoad.strDir = "G";
             if (mapData["CoordSys"] != "GLOBAL")
                 CurAreaLoad.strDir = "L";
-            // Both branches append "Z", so any Dir value, including Gravity, becomes a Z-direction
-            // load.
+            // Both branches append "Z", so any Dir value becomes a Z-direction load. Gravity points
+            // down, -Z.
             if (mapData["Dir"] != "Gravity")
                 CurAreaLoad.strDir += "Z";
             else
                 CurAreaLoad.strDir += "Z";
 
-            CurAreaLoad.dAngle = GetMapDoubleValueByStringKey("UnifLoad", mapData);
+            CurAreaLoad.dAngle = GetMapDoubleValueByStringKey("UnifLoad", mapData) * (mapData["Dir"] == "Gravity" ? -1 : 1);
         }
 
         private void ReadUniformToFrameLoadData(ref FloorLoad CurAreaLoad, string strText)
@@ -289,7 +289,7 @@ namespace Norbevia.Convert.SAP2000
             else
                 CurAreaLoad.strDir += "Z";
             
-            CurAreaLoad.dAngle = GetMapDoubleValueByStringKey("UnifLoad", mapData);
+            CurAreaLoad.dAngle = GetMapDoubleValueByStringKey("UnifLoad", mapData) * (mapData["Dir"] == "Gravity" ? -1 : 1);
         }
 
         private void ReadPressureLoadData(ref FloorLoad CurAreaLoad, string strText)

@@ -20,10 +20,10 @@ namespace Norbevia.Convert.SAP2000
 
         /// <summary>
         /// A type of "U" skips point loads and point moments, and "F" skips line loads and line
-        /// moments. Returns the first remaining load whose nElemK equals nKey, or null when none
-        /// matches.
+        /// moments. Returns the first remaining load whose nElemK, load pattern (strDesc) and
+        /// direction equal nKey, strDesc and strDir, or null when none matches.
         /// </summary>
-        public BeamLoad GetByKey(Int32 nKey,String sType)
+        public BeamLoad GetByKey(Int32 nKey,String sType,String strDesc,String strDir)
         {
             Int32 nCount = m_aSIObjects.Count;
 
@@ -47,7 +47,7 @@ namespace Norbevia.Convert.SAP2000
                 }
 
 
-                if (element.nElemK == nKey)
+                if (element.nElemK == nKey && element.strDesc == strDesc && element.strDir == strDir)
                 {
                     return element;
                 }
@@ -82,8 +82,8 @@ namespace Norbevia.Convert.SAP2000
                 {                   
                     // IDs follow the order of addition, starting at 1.
                     zCurLoad.ID = this.Count + 1;
-                    // The conversion runs once, before the add. Values merged into this load by
-                    // later rows go through no conversion here.
+                    // The conversion runs once, before the add. Point loads, which later rows
+                    // merge into, are converted row by row as they are read.
                     this.UnitConvert(ref zCurLoad);
                     this.Add(zCurLoad);
                 }
@@ -213,8 +213,8 @@ namespace Norbevia.Convert.SAP2000
         }
 
         /// <summary>
-        /// Rows for the same frame are merged into one BeamLoad with up to four distance/value
-        /// slots. CurLnLoad is replaced on every call.
+        /// Rows for the same frame, load pattern and direction are merged into one BeamLoad with
+        /// up to four distance/value slots. CurLnLoad is replaced on every call.
         /// </summary>
         private void ReadBeamPointLoadData(ref BeamLoad CurLnLoad, String strText)
         {
@@ -222,14 +222,9 @@ namespace Norbevia.Convert.SAP2000
             mapData = SplitAndTrimByS2KFormat(strText);
 
             CurLnLoad = null;
-            // The Frame value read from the row is compared with the nElemK of the stored point
-            // loads.
-            CurLnLoad = GetByKey(GetMapIntValueByStringKey("Frame", mapData), "F");
-
 
             if (CurLnLoad == null)
             {
-                m_bCanAdd = true;
                 CurLnLoad = new BeamLoad();
                 CurLnLoad.nElemK = SAP2000Service.GetElementMgr().GetIDByGroupName("Frame",
                                                             GetMapStringValueByStringKey("Frame", mapData));
@@ -273,11 +268,20 @@ namespace Norbevia.Convert.SAP2000
 
 
             }
-            else
+
+            // A row of a frame, load pattern and direction already read fills the next free slot
+            // of that load.
+            BeamLoad zSameLoad = GetByKey(CurLnLoad.nElemK, "F", CurLnLoad.strDesc, CurLnLoad.strDir);
+            m_bCanAdd = zSameLoad == null;
+            if (zSameLoad != null)
             {
-                m_bCanAdd = false;
+                CurLnLoad = zSameLoad;
             }
 
+            // Gravity points down, -Z. The value is converted to the service's units here.
+            double dForce = GetMapDoubleValueByStringKey("Force", mapData) * (mapData["Dir"] == "Gravity" ? -1 : 1);
+            dForce = CurLnLoad.nType == LoadType.POINT_LOAD ? IUnitMgr.Instance().GeomUnitMgr.ConvertForce(dForce)
+                                                            : IUnitMgr.Instance().GeomUnitMgr.ConvertMoment(dForce);
 
             // Distances are read as absolute unless DistType is "RelDist".
             String sKey = "AbsDist";
@@ -293,21 +297,21 @@ namespace Norbevia.Convert.SAP2000
             if (CurLnLoad.dDist1 == 0 && CurLnLoad.dVal1 == 0)
             {
                 CurLnLoad.dDist1 = GetMapDoubleValueByStringKey(sKey, mapData);
-                CurLnLoad.dVal1 = GetMapDoubleValueByStringKey("Force", mapData);
+                CurLnLoad.dVal1 = dForce;
                 return;
             }
 
             if (CurLnLoad.dDist2 == 0)
             {
                 CurLnLoad.dDist2 = GetMapDoubleValueByStringKey(sKey, mapData);
-                CurLnLoad.dVal2 = GetMapDoubleValueByStringKey("Force", mapData);
+                CurLnLoad.dVal2 = dForce;
                 return;
             }
 
             if (CurLnLoad.dDist3 == 0)
             {
                 CurLnLoad.dDist3 = GetMapDoubleValueByStringKey(sKey, mapData);
-                CurLnLoad.dVal3 = GetMapDoubleValueByStringKey("Force", mapData);
+                CurLnLoad.dVal3 = dForce;
 
                 return;
             }
@@ -316,7 +320,7 @@ namespace Norbevia.Convert.SAP2000
             if (CurLnLoad.dDist4 == 0)
             {
                 CurLnLoad.dDist4 = GetMapDoubleValueByStringKey(sKey, mapData);
-                CurLnLoad.dVal4 = GetMapDoubleValueByStringKey("Force", mapData);
+                CurLnLoad.dVal4 = dForce;
                 return;
             }            
         }
@@ -387,6 +391,12 @@ namespace Norbevia.Convert.SAP2000
 
             CurLnLoad.dDist2 = GetMapDoubleValueByStringKey("RelDistB", mapData);
             CurLnLoad.dVal2 = GetMapDoubleValueByStringKey("FOverLB", mapData);
+            // Gravity points down, -Z.
+            if (mapData["Dir"] == "Gravity")
+            {
+                CurLnLoad.dVal1 = -CurLnLoad.dVal1;
+                CurLnLoad.dVal2 = -CurLnLoad.dVal2;
+            }
 
            
             
@@ -402,7 +412,8 @@ namespace Norbevia.Convert.SAP2000
         }
 
         /// <summary>
-        /// Only line loads and line moments are converted. Point loads keep their values as read.
+        /// Only line loads and line moments are converted here. Point loads are converted as each
+        /// row is read.
         /// </summary>
         private void UnitConvert(ref BeamLoad data)
         {

@@ -81,9 +81,12 @@ namespace Norbevia.Convert.SAP2000
                     loadCaseType = "OTHER";
                     break;
             }
-            // Only the dead pattern carries the self weight.
+            // The multiplier that was read, kept as "SELFWEIGHT = n" in strDesc; a case without one
+            // gives 1 for a dead pattern and 0 for the others.
+            string strSelfWt = (thisStld.strDesc ?? "").StartsWith("SELFWEIGHT = ") ? thisStld.strDesc.Substring(13)
+                : (thisStld.nType == LoadCaseType.DEAD ? "1" : "0");
             modelBuilder.AppendFormat(new CultureInfo("en-US"), "   LoadPat=\"{0}\"   DesignType={1}   SelfWtMult={2}\r\n",
-                thisStld.strName, loadCaseType, thisStld.nType == LoadCaseType.DEAD ? 1 : 0);
+                thisStld.strName, loadCaseType, strSelfWt);
         }
 
         /// <summary>

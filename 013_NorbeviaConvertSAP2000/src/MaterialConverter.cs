@@ -4,6 +4,7 @@ using System.Linq;
 using System.Text;
 using System.Globalization;
 using Norbevia.DataBase.Jalnodex;
+using norbevia.convert;
 using Norbevia.Convert.SAP2000;
 
 namespace Norbevia.Convert.SAP2000
@@ -184,9 +185,11 @@ namespace Norbevia.Convert.SAP2000
             // and the writes below would throw.
             Material mat = this.GetByName(strName,true);
 
-            mat.m_Mat1.dMass = GetMapDoubleValueByStringKey("UnitMass",map);
-            mat.m_Mat1.dDen = GetMapDoubleValueByStringKey("UnitWeight",map);
-            mat.m_Mat1.dElast = GetMapDoubleValueByStringKey("E1",map);
+            // Converted to the service's units; mass per volume has one length more than weight.
+            CUnitConvert unit = IUnitMgr.Instance().GeomUnitMgr;
+            mat.m_Mat1.dMass = unit.ConvertDesityLoad(GetMapDoubleValueByStringKey("UnitMass",map)) / unit.LegthSrc2Des;
+            mat.m_Mat1.dDen = unit.ConvertDesityLoad(GetMapDoubleValueByStringKey("UnitWeight",map));
+            mat.m_Mat1.dElast = unit.ConvertPressLoad(GetMapDoubleValueByStringKey("E1",map));
             mat.m_Mat1.dThermal = GetMapDoubleValueByStringKey("A1",map);
             mat.m_Mat1.dPoisn = GetMapDoubleValueByStringKey("U12",map);
         }

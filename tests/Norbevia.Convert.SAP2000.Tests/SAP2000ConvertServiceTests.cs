@@ -40,12 +40,12 @@ namespace Norbevia.Convert.SAP2000.Tests
         {
             var d = new List<string>();
             d.AddRange(All<Node>(s.GetNodeMgr()).Select(n => FormattableString.Invariant($"node {n.ID} {n.X} {n.Y} {n.Z}")));
-            d.AddRange(All<Material>(s.GetMaterialMgr()).Select(m => FormattableString.Invariant($"mat {m.ID} {m.strName} {m.matType} {m.m_Mat1.dElast} {m.m_Mat1.dPoisn} {m.m_Mat1.dDen}")));
+            d.AddRange(All<Material>(s.GetMaterialMgr()).Select(m => FormattableString.Invariant($"mat {m.ID} {m.strName} {m.matType} {m.m_Mat1.dElast} {m.m_Mat1.dPoisn} {m.m_Mat1.dDen} {m.m_Mat1.dMass}")));
             d.AddRange(All<Section>(s.GetSectionMgr()).Select(c => FormattableString.Invariant($"sect {c.ID} {c.strFullName} {c.strShape} {string.Join(",", c.m_Sect1.dSize.Take(4))}")));
             d.AddRange(All<Thickness>(s.GetThicknessMgr()).Select(t => FormattableString.Invariant($"thick {t.ID} {t.strDBName} {t.dThickIn}")));
             d.AddRange(All<Element>(s.GetElementMgr()).Select(e => $"elem {e.ID} {e.elementType} {string.Join(",", e.GetNodeList())} sect {e.proId} mat {e.matlId}"));
             d.AddRange(All<Constraint>(s.GetConstraintMgr()).Select(c => $"support {c.nNodeK} {c.strConst}"));
-            d.AddRange(All<STLDCase>(s.GetLoadCaseMgr()).Select(c => $"case {c.strName} {c.nType}"));
+            d.AddRange(All<STLDCase>(s.GetLoadCaseMgr()).Select(c => $"case {c.strName} {c.nType} {c.strDesc}"));
             d.AddRange(All<ConLoad>(s.GetPointLoadMgr()).Select(l => FormattableString.Invariant($"nodal {l.nNodeK} {l.strGroup} {l.dFx} {l.dFy} {l.dFz} {l.dMx} {l.dMy} {l.dMz}")));
             d.AddRange(All<BeamLoad>(s.GetLineLoadMgr()).Select(l => FormattableString.Invariant($"beam {l.nElemK} {l.strDesc} {l.nType} {l.strDir} {l.dDist1}-{l.dDist2} {l.dVal1}/{l.dVal2}")));
             d.AddRange(All<FloorLoad>(s.GetAreaLoadMgr()).Select(l => FormattableString.Invariant($"area {l.lstKey[0]} {l.strGroup} {l.strDir} {l.dAngle}")));
@@ -56,15 +56,16 @@ namespace Norbevia.Convert.SAP2000.Tests
         private static readonly string[] Expected =
         {
             "node 1 0 0 0", "node 2 4 0 0", "node 3 0 0 3", "node 4 4 0 3", "node 5 4 4 3", "node 6 0 4 3",
-            "mat 1 S1 STEEL 200000000 0.3 76.97", "mat 2 C30 CONC 30000000 0.2 25",
+            "mat 1 S1 STEEL 200000000 0.3 76.97 7.85", "mat 2 C30 CONC 30000000 0.2 25 2.5",
             "sect 1 R1 SB 0.5,0.3,0,0", "sect 2 BX1 B 0.3,0.2,0.008,0.012",
             "thick 1 SL1 0.12",
             "elem 1 COLUMN 1,3 sect 1 mat 2", "elem 2 COLUMN 3,4 sect 2 mat 1", "elem 3 PLATE 3,4,5,6 sect 1 mat 2",
             "support 1 111111", "support 2 111000",
-            "case DEAD D", "case LIVE L",
+            "case DEAD D SELFWEIGHT = 1", "case LIVE L SELFWEIGHT = 0", "case SDL D SELFWEIGHT = 0",
             "nodal 5 LIVE 0 1.5 -10 0 0 0.5",
-            "beam 2 DEAD UNILOAD GZ 0-1 5/5",
-            "area 3 LIVE GZ 2",
+            // Gravity points down; a DEAD and a LIVE point load on one frame stay two loads.
+            "beam 2 DEAD CONLOAD GX 0.5-0 3/0", "beam 2 LIVE CONLOAD GZ 0.5-0.25 -4/-2", "beam 2 DEAD UNILOAD GZ 0-1 -5/-5",
+            "area 3 LIVE GZ -2", "area 3 DEAD GZ 1.5",
             "grid x 0,4 y 0",
         };
 
@@ -88,6 +89,16 @@ namespace Norbevia.Convert.SAP2000.Tests
             string err = null;
             Assert.True(svc.ExportModel(temp, ref err), err);
             Assert.EndsWith("END TABLE DATA\r\n", File.ReadAllText(temp));
+            Assert.Equal(Expected, Describe(Import(temp)));
+        }
+
+        [Fact]
+        public void AModelInNewtonAndMillimetreReadsAndWritesBackInKNAndMetre()
+        {
+            SAP2000ConvertService svc = Import(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "model-nmm.s2k"));
+            Assert.Equal(Expected, Describe(svc));
+            string err = null;
+            Assert.True(svc.ExportModel(temp, ref err), err);
             Assert.Equal(Expected, Describe(Import(temp)));
         }
 

@@ -97,6 +97,12 @@ public class ConverterDialogTests : IDisposable
         Assert.Equal(4, model.GetElementPool().Count);   // two frames, the quad area as two triangles
         Assert.Equal(new[] { "BX1", "R1" }, model.GetAllSections().Select(s => s.strFullName).OrderBy(n => n));
         Assert.Equal(2, model.GetStoryPool().Count);
+        // Gravity loads point down (-Z), the Dir=Z area load up; the DEAD and LIVE point loads stay
+        // two (read back in KN, mm).
+        Assert.Equal(new[] { "DEAD CONLOAD GX 3", "DEAD UNILOAD GZ -0.005", "LIVE CONLOAD GZ -4" }, model.GetBeamLoadMap()
+            .SelectMany(c => c.Value.Select(l => FormattableString.Invariant($"{c.Key} {l.nType} {l.strDir} {l.dVal1}"))).OrderBy(t => t));
+        Assert.Equal(new[] { "DEAD GZ 1.5E-06", "LIVE GZ -2E-06" }, model.GetPressureMap()
+            .SelectMany(c => c.Value.Select(p => FormattableString.Invariant($"{c.Key} {p.strDir} {p.dPU}"))).Distinct().OrderBy(t => t));
     }
 
     [Fact]
@@ -125,6 +131,11 @@ public class ConverterDialogTests : IDisposable
         Assert.Equal(5, sap.GetNodeMgr().Count);
         Assert.Equal(3, sap.GetElementMgr().Count);
         Assert.Equal(0.5, sap.GetSectionMgr().GetByName("COL1", true).m_Sect1.dSize[0], 6);   // read back in m
+        // The beam load down and the pressure up keep their sense.
+        BeamLoad beam = (BeamLoad)sap.GetLineLoadMgr().Get(1);
+        Assert.Equal(new object[] { "GZ", -8.0, -8.0 }, new object[] { beam.strDir, beam.dVal1, beam.dVal2 });
+        FloorLoad area = (FloorLoad)sap.GetAreaLoadMgr().Get(1);
+        Assert.Equal(new object[] { "GZ", 1.5 }, new object[] { area.strDir, area.dAngle });
     }
 
     [Theory]

@@ -307,8 +307,7 @@ namespace Norbevia.Convert.Hub
                     pPress.nElemK = floor.lstKey[0];
                     pPress.strEtyp = "PLATE";
                     pPress.strCmd = "PRES";
-                    // The sign is flipped for the target format.
-                    pPress.dPU = -floor.dAngle;
+                    pPress.dPU = floor.dAngle;
                     pPress.strDir = floor.strDir;
                     if (floor.iDist == 5)
                     {
@@ -360,26 +359,25 @@ namespace Norbevia.Convert.Hub
                                     // Joints without a name contribute 0.
                                     if (!String.IsNullOrEmpty(jointName))
                                     {
-                                        // Joint assignment value scaled by floor.dAngle, then
-                                        // negated like the uniform pressure.
+                                        // Joint assignment value scaled by floor.dAngle.
                                         jointassinVal = AreaLoadMgr.GetJointAssinVal(jointName, floor.strDesc) * floor.dAngle;
                                     }
 
                                     if (i == 0)
                                     {
-                                        pPress.dP1 = -jointassinVal;
+                                        pPress.dP1 = jointassinVal;
                                     }
                                     if (i == 1)
                                     {
-                                        pPress.dP2 = -jointassinVal;
+                                        pPress.dP2 = jointassinVal;
                                     }
                                     if (i == 2)
                                     {
-                                        pPress.dP3 = -jointassinVal;
+                                        pPress.dP3 = jointassinVal;
                                     }
                                     if (i == 3)
                                     {
-                                        pPress.dP4 = -jointassinVal;
+                                        pPress.dP4 = jointassinVal;
                                     }
                                 }
                             }
