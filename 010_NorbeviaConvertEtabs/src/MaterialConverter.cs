@@ -52,7 +52,7 @@ namespace Norbevia.Convert.Etabs
 						curMat.matType = MaterialType.STEEL;
 						curMat.m_Mat1.strCodeName = "GB12(S)";
 
-						// 获取设计人员输入的钢材等级: FY in kN/m², so the grade in MPa is FY / 1000
+						// 获取设计人员输入的钢材等级
 						double dStlLevel = norbevia.convert.IUnitMgr.Instance().GeomUnitMgr.ConvertPressLoad(ConvertTool.ParseDouble(data2["FY"])) / 1000.0;
 
 						if ((229 <= dStlLevel) && (dStlLevel <= 426))
@@ -68,7 +68,7 @@ namespace Norbevia.Convert.Etabs
 						curMat.matType = MaterialType.CONCRETE;
 						curMat.m_Mat1.strCodeName = "GB10(RC)";
 
-						// 获取设计人员输入的混凝土等级: FC in kN/m², so the grade in MPa is FC / 1000
+						// 获取设计人员输入的混凝土等级
 						double dConLevel = norbevia.convert.IUnitMgr.Instance().GeomUnitMgr.ConvertPressLoad(ConvertTool.ParseDouble(data2["FC"])) / 1000.0;
 
 						if ((13 <= dConLevel) && (dConLevel <= 86))

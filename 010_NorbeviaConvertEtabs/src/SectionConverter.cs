@@ -140,7 +140,7 @@ namespace Norbevia.Convert.Etabs
               bHadWriteHeader=true;
             }
             Norbevia.DataBase.Jalnodex.Section jalnodexData=(Norbevia.DataBase.Jalnodex.Section)item;
-            // The material of the line elements that use this section.
+            //该截面所需要的材料。
             Material mat=((MaterialConverter)EtabsService.FindConvert("MATERIAL")).GetByID(((ElementConverter)EtabsService.FindConvert("ELEMENT")).GetMatlIdByProId(jalnodexData.ID, true));
             string strMaterialName=mat.strName.ToUpper();
             double[] dArr = jalnodexData.m_Sect1.dSize;

@@ -45,6 +45,9 @@ namespace Norbevia.Convert.Etabs
                 // kilonewtons as target.
                 IUnitMgr.Instance().GeomUnitMgr.Initial(temp.strLength,temp.strForce,"m","kn");
                 IUnitMgr.Instance().LoadUnitMgr.Initial(temp.strLength,temp.strForce,"m","kn");
+                // The values are read into KN and M, so those are the units an export declares.
+                temp.strForce = "KN";
+                temp.strLength = "M";
             }
         }
 
@@ -66,8 +69,9 @@ namespace Norbevia.Convert.Etabs
                 bHadWriteHeader = true;
             }
 
-            // The model is held in kN and m whatever the file read, so these are the units written.
-            modelBuilder.AppendFormat(new CultureInfo("en-US"), "  UNITS  \"KN\"  \"M\"\r\n");
+            Unit dataItem = (Unit)item;
+            modelBuilder.AppendFormat(new CultureInfo("en-US"),
+                "  UNITS  \"{0}\"  \"{1}\"\r\n", dataItem.strForce.ToUpper(), dataItem.strLength.ToUpper());
         }
         #endregion
     }

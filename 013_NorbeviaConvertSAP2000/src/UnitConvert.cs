@@ -28,8 +28,9 @@ namespace Norbevia.Convert.SAP2000
                 // a force of KN and a length of m. With fewer than two parts this throws
                 // IndexOutOfRangeException.
                 string[] tt = DctData["CurrUnits"].Split(',');
-                // The values are read into KN and m, so those are the units an export declares.
-                Unit aData = new Unit("KN", "m");
+                Unit aData = new Unit();
+                aData.strForce = tt[0].Trim();
+                aData.strLength = tt[1].Trim();
                 aData.ID = 1;
                 // Only the first unit read is stored, but the managers below are re-initialised on
                 // every import.
@@ -41,8 +42,11 @@ namespace Norbevia.Convert.SAP2000
                 // Both managers convert from the file's units to m and kn. This must run before
                 // geometry and loads are read, otherwise ConvertLenth works with the wrong source
                 // unit.
-                IUnitMgr.Instance().GeomUnitMgr.Initial(tt[1].Trim(), tt[0].Trim(), "m", "kn");
-                IUnitMgr.Instance().LoadUnitMgr.Initial(tt[1].Trim(), tt[0].Trim(), "m", "kn");
+                IUnitMgr.Instance().GeomUnitMgr.Initial(aData.strLength, aData.strForce, "m", "kn");
+                IUnitMgr.Instance().LoadUnitMgr.Initial(aData.strLength, aData.strForce, "m", "kn");
+                // The values are read into KN and m, so those are the units an export declares.
+                aData.strForce = "KN";
+                aData.strLength = "m";
             }
         }
 
