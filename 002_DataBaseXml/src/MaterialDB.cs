@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.Xml;
 
 namespace DataBaseXml
@@ -131,13 +132,12 @@ namespace DataBaseXml
 		/// <summary>
 		/// DataBase材质XML路径
 		/// </summary>
-        private static string m_sXmlFilePath;
+        private string m_sXmlFilePath;
 
         public MaterialDBMgr()
         {
-            // The path field is static, so every new MaterialDBMgr resets the path for all
-            // instances to this default. The default is relative, so it resolves against the
-            // process's current directory.
+            // Each new MaterialDBMgr starts with its own path, this default. The default is
+            // relative, so it resolves against the process's current directory.
             m_sXmlFilePath = "DataBaseXml/MaterialDB.xml";
         }
 		/// <summary>
@@ -305,14 +305,14 @@ namespace DataBaseXml
                                     DataTemp.sType = sType;
                                     DataTemp.sCodeName = sCodeName;
                                     DataTemp.sDBName = DataElement.GetAttribute("Grade");
-                                    DataTemp.dSpheat = Convert.ToDouble(DataElement.GetAttribute("Spheat"));
-                                    DataTemp.dHeatco = Convert.ToDouble(DataElement.GetAttribute("Heatco"));
-                                    DataTemp.dElast = Convert.ToDouble(DataElement.GetAttribute("Elast"));
-                                    DataTemp.dPoisn = Convert.ToDouble(DataElement.GetAttribute("Poisn"));
-                                    DataTemp.dDen = Convert.ToDouble(DataElement.GetAttribute("Den"));
-                                    DataTemp.dThermal = Convert.ToDouble(DataElement.GetAttribute("Thermal"));
-                                    DataTemp.dDamp = Convert.ToDouble(DataElement.GetAttribute("Damp"));
-                                    DataTemp.dShear = Convert.ToDouble(DataElement.GetAttribute("Shear"));
+                                    DataTemp.dSpheat = Convert.ToDouble(DataElement.GetAttribute("Spheat"), CultureInfo.InvariantCulture);
+                                    DataTemp.dHeatco = Convert.ToDouble(DataElement.GetAttribute("Heatco"), CultureInfo.InvariantCulture);
+                                    DataTemp.dElast = Convert.ToDouble(DataElement.GetAttribute("Elast"), CultureInfo.InvariantCulture);
+                                    DataTemp.dPoisn = Convert.ToDouble(DataElement.GetAttribute("Poisn"), CultureInfo.InvariantCulture);
+                                    DataTemp.dDen = Convert.ToDouble(DataElement.GetAttribute("Den"), CultureInfo.InvariantCulture);
+                                    DataTemp.dThermal = Convert.ToDouble(DataElement.GetAttribute("Thermal"), CultureInfo.InvariantCulture);
+                                    DataTemp.dDamp = Convert.ToDouble(DataElement.GetAttribute("Damp"), CultureInfo.InvariantCulture);
+                                    DataTemp.dShear = Convert.ToDouble(DataElement.GetAttribute("Shear"), CultureInfo.InvariantCulture);
                                     MaterialDataList.Add(DataTemp);
                                 }
                             }
@@ -331,14 +331,14 @@ namespace DataBaseXml
                             // not read from the file.
                             DataTemp.sCodeName = sCodeName;
                             DataTemp.sDBName = DataElement.GetAttribute("Name");
-                            DataTemp.dSpheat = Convert.ToDouble(DataElement.GetAttribute("Spheat"));
-                            DataTemp.dHeatco = Convert.ToDouble(DataElement.GetAttribute("Heatco"));
-                            DataTemp.dElast = Convert.ToDouble(DataElement.GetAttribute("Elast"));
-                            DataTemp.dPoisn = Convert.ToDouble(DataElement.GetAttribute("Poisn"));
-                            DataTemp.dDen = Convert.ToDouble(DataElement.GetAttribute("Den"));
-                            DataTemp.dThermal = Convert.ToDouble(DataElement.GetAttribute("Thermal"));
-                            DataTemp.dDamp = Convert.ToDouble(DataElement.GetAttribute("Damp"));
-                            DataTemp.dShear = Convert.ToDouble(DataElement.GetAttribute("Shear"));
+                            DataTemp.dSpheat = Convert.ToDouble(DataElement.GetAttribute("Spheat"), CultureInfo.InvariantCulture);
+                            DataTemp.dHeatco = Convert.ToDouble(DataElement.GetAttribute("Heatco"), CultureInfo.InvariantCulture);
+                            DataTemp.dElast = Convert.ToDouble(DataElement.GetAttribute("Elast"), CultureInfo.InvariantCulture);
+                            DataTemp.dPoisn = Convert.ToDouble(DataElement.GetAttribute("Poisn"), CultureInfo.InvariantCulture);
+                            DataTemp.dDen = Convert.ToDouble(DataElement.GetAttribute("Den"), CultureInfo.InvariantCulture);
+                            DataTemp.dThermal = Convert.ToDouble(DataElement.GetAttribute("Thermal"), CultureInfo.InvariantCulture);
+                            DataTemp.dDamp = Convert.ToDouble(DataElement.GetAttribute("Damp"), CultureInfo.InvariantCulture);
+                            DataTemp.dShear = Convert.ToDouble(DataElement.GetAttribute("Shear"), CultureInfo.InvariantCulture);
                             MaterialDataList.Add(DataTemp);
                         }
                     }
@@ -409,14 +409,14 @@ namespace DataBaseXml
                                         Data.sType = sType;
                                         Data.sCodeName = sCodeName;
                                         Data.sDBName = sDBName;
-                                        Data.dSpheat = Convert.ToDouble(DataElement.GetAttribute("Spheat"));
-                                        Data.dHeatco = Convert.ToDouble(DataElement.GetAttribute("Heatco"));
-                                        Data.dElast = Convert.ToDouble(DataElement.GetAttribute("Elast"));
-                                        Data.dPoisn = Convert.ToDouble(DataElement.GetAttribute("Poisn"));
-                                        Data.dDen = Convert.ToDouble(DataElement.GetAttribute("Den"));
-                                        Data.dThermal = Convert.ToDouble(DataElement.GetAttribute("Thermal"));
-                                        Data.dDamp = Convert.ToDouble(DataElement.GetAttribute("Damp"));
-                                        Data.dShear = Convert.ToDouble(DataElement.GetAttribute("Shear"));
+                                        Data.dSpheat = Convert.ToDouble(DataElement.GetAttribute("Spheat"), CultureInfo.InvariantCulture);
+                                        Data.dHeatco = Convert.ToDouble(DataElement.GetAttribute("Heatco"), CultureInfo.InvariantCulture);
+                                        Data.dElast = Convert.ToDouble(DataElement.GetAttribute("Elast"), CultureInfo.InvariantCulture);
+                                        Data.dPoisn = Convert.ToDouble(DataElement.GetAttribute("Poisn"), CultureInfo.InvariantCulture);
+                                        Data.dDen = Convert.ToDouble(DataElement.GetAttribute("Den"), CultureInfo.InvariantCulture);
+                                        Data.dThermal = Convert.ToDouble(DataElement.GetAttribute("Thermal"), CultureInfo.InvariantCulture);
+                                        Data.dDamp = Convert.ToDouble(DataElement.GetAttribute("Damp"), CultureInfo.InvariantCulture);
+                                        Data.dShear = Convert.ToDouble(DataElement.GetAttribute("Shear"), CultureInfo.InvariantCulture);
                                         return true;
                                     }
                                 }
@@ -437,14 +437,14 @@ namespace DataBaseXml
                                 // lookup through the short overload gets an empty code.
                                 Data.sCodeName = sCodeName;
                                 Data.sDBName = sDBName;
-                                Data.dSpheat = Convert.ToDouble(DataElement.GetAttribute("Spheat"));
-                                Data.dHeatco = Convert.ToDouble(DataElement.GetAttribute("Heatco"));
-                                Data.dElast = Convert.ToDouble(DataElement.GetAttribute("Elast"));
-                                Data.dPoisn = Convert.ToDouble(DataElement.GetAttribute("Poisn"));
-                                Data.dDen = Convert.ToDouble(DataElement.GetAttribute("Den"));
-                                Data.dThermal = Convert.ToDouble(DataElement.GetAttribute("Thermal"));
-                                Data.dDamp = Convert.ToDouble(DataElement.GetAttribute("Damp"));
-                                Data.dShear = Convert.ToDouble(DataElement.GetAttribute("Shear"));
+                                Data.dSpheat = Convert.ToDouble(DataElement.GetAttribute("Spheat"), CultureInfo.InvariantCulture);
+                                Data.dHeatco = Convert.ToDouble(DataElement.GetAttribute("Heatco"), CultureInfo.InvariantCulture);
+                                Data.dElast = Convert.ToDouble(DataElement.GetAttribute("Elast"), CultureInfo.InvariantCulture);
+                                Data.dPoisn = Convert.ToDouble(DataElement.GetAttribute("Poisn"), CultureInfo.InvariantCulture);
+                                Data.dDen = Convert.ToDouble(DataElement.GetAttribute("Den"), CultureInfo.InvariantCulture);
+                                Data.dThermal = Convert.ToDouble(DataElement.GetAttribute("Thermal"), CultureInfo.InvariantCulture);
+                                Data.dDamp = Convert.ToDouble(DataElement.GetAttribute("Damp"), CultureInfo.InvariantCulture);
+                                Data.dShear = Convert.ToDouble(DataElement.GetAttribute("Shear"), CultureInfo.InvariantCulture);
                                 return true;
                             }
                         }
@@ -573,14 +573,14 @@ namespace DataBaseXml
                                 //当已有材质名时，改写
                                 if (sTempDBName == data.sDBName)
                                 {
-                                    DataElement.SetAttribute("Spheat", Convert.ToString(data.dSpheat));
-                                    DataElement.SetAttribute("Heatco", Convert.ToString(data.dHeatco));
-                                    DataElement.SetAttribute("Elast", Convert.ToString(data.dElast));
-                                    DataElement.SetAttribute("Poisn", Convert.ToString(data.dPoisn));
-                                    DataElement.SetAttribute("Den", Convert.ToString(data.dDen));
-                                    DataElement.SetAttribute("Thermal", Convert.ToString(data.dThermal));
-                                    DataElement.SetAttribute("Damp", Convert.ToString(data.dDamp));
-                                    DataElement.SetAttribute("Shear", Convert.ToString(data.dShear));
+                                    DataElement.SetAttribute("Spheat", Convert.ToString(data.dSpheat, CultureInfo.InvariantCulture));
+                                    DataElement.SetAttribute("Heatco", Convert.ToString(data.dHeatco, CultureInfo.InvariantCulture));
+                                    DataElement.SetAttribute("Elast", Convert.ToString(data.dElast, CultureInfo.InvariantCulture));
+                                    DataElement.SetAttribute("Poisn", Convert.ToString(data.dPoisn, CultureInfo.InvariantCulture));
+                                    DataElement.SetAttribute("Den", Convert.ToString(data.dDen, CultureInfo.InvariantCulture));
+                                    DataElement.SetAttribute("Thermal", Convert.ToString(data.dThermal, CultureInfo.InvariantCulture));
+                                    DataElement.SetAttribute("Damp", Convert.ToString(data.dDamp, CultureInfo.InvariantCulture));
+                                    DataElement.SetAttribute("Shear", Convert.ToString(data.dShear, CultureInfo.InvariantCulture));
                                     XmlDoc.Save(m_sXmlFilePath);
                                     return true;
                                 }
@@ -592,14 +592,14 @@ namespace DataBaseXml
                                 // A new grade is appended at the end of its existing Code element.
                                 XmlElement DataElement = XmlDoc.CreateElement("MaterialData");
                                 DataElement.SetAttribute("Grade", data.sDBName);
-                                DataElement.SetAttribute("Spheat", Convert.ToString(data.dSpheat));
-                                DataElement.SetAttribute("Heatco", Convert.ToString(data.dHeatco));
-                                DataElement.SetAttribute("Elast", Convert.ToString(data.dElast));
-                                DataElement.SetAttribute("Poisn", Convert.ToString(data.dPoisn));
-                                DataElement.SetAttribute("Den", Convert.ToString(data.dDen));
-                                DataElement.SetAttribute("Thermal", Convert.ToString(data.dThermal));
-                                DataElement.SetAttribute("Damp", Convert.ToString(data.dDamp));
-                                DataElement.SetAttribute("Shear", Convert.ToString(data.dShear));
+                                DataElement.SetAttribute("Spheat", Convert.ToString(data.dSpheat, CultureInfo.InvariantCulture));
+                                DataElement.SetAttribute("Heatco", Convert.ToString(data.dHeatco, CultureInfo.InvariantCulture));
+                                DataElement.SetAttribute("Elast", Convert.ToString(data.dElast, CultureInfo.InvariantCulture));
+                                DataElement.SetAttribute("Poisn", Convert.ToString(data.dPoisn, CultureInfo.InvariantCulture));
+                                DataElement.SetAttribute("Den", Convert.ToString(data.dDen, CultureInfo.InvariantCulture));
+                                DataElement.SetAttribute("Thermal", Convert.ToString(data.dThermal, CultureInfo.InvariantCulture));
+                                DataElement.SetAttribute("Damp", Convert.ToString(data.dDamp, CultureInfo.InvariantCulture));
+                                DataElement.SetAttribute("Shear", Convert.ToString(data.dShear, CultureInfo.InvariantCulture));
                                 CodeElement.AppendChild(DataElement);
                                 XmlDoc.Save(m_sXmlFilePath);
                                 return true;
@@ -616,14 +616,14 @@ namespace DataBaseXml
                         CodeElement.SetAttribute("Code", data.sCodeName);
                         XmlElement DataElement = XmlDoc.CreateElement("MaterialData");
                         DataElement.SetAttribute("Grade", data.sDBName);
-                        DataElement.SetAttribute("Spheat", Convert.ToString(data.dSpheat));
-                        DataElement.SetAttribute("Heatco", Convert.ToString(data.dHeatco));
-                        DataElement.SetAttribute("Elast", Convert.ToString(data.dElast));
-                        DataElement.SetAttribute("Poisn", Convert.ToString(data.dPoisn));
-                        DataElement.SetAttribute("Den", Convert.ToString(data.dDen));
-                        DataElement.SetAttribute("Thermal", Convert.ToString(data.dThermal));
-                        DataElement.SetAttribute("Damp", Convert.ToString(data.dDamp));
-                        DataElement.SetAttribute("Shear", Convert.ToString(data.dShear));
+                        DataElement.SetAttribute("Spheat", Convert.ToString(data.dSpheat, CultureInfo.InvariantCulture));
+                        DataElement.SetAttribute("Heatco", Convert.ToString(data.dHeatco, CultureInfo.InvariantCulture));
+                        DataElement.SetAttribute("Elast", Convert.ToString(data.dElast, CultureInfo.InvariantCulture));
+                        DataElement.SetAttribute("Poisn", Convert.ToString(data.dPoisn, CultureInfo.InvariantCulture));
+                        DataElement.SetAttribute("Den", Convert.ToString(data.dDen, CultureInfo.InvariantCulture));
+                        DataElement.SetAttribute("Thermal", Convert.ToString(data.dThermal, CultureInfo.InvariantCulture));
+                        DataElement.SetAttribute("Damp", Convert.ToString(data.dDamp, CultureInfo.InvariantCulture));
+                        DataElement.SetAttribute("Shear", Convert.ToString(data.dShear, CultureInfo.InvariantCulture));
                         CodeElement.AppendChild(DataElement);
                         TypeElement.AppendChild(CodeElement);
                         XmlDoc.Save(m_sXmlFilePath);
@@ -666,14 +666,14 @@ namespace DataBaseXml
                         //有同名时
                         if (sTempDBName == data.sDBName)
                         {
-                            DataElement.SetAttribute("Spheat", Convert.ToString(data.dSpheat));
-                            DataElement.SetAttribute("Heatco", Convert.ToString(data.dHeatco));
-                            DataElement.SetAttribute("Elast", Convert.ToString(data.dElast));
-                            DataElement.SetAttribute("Poisn", Convert.ToString(data.dPoisn));
-                            DataElement.SetAttribute("Den", Convert.ToString(data.dDen));
-                            DataElement.SetAttribute("Thermal", Convert.ToString(data.dThermal));
-                            DataElement.SetAttribute("Damp", Convert.ToString(data.dDamp));
-                            DataElement.SetAttribute("Shear", Convert.ToString(data.dShear));
+                            DataElement.SetAttribute("Spheat", Convert.ToString(data.dSpheat, CultureInfo.InvariantCulture));
+                            DataElement.SetAttribute("Heatco", Convert.ToString(data.dHeatco, CultureInfo.InvariantCulture));
+                            DataElement.SetAttribute("Elast", Convert.ToString(data.dElast, CultureInfo.InvariantCulture));
+                            DataElement.SetAttribute("Poisn", Convert.ToString(data.dPoisn, CultureInfo.InvariantCulture));
+                            DataElement.SetAttribute("Den", Convert.ToString(data.dDen, CultureInfo.InvariantCulture));
+                            DataElement.SetAttribute("Thermal", Convert.ToString(data.dThermal, CultureInfo.InvariantCulture));
+                            DataElement.SetAttribute("Damp", Convert.ToString(data.dDamp, CultureInfo.InvariantCulture));
+                            DataElement.SetAttribute("Shear", Convert.ToString(data.dShear, CultureInfo.InvariantCulture));
                             XmlDoc.Save(m_sXmlFilePath);
                             return true;
                         }
@@ -686,14 +686,14 @@ namespace DataBaseXml
                         // read and delete paths key USER records by Name.
                         XmlElement CodeElement = XmlDoc.CreateElement("MaterialData");
                         CodeElement.SetAttribute("Name", data.sDBName);
-                        CodeElement.SetAttribute("Spheat", Convert.ToString(data.dSpheat));
-                        CodeElement.SetAttribute("Heatco", Convert.ToString(data.dHeatco));
-                        CodeElement.SetAttribute("Elast", Convert.ToString(data.dElast));
-                        CodeElement.SetAttribute("Poisn", Convert.ToString(data.dPoisn));
-                        CodeElement.SetAttribute("Den", Convert.ToString(data.dDen));
-                        CodeElement.SetAttribute("Thermal", Convert.ToString(data.dThermal));
-                        CodeElement.SetAttribute("Damp", Convert.ToString(data.dDamp));
-                        CodeElement.SetAttribute("Shear", Convert.ToString(data.dShear));
+                        CodeElement.SetAttribute("Spheat", Convert.ToString(data.dSpheat, CultureInfo.InvariantCulture));
+                        CodeElement.SetAttribute("Heatco", Convert.ToString(data.dHeatco, CultureInfo.InvariantCulture));
+                        CodeElement.SetAttribute("Elast", Convert.ToString(data.dElast, CultureInfo.InvariantCulture));
+                        CodeElement.SetAttribute("Poisn", Convert.ToString(data.dPoisn, CultureInfo.InvariantCulture));
+                        CodeElement.SetAttribute("Den", Convert.ToString(data.dDen, CultureInfo.InvariantCulture));
+                        CodeElement.SetAttribute("Thermal", Convert.ToString(data.dThermal, CultureInfo.InvariantCulture));
+                        CodeElement.SetAttribute("Damp", Convert.ToString(data.dDamp, CultureInfo.InvariantCulture));
+                        CodeElement.SetAttribute("Shear", Convert.ToString(data.dShear, CultureInfo.InvariantCulture));
                         TypeElement.AppendChild(CodeElement);
                         XmlDoc.Save(m_sXmlFilePath);
                         return true;

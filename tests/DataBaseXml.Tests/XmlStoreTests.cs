@@ -55,6 +55,7 @@ namespace DataBaseXml.Tests
             File.WriteAllText(file, "<ArrayOfMaterialDB><MaterialDB Type=\"RC\" /><MaterialDB Type=\"USER\" /></ArrayOfMaterialDB>");
             var mgr = new MaterialDBMgr();
             Assert.True(mgr.SetXmlFilePath(file));
+            new MaterialDBMgr();                       // another manager keeps its own default path
 
             var c30 = new MaterialData();
             c30.SetData("RC", "GB10", "C30", 0, 0, 3e7, 0.2, 25, 1e-5, 0.05, 0);
