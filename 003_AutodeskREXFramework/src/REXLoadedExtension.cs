@@ -214,9 +214,9 @@ namespace Autodesk.REX.Framework
         /// <returns></returns>
         public static bool Modal(ref REXContext AppContext)
         {
-            // A loaded extension that implements only IREXApplication makes this cast throw; the
-            // null check only covers no extension being loaded.
-            IREXApplication2 IExtension = (IREXApplication2)Extension;
+            // The null check covers no extension being loaded and an extension that implements
+            // only IREXApplication.
+            IREXApplication2 IExtension = Extension as IREXApplication2;
             if (IExtension == null)
                 return false;
             return IExtension.Modal(ref AppContext);
@@ -229,7 +229,7 @@ namespace Autodesk.REX.Framework
         /// <returns></returns>
         public static bool Create(ref REXContext AppContext)
         {
-            IREXApplication2 IExtension = (IREXApplication2)Extension;
+            IREXApplication2 IExtension = Extension as IREXApplication2;
             if (IExtension == null)
                 return false;
             return IExtension.Create(ref AppContext);
