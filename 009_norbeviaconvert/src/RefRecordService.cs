@@ -312,10 +312,11 @@ namespace norbevia.convert
                 foreach (String path in Directory.GetFiles(this.recordPath))
                 {
                     // Deletes every file in the folder, not just record files, then the folder
-                    // itself; any failure is swallowed and later steps are skipped.
+                    // itself, which is made again empty; any failure is swallowed and later steps are skipped.
                     File.Delete(path);
                 }
                 Directory.Delete(this.recordPath);
+                Directory.CreateDirectory(this.recordPath);
                 recordPoolMap.Clear();
                   versionNames.Clear();
                 MapParamSectionService.INST.LoadNorbeviaDataDB();

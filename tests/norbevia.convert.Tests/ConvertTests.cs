@@ -53,6 +53,11 @@ namespace norbevia.convert.Tests
             Assert.Equal(version.Replace("v1", "v2"), again);
             Assert.True(svc.SaveRefRecordPool(again));
             Assert.Equal(File.ReadAllText(temp.File(version + ".rcd")), File.ReadAllText(temp.File(again + ".rcd")));
+
+            // Clearing the backups keeps the folder, so the next save still lands.
+            svc.ClearAllBackupFile();
+            Assert.Empty(svc.VersionNames);
+            Assert.True(svc.SaveRefRecordPool(version));
         }
 
         [Fact]
