@@ -147,7 +147,7 @@ namespace Norbevia.Convert.Etabs
             }
             // GRAV is downward, so its value is stored negated in the database sign convention;
             // the other directions keep their sign.
-            CurP.dPU = (dataMap["DIR"] == "GRAV" ? -1 : 1) * System.Convert.ToDouble(dataMap["FVAL"]);
+            CurP.dPU = (dataMap["DIR"] == "GRAV" ? -1 : 1) * System.Convert.ToDouble(dataMap["FVAL"], CultureInfo.InvariantCulture);
 
 
 

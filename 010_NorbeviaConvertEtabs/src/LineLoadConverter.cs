@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.Text;
 using norbevia.convert;
 using Norbevia.DataBase.Jalnodex;
@@ -216,73 +217,73 @@ public class LineLoadConverter : AbsEtabsConverter {
       CurLnLoad.dDist2 = 1;
       if (dict["DIR"] == "GRAV") {
         if (dict.ContainsKey("FVAL"))
-          CurLnLoad.dVal2 = CurLnLoad.dVal1 = -1 * System.Convert.ToDouble(dict["FVAL"]);
+          CurLnLoad.dVal2 = CurLnLoad.dVal1 = -1 * System.Convert.ToDouble(dict["FVAL"], CultureInfo.InvariantCulture);
         else
-          CurLnLoad.dVal2 = CurLnLoad.dVal1 = -1 * System.Convert.ToDouble(dict["MVAL"]);
+          CurLnLoad.dVal2 = CurLnLoad.dVal1 = -1 * System.Convert.ToDouble(dict["MVAL"], CultureInfo.InvariantCulture);
       } else {
         if (dict.ContainsKey("FVAL"))
-          CurLnLoad.dVal2 = CurLnLoad.dVal1 = System.Convert.ToDouble(dict["FVAL"]);
+          CurLnLoad.dVal2 = CurLnLoad.dVal1 = System.Convert.ToDouble(dict["FVAL"], CultureInfo.InvariantCulture);
         else
-          CurLnLoad.dVal2 = CurLnLoad.dVal1 = System.Convert.ToDouble(dict["MVAL"]);
+          CurLnLoad.dVal2 = CurLnLoad.dVal1 = System.Convert.ToDouble(dict["MVAL"], CultureInfo.InvariantCulture);
       }
     } else {
       // Point loads fill the first free slot, one whose distance and value are both zero; a fifth
       // point load on the same load is dropped.
       if (CurLnLoad.dDist1 == 0 && CurLnLoad.dVal1 == 0) {
         if (dict.ContainsKey("RDIST"))
-          CurLnLoad.dDist1 = System.Convert.ToDouble(dict["RDIST"]);
+          CurLnLoad.dDist1 = System.Convert.ToDouble(dict["RDIST"], CultureInfo.InvariantCulture);
         if (dict["DIR"] == "GRAV") {
           if (dict.ContainsKey("FVAL"))
-            CurLnLoad.dVal1 = -1 * System.Convert.ToDouble(dict["FVAL"]);
+            CurLnLoad.dVal1 = -1 * System.Convert.ToDouble(dict["FVAL"], CultureInfo.InvariantCulture);
           else
-            CurLnLoad.dVal1 = -1 * System.Convert.ToDouble(dict["MVAL"]);
+            CurLnLoad.dVal1 = -1 * System.Convert.ToDouble(dict["MVAL"], CultureInfo.InvariantCulture);
         } else {
           if (dict.ContainsKey("FVAL"))
-            CurLnLoad.dVal1 = System.Convert.ToDouble(dict["FVAL"]);
+            CurLnLoad.dVal1 = System.Convert.ToDouble(dict["FVAL"], CultureInfo.InvariantCulture);
           else
-            CurLnLoad.dVal1 = System.Convert.ToDouble(dict["MVAL"]);
+            CurLnLoad.dVal1 = System.Convert.ToDouble(dict["MVAL"], CultureInfo.InvariantCulture);
         }
       } else if (CurLnLoad.dDist2 == 0) {
         if (dict.ContainsKey("RDIST"))
-          CurLnLoad.dDist2 = System.Convert.ToDouble(dict["RDIST"]);
+          CurLnLoad.dDist2 = System.Convert.ToDouble(dict["RDIST"], CultureInfo.InvariantCulture);
         if (dict["DIR"] == "GRAV") {
           if (dict.ContainsKey("FVAL"))
-            CurLnLoad.dVal2 = -1 * System.Convert.ToDouble(dict["FVAL"]);
+            CurLnLoad.dVal2 = -1 * System.Convert.ToDouble(dict["FVAL"], CultureInfo.InvariantCulture);
           else
-            CurLnLoad.dVal2 = -1 * System.Convert.ToDouble(dict["MVAL"]);
+            CurLnLoad.dVal2 = -1 * System.Convert.ToDouble(dict["MVAL"], CultureInfo.InvariantCulture);
         } else {
           if (dict.ContainsKey("FVAL"))
-            CurLnLoad.dVal2 = System.Convert.ToDouble(dict["FVAL"]);
+            CurLnLoad.dVal2 = System.Convert.ToDouble(dict["FVAL"], CultureInfo.InvariantCulture);
           else
-            CurLnLoad.dVal2 = System.Convert.ToDouble(dict["MVAL"]);
+            CurLnLoad.dVal2 = System.Convert.ToDouble(dict["MVAL"], CultureInfo.InvariantCulture);
         }
       } else if (CurLnLoad.dDist3 == 0) {
         if (dict.ContainsKey("RDIST"))
-          CurLnLoad.dDist3 = System.Convert.ToDouble(dict["RDIST"]);
+          CurLnLoad.dDist3 = System.Convert.ToDouble(dict["RDIST"], CultureInfo.InvariantCulture);
         if (dict["DIR"] == "GRAV") {
           if (dict.ContainsKey("FVAL"))
-            CurLnLoad.dVal3 = -1 * System.Convert.ToDouble(dict["FVAL"]);
+            CurLnLoad.dVal3 = -1 * System.Convert.ToDouble(dict["FVAL"], CultureInfo.InvariantCulture);
           else
-            CurLnLoad.dVal3 = -1 * System.Convert.ToDouble(dict["MVAL"]);
+            CurLnLoad.dVal3 = -1 * System.Convert.ToDouble(dict["MVAL"], CultureInfo.InvariantCulture);
         } else {
           if (dict.ContainsKey("FVAL"))
-            CurLnLoad.dVal3 = System.Convert.ToDouble(dict["FVAL"]);
+            CurLnLoad.dVal3 = System.Convert.ToDouble(dict["FVAL"], CultureInfo.InvariantCulture);
           else
-            CurLnLoad.dVal3 = System.Convert.ToDouble(dict["MVAL"]);
+            CurLnLoad.dVal3 = System.Convert.ToDouble(dict["MVAL"], CultureInfo.InvariantCulture);
         }
       } else if (CurLnLoad.dDist4 == 0) {
         if (dict.ContainsKey("RDIST"))
-          CurLnLoad.dDist4 = System.Convert.ToDouble(dict["RDIST"]);
+          CurLnLoad.dDist4 = System.Convert.ToDouble(dict["RDIST"], CultureInfo.InvariantCulture);
         if (dict["DIR"] == "GRAV") {
           if (dict.ContainsKey("FVAL"))
-            CurLnLoad.dVal4 = -1 * System.Convert.ToDouble(dict["FVAL"]);
+            CurLnLoad.dVal4 = -1 * System.Convert.ToDouble(dict["FVAL"], CultureInfo.InvariantCulture);
           else
-            CurLnLoad.dVal4 = -1 * System.Convert.ToDouble(dict["MVAL"]);
+            CurLnLoad.dVal4 = -1 * System.Convert.ToDouble(dict["MVAL"], CultureInfo.InvariantCulture);
         } else {
           if (dict.ContainsKey("FVAL"))
-            CurLnLoad.dVal4 = System.Convert.ToDouble(dict["FVAL"]);
+            CurLnLoad.dVal4 = System.Convert.ToDouble(dict["FVAL"], CultureInfo.InvariantCulture);
           else
-            CurLnLoad.dVal4 = System.Convert.ToDouble(dict["MVAL"]);
+            CurLnLoad.dVal4 = System.Convert.ToDouble(dict["MVAL"], CultureInfo.InvariantCulture);
         }
       }
     }

@@ -24,8 +24,8 @@ namespace Norbevia.Convert.Etabs
         /// <param name="arrLine"></param>
         protected override  void ImportData(List<string> arrLine)
         {
-            // Kept across iterations and passed by ref: a line whose TYPE is unknown leaves it
-            // unchanged, so the previous load is added again with a new ID.
+            // Kept across iterations and passed by ref: a line whose TYPE is unknown sets
+            // iferror, so the previous load is not added again.
             ConLoad CurPtLoad = null;
             for (int i=0;i<arrLine.Count;i++)
             {
@@ -117,12 +117,12 @@ namespace Norbevia.Convert.Etabs
                     // LC is read without a key check, so a FORCE line without LC throws
                     // KeyNotFoundException.
                     sLp=attMaps["LC"];
-                    if(attMaps.ContainsKey("FX"))dFx = System.Convert.ToDouble(attMaps["FX"]);
-                   if (attMaps.ContainsKey("FY")) dFy = System.Convert.ToDouble(attMaps["FY"]);
-                   if (attMaps.ContainsKey("FZ")) dFz = System.Convert.ToDouble(attMaps["FZ"]);
-                   if (attMaps.ContainsKey("MX")) dMx = System.Convert.ToDouble(attMaps["MX"]);
-                   if (attMaps.ContainsKey("MY")) dMy = System.Convert.ToDouble(attMaps["MY"]);
-                   if (attMaps.ContainsKey("MZ")) dMz = System.Convert.ToDouble(attMaps["MZ"]);
+                    if(attMaps.ContainsKey("FX"))dFx = System.Convert.ToDouble(attMaps["FX"], CultureInfo.InvariantCulture);
+                   if (attMaps.ContainsKey("FY")) dFy = System.Convert.ToDouble(attMaps["FY"], CultureInfo.InvariantCulture);
+                   if (attMaps.ContainsKey("FZ")) dFz = System.Convert.ToDouble(attMaps["FZ"], CultureInfo.InvariantCulture);
+                   if (attMaps.ContainsKey("MX")) dMx = System.Convert.ToDouble(attMaps["MX"], CultureInfo.InvariantCulture);
+                   if (attMaps.ContainsKey("MY")) dMy = System.Convert.ToDouble(attMaps["MY"], CultureInfo.InvariantCulture);
+                   if (attMaps.ContainsKey("MZ")) dMz = System.Convert.ToDouble(attMaps["MZ"], CultureInfo.InvariantCulture);
                    break;
                // GROUNDDISP and TEMP still produce a ConLoad, with all components zero and an
                // empty load case.
@@ -131,8 +131,9 @@ namespace Norbevia.Convert.Etabs
                case "TEMP":
                    break;
                default:
-                   // An unknown TYPE returns without touching CurPtLoad or iferror; see the note
+                   // An unknown TYPE sets iferror without touching CurPtLoad; see the note
                    // at the loop variable.
+                   iferror=true;
                    return;
            }
            CurPtLoad = new ConLoad(iNodeID, dFx, dFy, dFz, dMx, dMy, dMz, sLp);

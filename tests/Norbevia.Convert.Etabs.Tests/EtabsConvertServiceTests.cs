@@ -1,8 +1,10 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Linq;
+using System.Threading;
 using Norbevia.Convert.Etabs;
 using Norbevia.DataBase.Jalnodex;
 using Xunit;
@@ -65,7 +67,7 @@ namespace Norbevia.Convert.Etabs.Tests
             "elem 1 BEAM 1,2 sect 2 mat 2", "elem 2 BEAM 2,6 sect 2 mat 2", "elem 3 BEAM 2,3 sect 1 mat 1",
             "elem 4 BEAM 6,7 sect 1 mat 1", "elem 5 TENSTRBRACE 1,3 sect 3 mat 1", "elem 6 FLOOR 2,3,4,5 sect 1 mat 2",
             "case DEAD D SELFWEIGHT = 1", "case SDEAD D SELFWEIGHT = 0", "case LIVE L SELFWEIGHT = 0", "case WIND W SELFWEIGHT = 0",
-            "nodal 4 LIVE 0 0 -10",
+            "nodal 4 LIVE 0.5 0 -10",
             "beam 3 SDEAD UNILOAD GZ 0:-8/-8", "beam 3 SDEAD CONLOAD GZ 0.5:-20/0",
             "area 6 LIVE GZ -2", "area 6 WIND GZ 0.6", "area 6 WIND GX 0.5",
         };
@@ -77,6 +79,13 @@ namespace Norbevia.Convert.Etabs.Tests
         public void ImportReadsEverySectionUpToTheLast(string file)
         {
             EtabsConvertService svc = Import(Data(file));
+            Assert.Equal(Expected, Describe(svc));
+
+            // Under a culture with decimal commas the file reads the same.
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+            try { svc = Import(Data(file)); }
+            finally { Thread.CurrentThread.CurrentCulture = culture; }
             Assert.Equal(Expected, Describe(svc));
 
             Assert.Equal(new[] { "level3", "level2", "level1" }, svc.GetJalnodexStorys(out Dictionary<string, double> levels));
