@@ -151,8 +151,8 @@ namespace Norbevia.Convert.ISM
             string strModelFilterPath = ModelFilterPath;
             string strModelFilterClassName = ModelFilterClassName;
 
-            // Any exception from the read is swallowed. m_appModel then keeps what it held before
-            // the call, and stays null if no model was ever created.
+            // Any exception from the read is passed on to the caller. m_appModel then keeps what
+            // it held before the call, and stays null if no model was ever created.
             try
             {
                 // The UI read passes productVersionName in two argument positions. The no-UI read
@@ -164,6 +164,7 @@ namespace Norbevia.Convert.ISM
             }
             catch (Exception)
             {
+                throw;
             }
         }
         #endregion
@@ -236,9 +237,9 @@ namespace Norbevia.Convert.ISM
                 {
                     // Only one story is kept per elevation, the first one found. Later stories at
                     // the same height are dropped from both results.
-                    if (!storyElevationList.Contains(s.ReferenceElevation))
+                    if (!storyElevationList.Contains(s.ReferenceElevation.GetValueOrDefault()))
                     {
-                        storyElevationList.Add(s.ReferenceElevation);
+                        storyElevationList.Add(s.ReferenceElevation.GetValueOrDefault());
                         // The lookup key is the elevation, with a missing value read as 0.
                         evelStoryMap.Add(s.ReferenceElevation.GetValueOrDefault(), s.Name);
                     }

@@ -199,6 +199,7 @@ namespace Norbevia.Convert.ISM.Tests
             Assert.Equal(ism.GetIsmTableSectionList("GB").Count, catalogue.Count);
             Assert.Equal(new[] { "H1", "" }, new[] { catalogue["HN300X150"], catalogue["HN100X50"] });
 
+            ism.AppModel.AddStory(null).Name = "NO LEVEL";    // no elevation: read at 0, where BASE already stands
             Assert.Equal(new[] { "1F", "BASE" }, ism.GetJalnodexStorys(out Dictionary<string, double> elevations));
             Assert.Equal(3.5, elevations["1F"], 9);
         }
@@ -207,7 +208,7 @@ namespace Norbevia.Convert.ISM.Tests
         public void ImportOfAMissingRepositoryLeavesNoModel()
         {
             IsmConvertService ism = new IsmConvertService();
-            ism.Import(Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".dgn"), false, "V8i");
+            Assert.Throws<FileNotFoundException>(() => ism.Import(Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".dgn"), false, "V8i"));
             Assert.Throws<InvalidOperationException>(() => ism.AppModel);
         }
     }
