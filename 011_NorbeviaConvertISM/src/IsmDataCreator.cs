@@ -686,11 +686,12 @@ namespace Norbevia.Convert.ISM
             IList<Element> ret = new List<Element>();
 
             var nodes = GetPointFromCurveMember(data);
-            // Because of the break below, the final segment is never produced: four points yield
-            // segments 0-1 and 1-2 only, and a two-point member yields none.
+            // Each pair of consecutive points yields a segment. A member written by
+            // CreateCurveMember is a closed polyline, whose last point repeats the first: that
+            // closing segment is left out.
             for (int i = 0; i < nodes.Count - 1; i++)
             {
-                if (i + 1 == nodes.Count - 1) { break; }
+                if (i + 1 == nodes.Count - 1 && nodes[i + 1].X == nodes[0].X && nodes[i + 1].Y == nodes[0].Y && nodes[i + 1].Z == nodes[0].Z) { break; }
                 Element elem = new Element();
                 // Every curve member comes back as COLUMN, whatever its use in the model.
                 elem.elementType = ElementType.COLUMN;
@@ -834,9 +835,8 @@ namespace Norbevia.Convert.ISM
 
         public Story CreateStory(IIsmStory data) //Base 존재하지 않아도 됨!
         {
-            // Throws if the story has no reference elevation, since the nullable value is cast
-            // directly.
-            return new Story(data.Name, (double)data.ReferenceElevation, false);
+            // A story with no reference elevation is read at 0, as GetJalnodexStorys reads it.
+            return new Story(data.Name, data.ReferenceElevation.GetValueOrDefault(), false);
         }
 
         //2014 open api
@@ -1037,9 +1037,8 @@ namespace Norbevia.Convert.ISM
                             }
                         }
                         {
-                            // A single Pressure instance is reused; when more than one axis is
-                            // non-zero the same object is added again with its direction and
-                            // values overwritten, so every entry ends up with the last axis.
+                            // A copy is added for each non-zero axis, so every entry keeps its
+                            // own direction and values.
                             Pressure bl = new Pressure();
                             bl.strCmd = "PRES";
                             bl.nElemK = nflag;
@@ -1054,21 +1053,21 @@ namespace Norbevia.Convert.ISM
                                     bl.strDir = "GX";
                                     bl.dP1 = beam.Force0.X;
                                     bl.dP2 = beam.Force1.X;
-                                    Preslist.Add(bl);
+                                    Preslist.Add(new Pressure(bl));
                                 }
                                 if (Math.Abs(beam.Force0.Y) > EPSILON || Math.Abs(beam.Force1.Y) > EPSILON)
                                 {
                                     bl.strDir = "GY";
                                     bl.dP1 = beam.Force0.Y;
                                     bl.dP2 = beam.Force1.Y;
-                                    Preslist.Add(bl);
+                                    Preslist.Add(new Pressure(bl));
                                 }
                                 if (Math.Abs(beam.Force0.Z) > EPSILON || Math.Abs(beam.Force1.Z) > EPSILON)
                                 {
                                     bl.strDir = "GZ";
                                     bl.dP1 = beam.Force0.Z;
                                     bl.dP2 = beam.Force1.Z;
-                                    Preslist.Add(bl);
+                                    Preslist.Add(new Pressure(bl));
                                 }
                             }
                         }
