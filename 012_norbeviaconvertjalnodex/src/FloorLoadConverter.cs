@@ -77,7 +77,7 @@ namespace norbevia.convert.jalnodex
             if (floor.iDist == 1 || floor.iDist == 2)
             {
                 // Fields 9 and 10 are always written as NO.
-                strContext += string.Format("{0}, {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}, {9},",
+                strContext += string.Format(new CultureInfo("en-US"), "{0}, {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}, {9},",
                     floor.dAngle, floor.iSBeam, floor.dSbang, floor.dSbuw, floor.strDir,
                     ConvertTool.BoolString(floor.bProj), floor.strDesc, "NO", "NO", floor.strGroup);
             }

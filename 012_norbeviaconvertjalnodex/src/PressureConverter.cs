@@ -173,7 +173,7 @@ namespace norbevia.convert.jalnodex
             {
                 if (pressure.strLType == "FACE")
                 {
-                    pressureStr += String.Format("{0}, {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}, {9}, {10}, {11}\n",
+                    pressureStr += String.Format(new CultureInfo("en-US"), "{0}, {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}, {9}, {10}, {11}\n",
                         pressure.strLType, pressure.strDir, pressure.dVx, pressure.dVy, pressure.dVz,
                         ConvertTool.BoolString(pressure.bProj),
                         pressure.dPU, pressure.dP1, pressure.dP2, pressure.dP3, pressure.dP4, pressure.strGroup);
@@ -182,7 +182,7 @@ namespace norbevia.convert.jalnodex
                 {
                     // dP3 and dP4 are not written for EDGE. The column count must match the EDGE
                     // branch in ImportData.
-                    pressureStr += String.Format("{0}, {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}, {9}\n",
+                    pressureStr += String.Format(new CultureInfo("en-US"), "{0}, {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}, {9}\n",
                         pressure.strLType, pressure.nEdge, pressure.strDir, pressure.dVx, pressure.dVy, pressure.dVz,
                         pressure.dPU, pressure.dP1, pressure.dP2, pressure.strGroup);
                 }
@@ -197,13 +197,13 @@ namespace norbevia.convert.jalnodex
             {
                 // PLANE has no load type column and no projection flag, matching its ImportData
                 // branch.
-                pressureStr += String.Format("{0}, {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}\n",
+                pressureStr += String.Format(new CultureInfo("en-US"), "{0}, {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}\n",
                         pressure.nEdge, pressure.strDir, pressure.dVx, pressure.dVy, pressure.dVz,
                         pressure.dPU, pressure.dP1, pressure.dP2, pressure.strGroup);
             }
             else if (pressure.strEtyp == "SOLID")
             {
-                pressureStr += String.Format("{0}, {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}, {9}, {10}, {11}\n",
+                pressureStr += String.Format(new CultureInfo("en-US"), "{0}, {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}, {9}, {10}, {11}\n",
                         pressure.nEdge, pressure.strDir, pressure.dVx, pressure.dVy, pressure.dVz,
                         ConvertTool.BoolString(pressure.bProj),
                         pressure.dPU, pressure.dP1, pressure.dP2, pressure.dP3, pressure.dP4, pressure.strGroup);
