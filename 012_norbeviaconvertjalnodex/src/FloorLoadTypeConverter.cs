@@ -81,7 +81,7 @@ namespace norbevia.convert.jalnodex
             // A slot is written only when it has a case name and a load that is not zero.
             if (floor.strCase1.Length > 0 && Math.Abs(floor.dLoad1) > 1e-12)
             {
-                strValue += string.Format("{0}, {1}, {2}",
+                strValue += string.Format(CultureInfo.InvariantCulture, "{0}, {1}, {2}",
                     floor.strCase1, floor.dLoad1, ConvertTool.BoolString(floor.bSub1));
             }
 
@@ -92,7 +92,7 @@ namespace norbevia.convert.jalnodex
                     strValue += ", ";
                 }
 
-                strValue += string.Format("{0}, {1}, {2}",
+                strValue += string.Format(CultureInfo.InvariantCulture, "{0}, {1}, {2}",
                     floor.strCase2, floor.dLoad2, ConvertTool.BoolString(floor.bSub2));
             }
 
@@ -103,7 +103,7 @@ namespace norbevia.convert.jalnodex
                     strValue += ", ";
                 }
 
-                strValue += string.Format("{0}, {1}, {2}",
+                strValue += string.Format(CultureInfo.InvariantCulture, "{0}, {1}, {2}",
                     floor.strCase3, floor.dLoad3, ConvertTool.BoolString(floor.bSub3));
             }
 
@@ -114,7 +114,7 @@ namespace norbevia.convert.jalnodex
                     strValue += ", ";
                 }
 
-                strValue += string.Format("{0}, {1}, {2}",
+                strValue += string.Format(CultureInfo.InvariantCulture, "{0}, {1}, {2}",
                     floor.strCase4, floor.dLoad4, ConvertTool.BoolString(floor.bSub4));
             }
 
