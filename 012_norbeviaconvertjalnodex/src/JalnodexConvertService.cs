@@ -4,6 +4,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
 using System.Text;
+using System.Text.RegularExpressions;
 using BELSAZO.Common.Geometry3D;
 using Norbevia.DataBase.Jalnodex;
 using BELSAZO.Common.Types;
@@ -1031,10 +1032,10 @@ namespace norbevia.convert.jalnodex
 
             foreach (Element lineElement in intersectPoints.Keys)
             {
-                // Points are sorted lexicographically by x, then y, then z, not by distance from
-                // nodeId1. For an element running from high x to low x the inserted nodes come out
-                // in reverse order relative to the element direction.
-                List<Point3D> lsOrderedPt = intersectPoints[lineElement].OrderBy(n => n.x).ThenBy(n => n.y).ThenBy(n=>n.z).ToList();
+                // Points are sorted by their distance from nodeId1, so the inserted nodes follow
+                // the element direction.
+                Point3D startPt = ((Node)nodePool.GetObjectByValue(((Element)elementPool.GetObjectByValue(lineElement.ID)).nodeId1)).ToPoint3D();
+                List<Point3D> lsOrderedPt = intersectPoints[lineElement].OrderBy(n => n.Distance(startPt)).ToList();
                 List<int> lsOrderedNodeId = new List<int> { ((Element)elementPool.GetObjectByValue(lineElement.ID)).nodeId1 };
                 for (int i = 0; i < lsOrderedPt.Count; i++)
                 {
@@ -1283,8 +1284,7 @@ namespace norbevia.convert.jalnodex
                 ArrayList addEleID = new ArrayList();
                 List<Node> lsAllNode = new List<Node>() { (Node)nodePool.GetObjectByValue(((Element)elementPool.GetObjectByValue(member.nElemK)).nodeId1), (Node)nodePool.GetObjectByValue(((Element)elementPool.GetObjectByValue(member.nElemK)).nodeId2) };
                 lsAllNode.AddRange(lsMidNode);
-                // Sorted by X, then Y, then Z, the same lexicographic rule used when splitting
-                // intersecting lines.
+                // Sorted by X, then Y, then Z.
                 List<Node> lsOrderedNode = lsAllNode.OrderBy(n => n.X).ThenBy(n => n.Y).ThenBy(n=>n.Z).ToList();
                 if (lsOrderedNode.Count <= 2)
                     continue;
@@ -1413,8 +1413,8 @@ namespace norbevia.convert.jalnodex
 
         /// <summary>
         /// Copies host-application references (AppRef) onto the imported objects by matching each
-        /// object's record key. Materials, sections, thicknesses, nodes, elements, frame releases
-        /// and load-to-mass use the numeric ID; cases, combinations, floor-load types and load
+        /// object's record key. Thicknesses, nodes, elements, frame releases and load-to-mass use
+        /// the numeric ID; materials, sections, cases, combinations, floor-load types and load
         /// groups use the name; the per-case loads and floor loads use GetRefKey; rigid links use
         /// the main node id. Objects with no record keep their ForeignID.
         /// </summary>
@@ -1426,18 +1426,18 @@ namespace norbevia.convert.jalnodex
             RefRecord tempRecord = null;
 
             recordPool = RefRecordService.INST.FindRecordPool("*MATERIAL");
-            foreach (IJalnodexObject matlData in convertPool["*MATERIAL"].DataPool.Keys)
+            foreach (Material matlData in convertPool["*MATERIAL"].DataPool.Keys)
             {
-                if (recordPool.FindData(matlData.ID.ToString(), ref tempRecord))
+                if (recordPool.FindData(matlData.strName, ref tempRecord))
                 {
                     matlData.ForeignID = tempRecord.AppRef;
                 }
             }
 
             recordPool = RefRecordService.INST.FindRecordPool("*SECTION");
-            foreach (IJalnodexObject sectData in convertPool["*SECTION"].DataPool.Keys)
+            foreach (Section sectData in convertPool["*SECTION"].DataPool.Keys)
             {
-                if (recordPool.FindData(sectData.ID.ToString(), ref tempRecord))
+                if (recordPool.FindData(sectData.strFullName, ref tempRecord))
                 {
                     sectData.ForeignID = tempRecord.AppRef;
                 }
@@ -1478,10 +1478,9 @@ namespace norbevia.convert.jalnodex
                         if (jalnodexRef.Length == 3)
                         {
                             eleData.JustLine = jalnodexRef[0];
-                            // The offsets are separated by "-", so a negative value such as -0.10
-                            // adds extra fields. The count is then no longer four, and that end's
-                            // offsets are silently left unchanged.
-                            string[] tempOffset = jalnodexRef[1].Split('-');
+                            // The offsets are separated by "-". Only a "-" after a digit separates,
+                            // so a negative value such as -0.10 keeps its sign.
+                            string[] tempOffset = Regex.Split(jalnodexRef[1], "(?<=[0-9])-");
                             if (tempOffset.Length == 4)
                             {
                                 eleData.StartOffset[0] = Double.Parse(tempOffset[0]);
@@ -1489,7 +1488,7 @@ namespace norbevia.convert.jalnodex
                                 eleData.StartOffset[2] = Double.Parse(tempOffset[2]);
                                 eleData.EC1 = Double.Parse(tempOffset[3]);
                             }
-                            tempOffset = jalnodexRef[2].Split('-');
+                            tempOffset = Regex.Split(jalnodexRef[2], "(?<=[0-9])-");
                             if (tempOffset.Length == 4)
                             {
                                 eleData.EndOffset[0] = Double.Parse(tempOffset[0]);

@@ -101,6 +101,25 @@ namespace norbevia.convert.jalnodex.Tests
             Assert.Equal(text, Export(again));
         }
 
+        [Fact]
+        public void RefRecordsReadBackOntoTheImportedModel()
+        {
+            RefRecordService.INST.Clear();
+            JalnodexConvertService model = Import(ModelText);
+            model.FindMatl(2).ForeignID = "host-Q345";
+            Element beam = model.FindElement(1);
+            beam.JustLine = "TOP";
+            beam.StartOffset[2] = -0.1;
+            beam.EndOffset[0] = -0.25;
+            model.CheckExportRefRecords();
+
+            JalnodexConvertService again = Import(ModelText);
+            again.CheckImportRefRecords();
+            Assert.Equal("host-Q345", again.FindMatl(2).ForeignID);
+            Assert.Equal(new[] { 0, 0, -0.1 }, again.FindElement(1).StartOffset);
+            Assert.Equal(new[] { -0.25, 0, 0 }, again.FindElement(1).EndOffset);
+        }
+
         [Theory]
         [InlineData("8.9.0", "1, VALUE, 1, YES, 0.2, 0, NO, 0, 0")]
         [InlineData("8.3.6", "1, VALUE, YES, 0.2, 0, NO, 0, 0")]
