@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Text;
 using System.Collections.Specialized;
+using System.Globalization;
 
 using BELSAZO.Common;
 using Norbevia.DataBase.Jalnodex;
@@ -137,7 +138,7 @@ namespace norbevia.convert.jalnodex
             // line are comma separated, and none follows the last one.
             for (int nIndex = 0; nIndex < nCount; nIndex++)
             {
-                strExportLine = strExportLine + string.Format("{0}, {1}, {2}",
+                strExportLine = strExportLine + string.Format(CultureInfo.InvariantCulture, "{0}, {1}, {2}",
                                                         loadComb.strAnaType[nIndex],
                                                         loadComb.strCaseName[nIndex],
                                                         loadComb.dFactor[nIndex]);
