@@ -154,7 +154,7 @@ namespace norbevia.convert.jalnodex
 
                     for (int nStep = 0; nStep < caseNum; nStep++)
                     {
-                        exportLine += string.Format("{0}, {1}", load.caseName[nStep], load.FactorValue[nStep]);
+                        exportLine += string.Format(CultureInfo.InvariantCulture, "{0}, {1}", load.caseName[nStep], load.FactorValue[nStep]);
                         nIndexID++;
 
                         // Writes five pairs per line; 12 cases give lines of 5, 5 and 2.
