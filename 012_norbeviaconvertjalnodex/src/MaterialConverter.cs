@@ -134,7 +134,7 @@ namespace norbevia.convert.jalnodex
       if (material.strName.Length > 16)
         material.strName = material.strName.Substring(0, 16);
 
-      string exportLine = string.Format("{0}, {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}, {9}, ",
+      string exportLine = string.Format(new CultureInfo("en-US"), "{0}, {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}, {9}, ",
                 material.ID, material.matType, material.strName, material.dSpheat, material.dHeatco,
                 material.dPlast, material.cTunit, material.bMass ? "YES" : "NO", material.dDampRatio,
                 material.m_Mat1.DBTypoe());
@@ -147,7 +147,7 @@ namespace norbevia.convert.jalnodex
       }
       else
       {
-        exportLine += string.Format("{0} , {1}, {2}, {3},{4}",
+        exportLine += string.Format(new CultureInfo("en-US"), "{0} , {1}, {2}, {3},{4}",
                  material.m_Mat1.dElast,
                  material.m_Mat1.dPoisn,
                  material.m_Mat1.dThermal,
@@ -170,7 +170,7 @@ namespace norbevia.convert.jalnodex
         }
         else
         {
-          exportLine += string.Format("2, {0} , {1}, {2}, {3},{4}\n",
+          exportLine += string.Format(new CultureInfo("en-US"), "2, {0} , {1}, {2}, {3},{4}\n",
                    material.m_Mat2.dElast,
                    material.m_Mat2.dPoisn,
                    material.m_Mat2.dThermal,

@@ -1,9 +1,11 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Text;
+using System.Threading;
 using Norbevia.DataBase.Jalnodex;
 using Xunit;
 
@@ -99,6 +101,18 @@ namespace norbevia.convert.jalnodex.Tests
 
             JalnodexConvertService again = Import(text);
             Assert.Equal(text, Export(again));
+
+            // A decimal-comma culture writes the same text.
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+            try
+            {
+                Assert.Equal(text, Export(Import(text)));
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
+            }
         }
 
         [Fact]
