@@ -538,7 +538,7 @@ namespace norbevia.convert.jalnodex
                 m_ModulationFactor.GetHashCode() +
                 m_ElecLevelType.GetHashCode() +
                 m_columnDist.GetHashCode() +
-                m_defaultSect.GetHashCode() +
+                (m_defaultSect == null ? 0 : m_defaultSect.GetHashCode()) +
                 m_defaultThick.GetHashCode();
         }
 
@@ -623,9 +623,9 @@ namespace norbevia.convert.jalnodex
             {
                 return false;
             }
-            // Compared through the string's own Equals, so case and spacing of the section name
+            // Compared through string.Equals, so case and spacing of the section name
             // matter.
-            if (!m_defaultSect.Equals(p.m_defaultSect))
+            if (!string.Equals(m_defaultSect, p.m_defaultSect))
             {
                 return false;
             }
