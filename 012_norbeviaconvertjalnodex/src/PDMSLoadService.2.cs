@@ -78,9 +78,12 @@ namespace norbevia.convert.jalnodex
 
             if (oneLdComb.m_arrCase.Count > 0)
             {
-                // Drops the first sign character. For example, "+1.2*DL-1.4*LL" becomes
-                // "1.2*DL-1.4*LL", and if the first ratio is negative its "-" is dropped too.
-                oneLdComb.m_StrDetail = oneLdComb.m_StrDetail.Remove(0, 1);
+                // Drops a leading "+" sign. For example, "+1.2*DL-1.4*LL" becomes
+                // "1.2*DL-1.4*LL", and if the first ratio is negative its "-" is kept.
+                if (oneLdComb.m_StrDetail.StartsWith("+"))
+                {
+                    oneLdComb.m_StrDetail = oneLdComb.m_StrDetail.Remove(0, 1);
+                }
 
                 // The detail string is the duplicate key. Two combinations with the same cases,
                 // ratios and order count as one, whatever their index.
