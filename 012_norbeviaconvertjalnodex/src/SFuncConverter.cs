@@ -39,8 +39,8 @@ public class SFuncConverter : AbsNorbeviaConverter
 		strFuncids = ConvertTool.SplitAndTrim(lineStrList[1], ",");
 		
 		newFunc.p_strCodeName = strFuncids[0];
-		// For codes other than these two, only the code name is read from this line.
-		if (newFunc.IsCH2001())
+		// For codes other than these, only the code name is read from this line.
+		if (newFunc.IsCH2001() || newFunc.IsCH2010())
 		{
 			newFunc.p_nGroup = ConvertTool.ParseInt(strFuncids[1]);
 			newFunc.p_strLieDu = strFuncids[2];
@@ -105,13 +105,13 @@ public class SFuncConverter : AbsNorbeviaConverter
 		if (sfunc == null)
 			return;		
 		
-		string output = string.Format("FUNC={0}, {1}, {2}, {3}, {4}, {5}, {6}\n"
+		string output = string.Format(System.Globalization.CultureInfo.InvariantCulture, "FUNC={0}, {1}, {2}, {3}, {4}, {5}, {6}\n"
 			, sfunc.p_strName, sfunc.p_nType, sfunc.p_nMethod, sfunc.p_dScale_Max
 			, sfunc.p_dGRAV, sfunc.p_dDR, sfunc.p_strDes);
 		
 		if (sfunc.IsCH2001())
 		{
-			output += string.Format("{0}, {1}, {2}, {3}, {4}, {5}, {6}\n"
+			output += string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0}, {1}, {2}, {3}, {4}, {5}, {6}\n"
 				, sfunc.p_strCodeName
 				, sfunc.p_nGroup
 				, sfunc.GetLieDu()
@@ -119,14 +119,14 @@ public class SFuncConverter : AbsNorbeviaConverter
 		}
 		else if (sfunc.IsCHSH2003())
 		{
-			output += string.Format("{0}, {1}, {2}, {3}, {4}, {5}\n"
+			output += string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0}, {1}, {2}, {3}, {4}, {5}\n"
 				, sfunc.p_strCodeName
 				, sfunc.p_strLieDu
 				, sfunc.p_strSite, sfunc.p_strbFreQuent, sfunc.p_dDesignT, sfunc.p_dDesignR);
 		}
 		else if (sfunc.IsCH2010())
 		{
-			output += string.Format("{0}, {1}, {2}, {3}, {4}, {5}, {6}\n"
+			output += string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0}, {1}, {2}, {3}, {4}, {5}, {6}\n"
 				, sfunc.p_strCodeName, sfunc.p_nGroup, sfunc.GetLieDu(), sfunc.p_strSite, sfunc.p_strbFreQuent, sfunc.p_dDesignT, sfunc.p_dDesignR);
 		}		
 		else
@@ -140,7 +140,7 @@ public class SFuncConverter : AbsNorbeviaConverter
         for (int i = 0; i < iMaxCount; ++i)
 		{
 			// Each value has eight decimal places. For example, 0.5 is written as 0.50000000.
-			output += string.Format("      {0:F8},    {1:F8},", sfunc.p_FuncValueData[i].Key, sfunc.p_FuncValueData[i].Value);
+			output += string.Format(System.Globalization.CultureInfo.InvariantCulture, "      {0:F8},    {1:F8},", sfunc.p_FuncValueData[i].Key, sfunc.p_FuncValueData[i].Value);
 			iWriteCount++;
 			// Writes two pairs per line. The last pair always closes its line, even when it is
 			// alone. The trailing comma is trimmed before the newline.
@@ -151,7 +151,7 @@ public class SFuncConverter : AbsNorbeviaConverter
 				output += "\n";
 			}
 		}
-        modelBuilder.AppendFormat(new System.Globalization.CultureInfo("en-US"), output);
+        modelBuilder.Append(output);
 	}
 	#endregion
 
