@@ -127,7 +127,7 @@ namespace norbevia.convert.jalnodex
             }
             // Damping is always written as NO, so no damping line is emitted even if one was read.
             data.p_strbDamp = "NO";
-            string lines = String.Format("NAME={0}, {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}\n",
+            string lines = String.Format(System.Globalization.CultureInfo.InvariantCulture, "NAME={0}, {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}\n",
                 data.p_strName, data.p_strDir, data.p_dRotAngle, data.p_dScale,
                 data.p_dPmft, data.p_strbDamp, data.p_strbEcc, data.p_strInterp,
                 data.p_strDes);
@@ -165,13 +165,13 @@ namespace norbevia.convert.jalnodex
 
             if (data.p_strbEcc.Contains("YES"))
             {
-                lines += string.Format("{0}, {1}, {2}\n",
+                lines += string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0}, {1}, {2}\n",
                     data.m_nSMETHOD, data.m_strAUTOE, data.m_dECC);
 
                 StringBuilder eccLineBuilder = new StringBuilder();
                 foreach (KeyValuePair<string, double> pair in data.m_EcList)
                 {
-                    eccLineBuilder.AppendFormat("{0}, {1},", pair.Key, pair.Value);
+                    eccLineBuilder.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0}, {1},", pair.Key, pair.Value);
                 }
                 if (eccLineBuilder.Length > 0)
                 {
@@ -181,9 +181,8 @@ namespace norbevia.convert.jalnodex
                 }
             }
 
-            // The assembled text is used as a format string, so a brace in a name or description
-            // would make AppendFormat throw.
-            modelBuilder.AppendFormat(new System.Globalization.CultureInfo("en-US"), lines);
+            // The assembled text is appended as is.
+            modelBuilder.Append(lines);
         }
         /// <summary>
         /// Get Count
