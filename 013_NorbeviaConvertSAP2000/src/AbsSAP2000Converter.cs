@@ -361,11 +361,14 @@ namespace Norbevia.Convert.SAP2000
                 else
                 {
                     nextValuePos = strTempData.IndexOf("   ", equalPos);
-                    // With no three-space gap, the value runs to the end of the string but its
-                    // last character is cut off.
+                    // With no three-space gap, the value runs to the end of the string.
                     if (nextValuePos < equalPos)
+                    {
                         nextValuePos = strTempData.Length - 1;
-                    strValue = strTempData.Substring(equalPos + 1, nextValuePos - equalPos - 1);
+                        strValue = strTempData.Substring(equalPos + 1);
+                    }
+                    else
+                        strValue = strTempData.Substring(equalPos + 1, nextValuePos - equalPos - 1);
                 }
 
                 strKey = strKey.Trim();
