@@ -93,14 +93,11 @@ namespace Norbevia.Convert.SAP2000
                 Node nd = new Node();
                 
                 nd.ID = m_iNodeKey;
-                // Special cylindrical joints keep zero coordinates. Cylindrical values are stored
-                // as X, Y and Z without conversion.
-                if (map["SpecialJt"] == "No")
-                {
-                    nd.X = ConvertTool.ParseDouble((map.ContainsKey("GlobalX")) ? map["GlobalX"] : map["XorR"]);
-                    nd.Y = ConvertTool.ParseDouble((map.ContainsKey("GlobalY")) ? map["GlobalY"] : map["Y"]);
-                    nd.Z = ConvertTool.ParseDouble((map.ContainsKey("GlobalZ")) ? map["GlobalZ"] : map["Z"]);
-                }
+                // Special and other cylindrical joints alike prefer the Global columns. Cylindrical
+                // values are stored as X, Y and Z without conversion.
+                nd.X = ConvertTool.ParseDouble((map.ContainsKey("GlobalX")) ? map["GlobalX"] : map["XorR"]);
+                nd.Y = ConvertTool.ParseDouble((map.ContainsKey("GlobalY")) ? map["GlobalY"] : map["Y"]);
+                nd.Z = ConvertTool.ParseDouble((map.ContainsKey("GlobalZ")) ? map["GlobalZ"] : map["Z"]);
 
                 m_NodeMap.Add(map["Joint"], m_iNodeKey);
                 this.UnitConvert(ref nd);
