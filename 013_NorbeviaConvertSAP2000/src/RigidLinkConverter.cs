@@ -19,6 +19,7 @@ namespace Norbevia.Convert.SAP2000
         private StringBuilder m_sAssign = new StringBuilder();
 
         private Dictionary<String, String> m_mapLinkProp = new Dictionary<string, string>();
+        private Dictionary<String, Int32> m_mapLinkID = new Dictionary<string, int>();
 
         private Int32 m_nCurDataCount = 0;
         private Int32 m_nCurRealCount = 0;
@@ -71,9 +72,9 @@ namespace Norbevia.Convert.SAP2000
                     if (CurRigidlink != null)
                     {
                         // Links get IDs 1, 2, ... in row order. Assign finds a link by its Link
-                        // number, so the two match only when connectivity rows are numbered the
-                        // same way.
+                        // label through m_mapLinkID, whatever the labels are.
                         CurRigidlink.ID = this.Count + 1;
+                        m_mapLinkID[GetMapStringValueByStringKey("Link", SplitAndTrimByS2KFormat(strText))] = CurRigidlink.ID;
                         this.Add(CurRigidlink);
                     }
                 }
@@ -255,7 +256,8 @@ namespace Norbevia.Convert.SAP2000
             for (int i = 0; i < arrLine.Count; i++)
             {
                 Dictionary<String, String> mapTable = SplitAndTrimByS2KFormat(arrLine[i]);
-                Rigidlink CurRigid = GetByID(GetMapIntValueByStringKey("Link", mapTable));
+                Int32 nID;
+                Rigidlink CurRigid = m_mapLinkID.TryGetValue(GetMapStringValueByStringKey("Link", mapTable), out nID) ? GetByID(nID) : null;
 
                 if (CurRigid != null)
                 {
