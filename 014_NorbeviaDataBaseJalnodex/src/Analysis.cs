@@ -44,7 +44,7 @@ namespace Norbevia.DataBase.Jalnodex
             this.m_nType = 1;
             this.m_nMethod = 0;
             this.m_dScale_Max = 1.0;
-            this.m_dGRAV = 9.086;
+            this.m_dGRAV = 9.806;
             this.m_dDR = 0.999;
             this.m_strDes = "";
             this.m_strCodeName = "CH2001";
@@ -697,7 +697,7 @@ namespace Norbevia.DataBase.Jalnodex
         public bool GeneratSpldInfo(string StrQuakeDirection, double dDiscoefficient)
         {
 			this.p_strName = StrQuakeDirection;
-            this.p_arrFuncName.Add("China(GB50011 - 01)");
+            this.p_arrFuncName.Add("China(GB50011-01)");
 			if(StrQuakeDirection == "EY")
             {
 				this.p_dRotAngle = 90;
