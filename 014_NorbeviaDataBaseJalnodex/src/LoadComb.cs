@@ -4,7 +4,7 @@ namespace Norbevia.DataBase.Jalnodex
 {
     /// <summary>
     /// A load combination. The case names, analysis types and factors are parallel arrays, and the
-    /// copy constructor shares those arrays instead of copying them.
+    /// copy constructor makes its own copies of those arrays.
     /// </summary>
     public class LoadComb : IJalnodexObject
     {
@@ -42,9 +42,9 @@ namespace Norbevia.DataBase.Jalnodex
             bEs = lc.bEs;
             nType = lc.nType;
             strDesc = lc.strDesc;
-            strAnaType = lc.strAnaType;
-            strCaseName = lc.strCaseName;
-            dFactor = lc.dFactor;
+            strAnaType = lc.strAnaType == null ? null : (string[])lc.strAnaType.Clone();
+            strCaseName = lc.strCaseName == null ? null : (string[])lc.strCaseName.Clone();
+            dFactor = lc.dFactor == null ? null : (double[])lc.dFactor.Clone();
             Status = lc.Status;
         }
 
