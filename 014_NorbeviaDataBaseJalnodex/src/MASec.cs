@@ -281,8 +281,8 @@ namespace Norbevia.DataBase.Jalnodex
 			double num3 = 0.0;
 			double num4 = 0.0;
 			this.GetSectOffsetFromCentroid(ref num, ref num2, ref num3, ref num4);
-			dx = (num + num2) / 2.0;
-			dy = (num3 + num4) / 2.0;
+			dx = (num + num3) / 2.0;
+			dy = (num2 + num4) / 2.0;
 			return true;
 		}
 
@@ -299,6 +299,8 @@ namespace Norbevia.DataBase.Jalnodex
 			this.Offtype = "RT";
 			this.dHOff_I = dz;
 			this.dVOff_I = dy;
+			this.dHOff_J = dz;
+			this.dVOff_J = dy;
 			this.iHorz = 1;
 			this.iVert = 1;
 		}
