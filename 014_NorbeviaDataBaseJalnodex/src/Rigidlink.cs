@@ -40,8 +40,8 @@ namespace Norbevia.DataBase.Jalnodex
         }
 
         /// <summary>
-        /// The Count mismatch always returns -1, whichever side is larger. The sub-nodes are then
-        /// checked one way, as a set. The main node and the group are not compared.
+        /// A Count mismatch orders by Count. The sub-nodes are then compared as sets, by the smallest
+        /// node that only one side holds. The main node and the group are not compared.
         /// </summary>
         public override int CompareTo(object obj)
         {
@@ -53,16 +53,29 @@ namespace Norbevia.DataBase.Jalnodex
 
             // Count 비교
             if (lstSubNodeK.Count != rigidlink.lstSubNodeK.Count)
-                return -1;
+                return lstSubNodeK.Count.CompareTo(rigidlink.lstSubNodeK.Count);
 
             // Contains 비교
+            int? nMin = null;
+            int nSign = 0;
             foreach (int nNodeK in rigidlink.lstSubNodeK)
             {
-                if (lstSubNodeK.Contains(nNodeK) == false)
-                    return 1;
+                if (lstSubNodeK.Contains(nNodeK) == false && (nMin == null || nNodeK < nMin))
+                {
+                    nMin = nNodeK;
+                    nSign = 1;
+                }
+            }
+            foreach (int nNodeK in lstSubNodeK)
+            {
+                if (rigidlink.lstSubNodeK.Contains(nNodeK) == false && (nMin == null || nNodeK < nMin))
+                {
+                    nMin = nNodeK;
+                    nSign = -1;
+                }
             }
 
-            return 0;
+            return nSign;
         }
     }
 }

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Linq;
 using Norbevia.DataBase.Jalnodex;
 using norbevia.convert;
@@ -38,6 +39,20 @@ namespace Norbevia.DataBase.Jalnodex.Tests
             Assert.Throws<ArgumentException>(() => pool.Add(new Element(7, ElementType.BEAM, 1, 2, 10, 11, 0), 7));
             Assert.True(beam.IsLineElem());
             Assert.False(plate.IsLineElem());
+        }
+
+        [Fact]
+        public void RigidLinksAreFoundWhateverTheirSubNodes()
+        {
+            var pool = new NorbeviaDataPool();
+            var links = new[] { new Rigidlink(1, new List<int> { 5, 6 }, "111111"), new Rigidlink(2, 7),
+                new Rigidlink(3, new List<int> { 4, 6 }, "111111"), new Rigidlink(4, 8) };
+            foreach (var link in links)
+                pool.Add(link, link.ID);
+
+            Assert.All(links, link => Assert.True(pool.ContainsKey(link)));
+            // The same DOF and sub-nodes under another main node: the pool takes it for the same link.
+            Assert.True(pool.ContainsKey(new Rigidlink(9, 7)));
         }
 
         [Fact]
