@@ -30,8 +30,8 @@ namespace Norbevia.DataBase.Std
 		//
 		public IsolatedFooting(IsolatedFooting oFooting)
 		{
-			// This copy leaves the location null, and leaves the point unset; callers must assign
-			// Location before using it.
+			// The location is copied, so the copy owns its own point.
+			m_oPoint		= new PointXYZ(ref oFooting.m_oPoint);
 			m_lID			= oFooting.m_lID;
 			m_eAction		= oFooting.m_eAction;
 			m_dAngle		= oFooting.m_dAngle;
