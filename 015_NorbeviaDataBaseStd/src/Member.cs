@@ -42,7 +42,10 @@ namespace Norbevia.DataBase.Std
 			m_sRelease2		= oMember.m_sRelease2;
 			// The list is new but holds the same ElementLink objects as the source.
 			m_aElements		= new ArrayList();
-			// Angle, material and section are not copied and stay at their defaults.
+			// Angle, material and section are copied by value.
+			m_dAngle		= oMember.m_dAngle;
+			m_lMaterialID	= oMember.m_lMaterialID;
+			m_lSectionID	= oMember.m_lSectionID;
 			foreach(ElementLink oElement in oMember.m_aElements)
 			{
 				m_aElements.Add(oElement);
