@@ -89,8 +89,8 @@ namespace Norbevia.DataBase.Std
 		public override int GetHashCode()
 		{
 			
-			// return the base ID for comparison of different node
-			return m_lID.GetHashCode()  ^ m_oPoint.GetHashCode() ;
+			// return the point hash, matching the point-based Equals
+			return m_oPoint.GetHashCode() ;
 		}
 	}
 }
