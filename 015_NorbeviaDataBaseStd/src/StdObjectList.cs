@@ -85,6 +85,7 @@ namespace Norbevia.DataBase.Std
             {
                 strType = "GROUP";
                 strGroup = strMembText.Trim();
+                return true;
             }
 
             // A keyword type stores the whole trimmed text, so later checks use StartsWith and not

@@ -29,6 +29,8 @@ namespace Norbevia.DataBase.Std.Tests
             Assert.True(list.ReadMemblist("ALL"));
             Assert.True(list.IsAllType());
             Assert.Empty(list.ArKeys);
+            Assert.True(list.ReadMemblist("_FLOOR1"));     // a group name
+            Assert.True(list.IsGroupType());
             Assert.True(list.ReadNodelist(new[] { "X", "2", "TO", "3" }, 1, 4));
             Assert.True(list.IsJointType());
             Assert.Equal(new[] { 2, 3 }, list.ArKeys.ToArray());
