@@ -137,6 +137,9 @@ public class ConverterDialogTests : IDisposable
         Assert.Equal(new object[] { "GZ", -8.0, -8.0 }, new object[] { beam.strDir, beam.dVal1, beam.dVal2 });
         FloorLoad area = (FloorLoad)sap.GetAreaLoadMgr().Get(1);
         Assert.Equal(new object[] { "GZ", 1.5 }, new object[] { area.strDir, area.dAngle });
+        // The slab's floor load type has a DL and an LL case: each comes back as its own load.
+        Assert.Equal(new[] { "DL -2", "LL -3" }, Enumerable.Range(1, sap.GetAreaLoadMgr().Count).Select(i => (FloorLoad)sap.GetAreaLoadMgr().Get(i))
+            .Where(l => l.iDist == 2).Select(l => FormattableString.Invariant($"{l.strGroup} {l.dAngle}")).OrderBy(t => t));
     }
 
     [Theory]

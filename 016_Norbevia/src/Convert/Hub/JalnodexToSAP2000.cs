@@ -160,7 +160,7 @@ namespace Norbevia.Convert.Hub
                 { 
                     m_Elem.strGroup = "Frame" + item.ID.ToString();
                 }
-                SAP2000Converter.GetElementMgr().Add(item);
+                SAP2000Converter.GetElementMgr().Add(m_Elem);
             }
         }
 
@@ -236,6 +236,15 @@ namespace Norbevia.Convert.Hub
                 }
             }
         }
+        private FloorLoad AddAndCopyFloorLoad(SAP2000ConvertService SAP2000Converter, FloorLoad flrLoad, FloorLoad m_flrLoad)
+        {
+            SAP2000Converter.GetAreaLoadMgr().Add(m_flrLoad);
+            FloorLoad next = new FloorLoad(flrLoad.strName, flrLoad.iDist, flrLoad.dAngle, flrLoad.iSBeam, flrLoad.dSbang, flrLoad.dSbuw, flrLoad.strDir,
+                                                                        flrLoad.bProj, flrLoad.strDesc, flrLoad.strGroup, ref flrLoad.lstKey);
+            next.ID = SAP2000Converter.GetAreaLoadMgr().Count + 1;
+            return next;
+        }
+
         private void ConvertAreaLoad(JalnodexConvertService JalnodexMgr, ref SAP2000ConvertService SAP2000Converter)
         {
             NorbeviaDataPool FloorLoadPool = JalnodexMgr.GetFloorLoadPool();
@@ -256,26 +265,32 @@ namespace Norbevia.Convert.Hub
                     FloorLoad m_flrLoad = new FloorLoad(flrLoad.strName, flrLoad.iDist, flrLoad.dAngle, flrLoad.iSBeam, flrLoad.dSbang, flrLoad.dSbuw, flrLoad.strDir,
                                                                                 flrLoad.bProj, flrLoad.strDesc, flrLoad.strGroup, ref flrLoad.lstKey);
                     m_flrLoad.ID = SAP2000Converter.GetAreaLoadMgr().Count + 1;
-                    // Cases are checked from 1 to 4 and each non-empty one overwrites the one
-                    // before. So one area load is added per matching type, carrying the last
-                    // non-empty case and its load.
+                    // Cases are checked from 1 to 4 and one area load is added per non-empty
+                    // case, carrying that case and its load.
+                    bool bCaseSet = false;
                     if (floorLoadtype.strCase1 != "")
                     {
                         m_flrLoad.strGroup = floorLoadtype.strCase1;
                         m_flrLoad.dAngle = floorLoadtype.dLoad1;
+                        bCaseSet = true;
                     }
                     if (floorLoadtype.strCase2 != "")
                     {
+                        if (bCaseSet) m_flrLoad = AddAndCopyFloorLoad(SAP2000Converter, flrLoad, m_flrLoad);
                         m_flrLoad.strGroup = floorLoadtype.strCase2;
                         m_flrLoad.dAngle = floorLoadtype.dLoad2;
+                        bCaseSet = true;
                     }
                     if (floorLoadtype.strCase3 != "")
                     {
+                        if (bCaseSet) m_flrLoad = AddAndCopyFloorLoad(SAP2000Converter, flrLoad, m_flrLoad);
                         m_flrLoad.strGroup = floorLoadtype.strCase3;
                         m_flrLoad.dAngle = floorLoadtype.dLoad3;
+                        bCaseSet = true;
                     }
                     if (floorLoadtype.strCase4 != "")
                     {
+                        if (bCaseSet) m_flrLoad = AddAndCopyFloorLoad(SAP2000Converter, flrLoad, m_flrLoad);
                         m_flrLoad.strGroup = floorLoadtype.strCase4;
                         m_flrLoad.dAngle = floorLoadtype.dLoad4;
                     }
