@@ -152,9 +152,9 @@ namespace Norbevia.Hub.Service
 
         public void SetCellSelectIndex(int nRow, int nCol, int nIndex)
         {
-            // An index at or past the end of the choice list, or a cell with no list, clears the
-            // text.
-            if (this[nRow, nCol].ChoiceList == null ||
+            // A negative index, an index at or past the end of the choice list, or a cell with no
+            // list, clears the text.
+            if (this[nRow, nCol].ChoiceList == null || nIndex < 0 ||
                 this[nRow, nCol].ChoiceList.Count <= nIndex)
             {
                 this[nRow, nCol].Text = string.Empty;
@@ -288,12 +288,14 @@ namespace Norbevia.Hub.Service
             // Source rows are copied one by one to consecutive rows starting at the top of the
             // current selection.
             int nTarget = Math.Max(1, this.Selections.Ranges.ActiveRange.Top);
-            int nloop = 0;
-            for (int i = nStart; i <= nEnd; i++)
+            // A target below the first source row but inside the block is copied from the bottom
+            // up, so no source row is overwritten before it is read.
+            bool bBackward = nTarget > nStart && nTarget <= nEnd;
+            for (int k = nStart; k <= nEnd; k++)
             {
+                int i = bBackward ? nStart + nEnd - k : k;
                 int nRowLv1 = i;
-                int nRowLv2 = nloop + nTarget;
-                nloop++;
+                int nRowLv2 = i - nStart + nTarget;
 
                 // The grid grows as needed so the target row exists before it is written.
                 this.RowCount = Math.Max(nRowLv2, this.RowCount);
