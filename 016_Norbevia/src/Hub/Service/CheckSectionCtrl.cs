@@ -458,9 +458,9 @@ namespace Norbevia.Hub.Service
                         // The shape of the current mapping preselects column 4 and picks the shape
                         // list for column 5. A shape outside the ten codes leaves column 5 without
                         // a list.
-                        matlGrid[rowIndex, 4].Text = jalnodexSect.strShape;
+                        matlGrid[rowIndex, 4].Text = jalnodexSect != null ? jalnodexSect.strShape : "";
 
-                        switch (jalnodexSect.strShape)
+                        switch (jalnodexSect != null ? jalnodexSect.strShape : "")
                         {
                             case "H": { matlGrid[rowIndex, 5].DataSource = ArrayH; break; }
                             case "B": { matlGrid[rowIndex, 5].DataSource = ArrayB; break; }
@@ -949,6 +949,8 @@ namespace Norbevia.Hub.Service
         {
             Midioz.Section sect = null;
             Midioz.Section orgSect = null;
+            if (MainDlg == null)
+                return;
 
             // When converting to Norbevia, the section is looked up by Norbevia name through the
             // service; otherwise it is looked up by name, then index, in the dialog's model.
