@@ -51,7 +51,7 @@ namespace Norbevia.Hub.Service
 
            
 
-            materialGrid.RowCount = storyEvelMap.Count;
+            materialGrid.RowCount = storyList.Count;
 
             if (materialGrid.RowCount >= 6)
             {
