@@ -91,7 +91,8 @@ namespace Norbevia.Hub.Service
             Section sec = GetSection();
             // Sizes are converted before saving, so the database receives target units, not mm.
             ConvertUnitLengthToDes(ref sec.m_Sect1.dSize);
-            MainDlg.AddUserSectionToDB(sec);
+            if (MainDlg != null)
+                MainDlg.AddUserSectionToDB(sec);
             Close();
         }
         private void ConvertUnitLengthToDes(ref double[] dSizes)
