@@ -702,7 +702,7 @@ namespace norbevia.util
                     // in any branch makes the whole call return false.
                     foreach (DirectoryInfo subDir in directories) 		      
                     {
-                        AppPathService.CopyFolder(subDir.FullName, dPath + "//" + subDir.Name);
+                        if (!AppPathService.CopyFolder(subDir.FullName, dPath + "//" + subDir.Name)) return false;
                     }
                     isSuccess = true;
                 }
