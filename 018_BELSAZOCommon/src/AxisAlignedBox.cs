@@ -198,6 +198,7 @@ namespace BELSAZO.Common
         {
             // The axis-aligned box becomes an oriented box with identity rotation so it can use
             // the general test.
+            if (aabb is OrientedBox) return intersects((OrientedBox)aabb);
             OrientedBox obb = new OrientedBox();
             obb.center = aabb.center;
             obb.extents = aabb.extents;
