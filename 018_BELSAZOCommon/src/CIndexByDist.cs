@@ -89,6 +89,8 @@ namespace BELSAZO.Common
         public Boolean Add(Int32 key, Point3D data)
         {
             Double dHashVal = HashVal(data);
+            if (m_pDataPool.ContainsKey(key))
+                m_SI.Delete(key);
             m_SI.Insert(key, dHashVal);
             // Stores a copy. Assigning by key overwrites any coordinate already held for that key.
             m_pDataPool[key] = new Point3D(data);
