@@ -223,8 +223,8 @@ namespace BELSAZO.Common
                     else
                         return value;
 
-                    // Stops when the next right node is again within tolerance of the distance.
-                    if (Math.Abs(pThisNode.m_dVal - distance) < 0.01)//1.0e-2
+                    // Stops when the next right node is no longer within tolerance of the distance.
+                    if (Math.Abs(pThisNode.m_dVal - distance) >= 0.01)//1.0e-2
                         return value;
                 }
 
