@@ -133,6 +133,21 @@ namespace BELSAZO.Common.Tests
             Assert.Equal(Math.PI / 2, pline.GetLength(), 6);
         }
 
+        [Fact]
+        public void ClockwiseArcTrimKeepsItsSweep()
+        {
+            // The half circle from (2,0) clockwise to (-2,0) is cut by x=0 at (0,-2); the piece
+            // left of the cut runs on clockwise from there.
+            var cut = new Polyline2D();
+            cut.AddVertex(new Point2D(0, -5));
+            cut.AddVertex(new Point2D(0, 5));
+            var pieces = new ArrayList();
+            Assert.True(GeometryEngine2D.TrimArcByPLine(new Arc2D(new Point2D(0, 0), 2, 0, -Math.PI), cut, true, ref pieces));
+            var piece = (Arc2D)Assert.Single(pieces);
+            Assert.True(piece.SttPoint.Equals(new Point2D(0, -2), 1e-9));
+            Assert.Equal(-Math.PI / 2, piece.SweepAng, 9);
+        }
+
         static Polyline2D LShape()
         {
             var pline = new Polyline2D();

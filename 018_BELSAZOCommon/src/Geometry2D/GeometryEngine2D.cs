@@ -1563,6 +1563,12 @@ namespace BELSAZO.Common.Geometry2D
 						pointList.SetDouble(i,dValue-2 * Math.PI);
 				}
 			}
+			// Clockwise keys are negated so the ascending sort follows the sweep.
+			if (!isCCW)
+			{
+				for(i=0;i<pointList.Count;i++)
+					pointList.SetDouble(i,-pointList.GetDouble(i));
+			}
 			pointList.Sort();
 			pointList.Optimize(0.000001);
 		}
