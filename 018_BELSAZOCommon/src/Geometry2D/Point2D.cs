@@ -126,9 +126,9 @@ namespace BELSAZO.Common.Geometry2D
 
         public override int GetHashCode()
         {
-            // The hash is derived from the text form, which depends on the current culture's
-            // number formatting.
-            return this.ToString().GetHashCode();
+            // Equality uses a tolerance, so any hash taken from the coordinates could differ for
+            // points that compare equal. All points therefore share one hash code.
+            return 0;
         }
 
 
