@@ -203,6 +203,7 @@ namespace BELSAZO.Common.Geometry2D
         {
             sttPoint += dist * vector;
             endPoint += dist * vector;
+            SetAxes();
         }
 
         public Seg2D Rotate(Point2D origin, double radian)
