@@ -78,6 +78,15 @@ namespace BELSAZO.Common.Tests
         }
 
         [Fact]
+        public void ShapesFromSizes()
+        {
+            // A quarter arc of radius 2 about (5,0,0) turns about its own centre.
+            var arc = new Arc3D(new Point3D(5, 0, 0), 2, 0, 90);
+            Assert.Equal(new Point3D(7, 0, 0), arc.SPoint);
+            Assert.Equal(new Point3D(5, 2, 0), arc.EPoint);
+        }
+
+        [Fact]
         public void PointOnLine3DChecksEachAxis()
         {
             double scale;

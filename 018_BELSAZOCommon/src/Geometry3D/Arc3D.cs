@@ -142,8 +142,8 @@ namespace BELSAZO.Common.Geometry3D
 
             Point3D centerLPt = Plane.GetCoord(centerPt);
             Point3D refPnt = centerLPt.OffsetX(radius);
-            Point3D startLPt = refPnt.RotateTransformByZaxis(MathTool.RAD(startAngle));
-            Point3D endLPt = centerLPt.OffsetX(radius).RotateTransformByZaxis(MathTool.RAD(endAngle));
+            Point3D startLPt = refPnt.RotateTransformByZaxis(centerLPt, MathTool.RAD(startAngle));
+            Point3D endLPt = centerLPt.OffsetX(radius).RotateTransformByZaxis(centerLPt, MathTool.RAD(endAngle));
 
             sPoint = Plane.GetCoordInGlobal(startLPt);
             ePoint = Plane.GetCoordInGlobal(endLPt);
@@ -211,8 +211,8 @@ namespace BELSAZO.Common.Geometry3D
 
             Point3D centPnt = secPlane.GetIntersectPoint(lPnts[3], vecA);
 
-            double angStart = GeometricOperations.GetAngle(Vector.PosXAxis, new Vector(centPnt, arcPnts[0]).Normalize);
-            double angEnd = GeometricOperations.GetAngle(Vector.PosXAxis, new Vector(centPnt, arcPnts[2]).Normalize);
+            double angStart = GeometricOperations.GetAngle(Vector.PosXAxis, new Vector(centPnt, lPnts[0]).Normalize);
+            double angEnd = GeometricOperations.GetAngle(Vector.PosXAxis, new Vector(centPnt, lPnts[2]).Normalize);
 
             center = Plane.GetCoordInGlobal(centPnt);
             // arcPnts[1] only fixes the circle. Start and end are the two outer points, ordered by
