@@ -33,10 +33,10 @@ namespace BELSAZO.Common.Geometry3D
                 // The angle between the two radius directions, taken in radians from the 180 *
                 // angle / PI conversion below.
                 double angle = GeometricOperations.GetAngle(new Vector(Cent,Pnt1), new Vector(Cent,Pnt2));
-                // Uses the supplement of that angle: for a 60-degree angle and radius 2,
-                // 2*PI*2*(120/360) gives about 4.19. If the angle is negative, its sign is
+                // Uses that angle directly: for a 60-degree angle and radius 2,
+                // 2*PI*2*(60/360) gives about 2.09. If the angle is negative, its sign is
                 // dropped.
-                double len = 2 * Math.PI * Radius * (180 - Math.Abs(angle) * 180 / Math.PI) / 360;
+                double len = 2 * Math.PI * Radius * (Math.Abs(angle) * 180 / Math.PI) / 360;
                 return len;
 
             }
