@@ -110,7 +110,7 @@ namespace BELSAZO.Common.Geometry3D
 
           x = PT.x - point.x; 
           y = PT.y - point.y;
-          z = PT.z - point.z;
+          z = 0;
 
 	  
 	  // A vertex equal to the point gives a zero vector. MakeUnitV then leaves it unchanged and
