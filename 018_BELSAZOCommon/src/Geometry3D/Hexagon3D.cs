@@ -17,7 +17,7 @@ namespace BELSAZO.Common.Geometry3D
             get
 			{
                 // A copy is returned so callers cannot change the stored vertices.
-                return outline.Clone();
+                return outline == null ? new Point3DList(new Point3D[0]) : outline.Clone();
 			}
         }
 
