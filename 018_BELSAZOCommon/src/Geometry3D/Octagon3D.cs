@@ -18,7 +18,7 @@ namespace BELSAZO.Common.Geometry3D
         {
             // On a wrong count, a message is shown and the object is left without a plane or
             // outline.
-            if (octaPnts == null || octaPnts.Length != 6)
+            if (octaPnts == null || octaPnts.Length != 8)
             {
                 MessageBox.Show("Error : Hexagon을 생성하기 위해서는 8개의 점이 필요합니다.");
                 return;
@@ -30,7 +30,8 @@ namespace BELSAZO.Common.Geometry3D
                 // it.
                 Plane3D plane = new Plane3D(octaPnts[0], octaPnts[1], octaPnts[2]);
 
-                if (!plane.Contain(octaPnts[3]) || !plane.Contain(octaPnts[4]) || !plane.Contain(octaPnts[5]))
+                if (!plane.Contain(octaPnts[3]) || !plane.Contain(octaPnts[4]) || !plane.Contain(octaPnts[5])
+                    || !plane.Contain(octaPnts[6]) || !plane.Contain(octaPnts[7]))
                 {
                     MessageBox.Show("Error : 8개의 점이 같은 Plane에 속하지 않습니다.");
                     return;
