@@ -58,6 +58,15 @@ namespace BELSAZO.Common.Tests
         }
 
         [Fact]
+        public void PlaneAlongALineTurnsByItsAngle()
+        {
+            // Turned 90 degrees about the line along X, the plane stands upright.
+            var plane = new Plane3D(new Point3D(0, 0, 0), new Point3D(5, 0, 0), 90.0);
+            Assert.Equal(new Vector(1, 0, 0), plane.XAxis);
+            Assert.Equal(new Vector(0, 0, 1), plane.YAxis);
+        }
+
+        [Fact]
         public void Line3DIntersectsContainsAndMeasures()
         {
             var a = new Line3D(new Point3D(0, 0, 0), new Point3D(2, 2, 2));

@@ -76,7 +76,8 @@ namespace BELSAZO.Common.Geometry3D {
                 Vector v1 = new Vector(pt1, pt2);
                 SetPlaneMapperXYPlane2P(pt1, v1);                
             }
-            RotateTransformByXaxis(pt1, MathTool.RAD(dRotAngle));
+            Plane3D rotated = RotateTransformByXaxis(pt1, MathTool.RAD(dRotAngle));
+            SetAxes(rotated.origine, rotated.xAxis, rotated.yAxis);
         }
         /// <summary>
         /// pt1 : 원점, dir : ZAxis 방향에 대한 벡터 (dRotAngle : degree), dRotAngle=0 일 시 XAxis
@@ -105,7 +106,8 @@ namespace BELSAZO.Common.Geometry3D {
             else {
                 SetPlaneMapperXYPlane2P(pt1, dir);
             }
-            RotateTransformByXaxis(pt1, MathTool.RAD(dRotAngle));
+            Plane3D rotated = RotateTransformByXaxis(pt1, MathTool.RAD(dRotAngle));
+            SetAxes(rotated.origine, rotated.xAxis, rotated.yAxis);
         }
 
 		/// <summary>
@@ -1161,7 +1163,7 @@ namespace BELSAZO.Common.Geometry3D {
 			return false;
 		}
 		public override int GetHashCode() {
-			return this.ToString().GetHashCode();
+			return (this.xAxis.Normalize.ToString() + this.yAxis.Normalize.ToString() + this.zAxis.Normalize.ToString()).GetHashCode();
 		}
 		public override string ToString() {
 			return "Origine : " + this.origine.ToString() + ", Direction Vector : " + this.zAxis.ToString() + ", xAxis : " + this.xAxis.ToString() + ", yAxis : " + this.yAxis.ToString();
