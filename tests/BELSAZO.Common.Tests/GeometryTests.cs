@@ -93,6 +93,11 @@ namespace BELSAZO.Common.Tests
             var arc = new Arc3D(new Point3D(5, 0, 0), 2, 0, 90);
             Assert.Equal(new Point3D(7, 0, 0), arc.SPoint);
             Assert.Equal(new Point3D(5, 2, 0), arc.EPoint);
+
+            // A 2 wide, 3 high rectangle from (1,1) runs round its four corners.
+            var rect = new Rectangle3D(new Plane3D(), new Point3D(1, 1, 0), 3, 2);
+            Assert.Equal(new[] { new Point3D(1, 1, 0), new Point3D(1, 4, 0), new Point3D(3, 4, 0), new Point3D(3, 1, 0) },
+                rect.Outline.ExtractToPoint3DArray());
         }
 
         [Fact]

@@ -58,10 +58,9 @@ namespace BELSAZO.Common.Geometry3D
 			Point3D left_bottom = Plane.GetCoord(basePnt);
 
 			outline.Add(left_bottom);
-			// Each offset starts from left_bottom, not from the last corner.
 			outline.Add(left_bottom.OffsetY(height));
+			outline.Add(left_bottom.OffsetY(height).OffsetX(width));
 			outline.Add(left_bottom.OffsetX(width));
-			outline.Add(left_bottom.OffsetY(-height));
 			if(isBasePntCenter)
 				outline.OffsetMe(-width/2, -height/2,0);
 			this.outline = this.Plane.GetCoordInGlobal(outline);
