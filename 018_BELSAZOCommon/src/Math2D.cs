@@ -827,7 +827,7 @@ namespace BELSAZO.Common
 			while ( i < nSide )
 			{
 				// Drops any loop that has another loop's vertex strictly inside it, keeping the
-				// inner rooms. Totals counted earlier are not reduced here.
+				// inner rooms. Totals counted earlier are reduced to match.
 				if ( nSideElem[ i ] >= 3 )
 				{
 					for ( j = 0; j < nSideElem[ i ]; j++ )
@@ -849,6 +849,8 @@ namespace BELSAZO.Common
 								yPObj = yP[ invertRelaP[ sides[ jj, k ] ] ];
 								if ( IsPointInPoly( xPObj, yPObj, nSideElem[ i ], tempX, tempY ) > 0 )
 								{
+									tempTotalP--;
+									tempTotalE -= nSideElem[ i ];
 									nSideElem[ i ] = 0;
 									break;
 								}
@@ -1068,7 +1070,7 @@ namespace BELSAZO.Common
 				double xQ, yQ;
 				while ( graph.FindNextArc( tempA, tempB, out tempC, out tempD ) )
 				{
-					int v = FindIntersection( tempXMax, yMinDist, xMinDist, yMinDist, xP[ tempC ], yP[ tempC ], xP[ tempD ], yP[ tempD ], out xQ, out yQ );
+					int v = FindIntersection( tempXMax, yMinDist, xMinDist - tempXMax, 0, xP[ tempC ], yP[ tempC ], xP[ tempD ] - xP[ tempC ], yP[ tempD ] - yP[ tempC ], out xQ, out yQ );
 					if ( 1 == v
 						&& ( xQ < xMinDist )
 						)
