@@ -173,16 +173,17 @@ namespace BELSAZO.Common
 			if (pnt1.y == pnt2.y && pnt2.y == pnt3.y)
 				return false;
 
-			// Both slopes stay 0 when either chord is horizontal. Their difference is then 0 and
-			// the method returns false, so any horizontal chord is rejected here even when the
-			// points are not collinear.
+			// The slopes are compared only when neither chord is horizontal. With a horizontal
+			// chord the points are collinear only when two of them coincide.
 			double dTemp1 = 0, dTemp2 = 0;
 			if (pnt1.y != pnt2.y && pnt2.y != pnt3.y)
 			{
 				dTemp1 = (pnt2.x - pnt1.x) / (pnt2.y - pnt1.y);
 				dTemp2 = (pnt3.x - pnt2.x) / (pnt3.y - pnt2.y);
+				if (System.Math.Abs(dTemp1 - dTemp2) < EPSILON2)
+					return false;
 			}
-			if (System.Math.Abs(dTemp1 - dTemp2) < EPSILON2)
+			else if ((pnt1.x == pnt2.x && pnt1.y == pnt2.y) || (pnt2.x == pnt3.x && pnt2.y == pnt3.y))
 				return false;
 
 			double dC1 = 2 * (pnt2.x - pnt1.x);
@@ -272,13 +273,12 @@ namespace BELSAZO.Common
 			}
 
 			// 3개 축 중 유효한 값(X1!=X2 등)으로 결과scale 도출
-			if (scale1 > 0)
+			if (!X1_X2_Equal)
 				scale = scale1;
-			if (System.Math.Abs(scale2) < MathTool.EPSILON10)
+			else if (!Y1_Y2_Equal)
+				scale = scale2;
+			else
 				scale = scale3;
-
-			// This assignment runs last, so the result is always scale2. When Y1 == Y2 that is 0.
-			scale = scale2;
 
 			return true;
 		}
@@ -1005,11 +1005,14 @@ namespace BELSAZO.Common
 				return 0;
 
 			// 2개 이하 메쉬를 순환해서 많은 메쉬가 동일한 Point를 감싸는 상황을 깔끔하게 정리
-			foreach(int PID in hashPointXs.Keys)
+			// A neighbour is checked again after its segment is pruned, so dangling chains go whole.
+			System.Collections.ArrayList arrPIDs = new System.Collections.ArrayList(hashPointXs.Keys);
+			for (int idx = 0; idx < arrPIDs.Count; idx++)
 			{
+				int PID = (int)arrPIDs[idx];
 				System.Collections.ArrayList meshIDsAroundPoints = hashMeshesAroundPoints[PID] as System.Collections.ArrayList;
 				// 이러한 경우는 있을수 없는 경우
-				if (meshIDsAroundPoints.Count == 0)
+				if (meshIDsAroundPoints == null || meshIDsAroundPoints.Count == 0)
 					hashMeshesAroundPoints.Remove(PID);
 				// point PID에 속한 mesh가 1개인 경우, 최외곽포인트가 아님. 제거
 				else if (meshIDsAroundPoints.Count == 1)
@@ -1022,11 +1025,13 @@ namespace BELSAZO.Common
 					{
 						meshIDsAroundPoints = hashMeshesAroundPoints[s] as System.Collections.ArrayList;
 						meshIDsAroundPoints.Remove(mid);
+						arrPIDs.Add(s);
 					}
 					else if (s == PID)
 					{
 						meshIDsAroundPoints = hashMeshesAroundPoints[w] as System.Collections.ArrayList;
 						meshIDsAroundPoints.Remove(mid);
+						arrPIDs.Add(w);
 					}
 					hashMeshesAroundPoints.Remove(PID);
 				}
@@ -1158,9 +1163,8 @@ namespace BELSAZO.Common
 						if (meshIDsOnFirstPoint==null || meshIDsOnFirstPoint.Count == 0)
 							return 0;
 
-						// A point with one segment is never advanced from, so reaching a dead end
-						// loops forever. The walk stops only when it comes back to the first
-						// segment.
+						// Pruning leaves no point with one segment. The walk stops only when it
+						// comes back to the first segment.
 						if (meshIDsOnFirstPoint.Count != 1)
 						{
 							w  = (int)hashMeshLeftPointIDs[idxCurMesh];

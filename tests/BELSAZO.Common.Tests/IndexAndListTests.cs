@@ -36,5 +36,33 @@ namespace BELSAZO.Common.Tests
             Assert.Equal(1, Math2D.MakeRoom(8, xs, ys, 8, new[] { 0, 1, 2, 3, 4, 5, 6, 7 }, new[] { 1, 2, 3, 0, 5, 6, 7, 4 }, out roomsP, out roomsE));
             Assert.Equal(new[] { 4, 4, 5, 6, 7 }, roomsP);
         }
+
+        [Fact]
+        public void ArcThroughHorizontalChord()
+        {
+            Point2D cent;
+            double rad;
+            Assert.True(MathTool.GetArcCent(new Point2D(0, 0), new Point2D(2, 0), new Point2D(1, 1), out cent, out rad));
+            Assert.Equal(1.0, cent.x, 9);
+            Assert.Equal(0.0, cent.y, 9);
+            Assert.Equal(1.0, rad, 9);
+        }
+
+        [Fact]
+        public void OutlineLeavesOutDanglingChain()
+        {
+            // A square 1-2-3-4 with the chain 3-6-5 hanging off corner 3.
+            var xs = new Hashtable { { 1, 0.0 }, { 2, 10.0 }, { 3, 10.0 }, { 4, 0.0 }, { 5, 20.0 }, { 6, 15.0 } };
+            var ys = new Hashtable { { 1, 0.0 }, { 2, 0.0 }, { 3, 10.0 }, { 4, 10.0 }, { 5, 20.0 }, { 6, 15.0 } };
+            var lefts = new Hashtable { { 1, 1 }, { 2, 2 }, { 3, 3 }, { 4, 4 }, { 5, 3 }, { 6, 6 } };
+            var rights = new Hashtable { { 1, 2 }, { 2, 3 }, { 3, 4 }, { 4, 1 }, { 5, 6 }, { 6, 5 } };
+            var outline = new ArrayList();
+            Task<int> walk = Task.Run(() => MathTool.MaxClosedPoly(xs, ys, lefts, rights, ref outline));
+            Assert.True(walk.Wait(10000), "the outline walk does not end");
+            Assert.Equal(1, walk.Result);
+            var meshes = new List<int>(outline.Cast<int>());
+            meshes.Sort();
+            Assert.Equal(new[] { 1, 2, 3, 4 }, meshes);
+        }
     }
 }
