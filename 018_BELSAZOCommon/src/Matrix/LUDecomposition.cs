@@ -9,12 +9,19 @@ namespace BELSAZO.Common.Matrix
     public class LUDecomposition
     {
         const double tolerance = 1.0E-10;
+        [ThreadStatic]
         static double[,] A = null;
+        [ThreadStatic]
         static double[] X = null;
+        [ThreadStatic]
         static double[] B = null;
+        [ThreadStatic]
         static double[,] Lower = null;
+        [ThreadStatic]
         static double[,] Upper = null;
+        [ThreadStatic]
         static double[] Y = null;
+        [ThreadStatic]
         static int N = 0;
 
         public LUDecomposition()
