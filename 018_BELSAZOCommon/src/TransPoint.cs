@@ -162,19 +162,19 @@ namespace BELSAZO.Common
 		{
 			int arrSize1 = PtArrays.GetLength(0);
 			int arrSize2 = PtArrays.GetLength(1);
+			int rowSize = Math.Max(arrSize2, 3);
 			// Flattens row by row: [[1,2,3],[4,5,6]] becomes {1,2,3,4,5,6}.
-			double[] tempValue = new double[arrSize1*arrSize2];
+			double[] tempValue = new double[arrSize1*rowSize];
 			for(int i=0; i<arrSize1; i++)
 			{
 				for(int j=0; j<arrSize2; j++)
 				{
-					tempValue[i*arrSize2+j] = PtArrays[i,j];
+					tempValue[i*rowSize+j] = PtArrays[i,j];
 				}
-				// With fewer than three columns this write lands inside the next row or past the
-				// end of the array.
+				// With fewer than three columns each row is padded to x, y, z with zeros.
 				if(arrSize2 < 3)
 				{
-					tempValue[i*arrSize2+2] = 0.0;
+					tempValue[i*rowSize+2] = 0.0;
 				}
 			}
 			
