@@ -152,11 +152,11 @@ namespace BELSAZO.Common.Types
 
 		public void InsertAt(int index, object newObject)
 		{
-			// When no type is set, the type comes from the first element, so an empty list throws
-			// here.
+			// When no type is set, the type comes from the first element, or from the new object
+			// when the list is empty.
 			if (objectType == null)
 			{
-				objectType = arrList[0].GetType();
+				objectType = arrList.Count > 0 ? arrList[0].GetType() : newObject.GetType();
 			}
 			if ((newObject.GetType() == objectType)
 				|| (newObject.GetType().BaseType == objectType))
