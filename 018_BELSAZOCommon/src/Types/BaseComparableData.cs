@@ -13,7 +13,7 @@ namespace BELSAZO.Common.Types
 		}
 
 		/// <summary>
-		/// Only objects of exactly BaseComparableData match, never subclasses. Equality compares
+		/// Only objects of exactly the same type match. Equality compares
 		/// the hash of ToString, so different text with the same hash also counts as equal.
 		/// </summary>
 		public override bool Equals(object o)
@@ -21,7 +21,7 @@ namespace BELSAZO.Common.Types
 			if(o == null) return false;
 			
 			BaseComparableData p;
-			if(o.GetType() == typeof(BaseComparableData))
+			if(o.GetType() == this.GetType())
 				p = (BaseComparableData) o;
 			else 
 				return false;
