@@ -65,4 +65,14 @@ namespace BELSAZO.Common.Tests
             Assert.Equal(new[] { 1, 2, 3, 4 }, meshes);
         }
     }
+
+    public class ListTests
+    {
+        [Fact]
+        public void ListsReadNullEntriesAsPlaceholders()
+        {
+            Assert.Equal(new[] { 1.5, -1E+10 }, new DoubleList(new ArrayList { 1.5, null }).ConvertToDoubleArray());
+            Assert.Equal("", new DoubleList().ToSimpleString());
+        }
+    }
 }

@@ -118,15 +118,14 @@ namespace BELSAZO.Common.Types
             return true;
         }
         /// <summary>
-        /// Growing pads with plain objects, not doubles, so indexers and casts on those slots throw
-        /// until they are overwritten.
+        /// Growing pads with zeros.
         /// </summary>
         public void SetSize(int size)
         {
             int diff = size - arrayList.Count;
             if (diff > 0)
                 for (int i = 0; i < diff; i++)
-                    arrayList.Add(new object());
+                    arrayList.Add(0.0);
             else
                 for (int i = 0; i < Math.Abs(diff); i++)
                     arrayList.RemoveAt(Count -1);
@@ -401,8 +400,9 @@ namespace BELSAZO.Common.Types
             {
                 s += (string)values[i] + ",";
             }
-            // Indexes values.Count - 1 unconditionally, so an empty list throws here.
-            s += (string)values[values.Count - 1];
+            // Indexes values.Count - 1 only when a value was collected, so an empty list gives "".
+            if (values.Count > 0)
+                s += (string)values[values.Count - 1];
             return s;
         }
         /// <summary>multiply the given value to all the valid values</summary>
@@ -428,7 +428,7 @@ namespace BELSAZO.Common.Types
             {
                 try
                 {
-                    string s = arrList[i].ToString();
+                    string s = arrList[i] == null ? null : arrList[i].ToString();
                     double d = Double.Parse(s);
                     this.arrayList.Add(d);
                 }
