@@ -71,8 +71,21 @@ namespace BELSAZO.Common.Tests
         [Fact]
         public void ListsReadNullEntriesAsPlaceholders()
         {
+            Assert.Equal(new[] { 4, 0 }, new IntList(new ArrayList { "4", null }).ConvertToDoubleArray());
             Assert.Equal(new[] { 1.5, -1E+10 }, new DoubleList(new ArrayList { 1.5, null }).ConvertToDoubleArray());
             Assert.Equal("", new DoubleList().ToSimpleString());
+        }
+
+        [Fact]
+        public void IntListPadsInsertsAndCompares()
+        {
+            var list = new IntList(new[] { 1, 23 });
+            list.SetSize(3);
+            list.InsertAt(0, 5.0);
+            Assert.Equal(29, list.Sum);
+            Assert.Equal(5, list[0]);
+            Assert.False(new IntList(new[] { 1, 23 }).Equals(new IntList(new[] { 12, 3 })));
+            Assert.True(new IntList(new[] { 1, 23 }).Equals(new IntList(new[] { 1, 23 })));
         }
     }
 }

@@ -200,9 +200,8 @@ namespace BELSAZO.Common.Types
 			{
 				for(int i=0; i<dif; i++)
 				{
-					// Growing the list pads it with plain objects, not ints, so the int indexer
-					// and the statistics will fail to cast them until they are set.
-					arrayList.Add(new object());
+					// Growing the list pads it with zeros.
+					arrayList.Add(0);
 				}
 			}
 			else
@@ -223,8 +222,8 @@ namespace BELSAZO.Common.Types
 		/// <summary> 해당 인덱스에 Val을 삽입함. </summary>
 		public void InsertAt(int index, double val)
 		{
-            // This stores a boxed double, which the int casts elsewhere will not read.
-            arrayList.Insert(index, val);
+            // The value is stored as an int so that the int casts elsewhere can read it.
+            arrayList.Insert(index, (int)val);
 		}
 
 		/// <summary> 중복되는 값을 제거 </summary>
@@ -485,7 +484,7 @@ namespace BELSAZO.Common.Types
 				try
 				{
 					// 문자열로 읽어서 정수로 변환
-					string str = arrList[i].ToString();
+					string str = arrList[i] == null ? null : arrList[i].ToString();
 					// Each entry is parsed from its text; unparsable entries become 0, not
 					// skipped.
 					int aa = System.Int32.Parse(str);
@@ -552,8 +551,7 @@ namespace BELSAZO.Common.Types
 			else
 				return false;
 
-			// Equality compares hashes of the joined text with no separator, so [1,23] and [12,3]
-			// compare equal.
+			// Equality compares hashes of the joined text.
 			if (this.GetHashCode() == p.GetHashCode())
 				return true;
 			return false;
@@ -603,7 +601,7 @@ namespace BELSAZO.Common.Types
 			String Str="";
 			for(int i=0; i<this.intList.Count; i++)
 			{
-				Str += this.intList[i].ToString();
+				Str += this.intList[i].ToString() + ",";
 			}
 
 			return "IntList:" + Str;
