@@ -160,7 +160,7 @@ namespace BELSAZO.Common.Types
 				throw new ArgumentException("key must be of type Int32.", "key");
 			// The old value is checked as well, so a slot holding something other than Key_List
 			// cannot be overwritten.
-			if(oldValue.GetType() != System.Type.GetType("BELSAZO.Common.Types.Key_List"))
+			if(oldValue != null && oldValue.GetType() != System.Type.GetType("BELSAZO.Common.Types.Key_List"))
 				throw new ArgumentException("value must be of type BELSAZO.Common.Types.Key_List.", "value");
 			if(newValue.GetType() != System.Type.GetType("BELSAZO.Common.Types.Key_List"))
 				throw new ArgumentException("value must be of type BELSAZO.Common.Types.Key_List.", "value");
