@@ -98,7 +98,7 @@ namespace BELSAZO.Common.Types
 			return true;
 		}
 		/// <summary>
-		/// Adds the same Point2D references, so the new list shares its points with this one.
+		/// Point2D is a struct, so each point added is a copy that the new list does not share.
 		/// </summary>
 		public Point2D_List DeepCopy()
 		{
