@@ -87,5 +87,22 @@ namespace BELSAZO.Common.Tests
             Assert.False(new IntList(new[] { 1, 23 }).Equals(new IntList(new[] { 12, 3 })));
             Assert.True(new IntList(new[] { 1, 23 }).Equals(new IntList(new[] { 1, 23 })));
         }
+
+        [Fact]
+        public void MapWalkVisitsEachKeyOnce()
+        {
+            var map = new Point2D_Map();
+            map.Add(1, new Point2D(0, 0));
+            map.Add(2, new Point2D(1, 1));
+            var seen = new List<int>();
+            int key = 0;
+            for (int pos = map.GetStartPosition(); pos != 0; )
+            {
+                map.GetNextKey(ref pos, ref key);
+                seen.Add(key);
+            }
+            seen.Sort();
+            Assert.Equal(new[] { 1, 2 }, seen);
+        }
     }
 }

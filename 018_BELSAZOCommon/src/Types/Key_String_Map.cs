@@ -88,8 +88,8 @@ namespace BELSAZO.Common.Types
 
 		#region key 만만 얻어오기 
 		/// <summary>
-		/// rPos counts pairs handed out and is set to 0 once the enumerator runs past the end,
-		/// which is the caller's stop signal. Changing the map while walking makes MoveNext throw.
+		/// rPos counts keys handed out and drops to 0 on the call that returns the last key, which
+		/// is the caller's stop signal. Changing the map while walking makes MoveNext throw.
 		/// </summary>
 		public void GetNextKey(ref int rPos, ref int Key) 
 		{
@@ -99,6 +99,8 @@ namespace BELSAZO.Common.Types
 				rPos++;    // position increment
 								
 				Key = (int) iEn.Key;
+
+				if( rPos > Count ) rPos = 0;
 								
 			} 
 			else rPos = 0;

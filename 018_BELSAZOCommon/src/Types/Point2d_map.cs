@@ -108,6 +108,8 @@ namespace BELSAZO.Common.Types
 				rPos++;    // position increment
 								
 				Key = (int) iEn.Key;
+
+				if( rPos > Count ) rPos = 0;
 								
 			} 
 			else rPos = 0;

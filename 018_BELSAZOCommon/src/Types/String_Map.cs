@@ -56,8 +56,7 @@ namespace BELSAZO.Common.Types
 			return 1;
 		}
 		/// <summary>
-		/// Unlike GetNextAssoc, rPos is not reset when it passes Count; the walk ends only when
-		/// MoveNext fails.
+		/// As in GetNextAssoc, rPos drops to 0 on the call that returns the last key.
 		/// </summary>
 		public void GetNextKey(ref int rPos, ref string Key)
 		{
@@ -65,6 +64,8 @@ namespace BELSAZO.Common.Types
 			{
 				rPos = rPos + 1;
 				Key = (string)iEn.Key;
+				if(rPos > Count)
+					rPos = 0;
 			}
 			else
 				rPos = 0;

@@ -87,7 +87,7 @@ namespace BELSAZO.Common.Types
     }
 
     /// <summary>
-    /// rPos becomes 0 only on the call after the last entry, and that call leaves Key unchanged.
+    /// rPos drops to 0 on the same call that returns the last entry, as in GetNextAssoc.
     /// </summary>
     public void GetNextKey(ref int rPos, ref int Key)
     {
@@ -96,6 +96,9 @@ namespace BELSAZO.Common.Types
             rPos++;
 
             Key = (int)this.iEn.Key;
+
+            if (rPos > this.Count)
+                rPos = 0;
         }
         else
             rPos = 0;
