@@ -104,5 +104,16 @@ namespace BELSAZO.Common.Tests
             seen.Sort();
             Assert.Equal(new[] { 1, 2 }, seen);
         }
+
+        [Fact]
+        public void MapsTakeNewKeysThroughIndexer()
+        {
+            var lists = new KeyList_Map();
+            lists[7] = new Key_List();
+            Assert.True(lists.Contains(7));
+            var lines = new Polyline2DMap();
+            lines[3] = new Polyline2D();
+            Assert.True(lines.Contains(3));
+        }
     }
 }

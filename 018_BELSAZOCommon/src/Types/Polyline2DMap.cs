@@ -150,7 +150,7 @@ namespace BELSAZO.Common.Types
             }
             // The old value is checked as well, so a stored value of another type blocks any
             // replacement.
-            if (oldValue.GetType() != Type.GetType("BELSAZO.Common.Geometry2D.Polyline2D"))
+            if (oldValue != null && oldValue.GetType() != Type.GetType("BELSAZO.Common.Geometry2D.Polyline2D"))
             {
                 throw new ArgumentException("value must be of type BELSAZO.Common.Geometry2D.Polyline2D.", "value");
             }
