@@ -165,9 +165,8 @@ namespace BELSAZO.Common.Types
 			{
 				for (int i = 0; i < diff; i++)
 				{
-					// Padding entries are plain objects, so reading them through the string
-					// indexer throws an InvalidCastException.
-					arrayList.Add(new object());
+					// Padding entries are empty strings.
+					arrayList.Add("");
 				}
 			}
 			else if (diff < 0)
@@ -241,7 +240,12 @@ namespace BELSAZO.Common.Types
 		}
 		public int[] ConvertToDoubleArray()
 		{
-			return (int[])(arrayList.ToArray(typeof(int)));
+			int[] result = new int[arrayList.Count];
+			for (int i = 0; i < arrayList.Count; i++)
+			{
+				result[i] = System.Convert.ToInt32(arrayList[i]);
+			}
+			return result;
 		}
 		public bool IsValid()
 		{
