@@ -32,6 +32,7 @@ namespace TSCommon.Tests
         [InlineData(SubType.NonStandard, "B_WLD_G300*200*10*12*250", 0, 0, 0, 0, 0, 3, "B", "300,200,10,12,250,0", "B_WLD_G300*200*10*12*250")]
         [InlineData(SubType.NonStandard, "B_WLD_H500*250*200*10*16*12", 0, 0, 0, 0, 0, 3, "H", "500,250,10,16,200,12", "B_WLD_H500*250*200*10*16*12")]
         [InlineData(SubType.NonStandard, "CC200*75*20*3.2", 0, 0, 0, 0, 0, 3, "CC", "200,3.2,75,0,20,0", "undefined")]
+        [InlineData(SubType.NonStandard, "ZZ200*75*20*3.2", 0, 0, 0, 0, 0, 3, "Z", "200,39.1,3.2,0,20,90", "Z200*75*3.2")]
         [InlineData(SubType.NonStandard, "W12", 0, 0, 0, 0, 0, 3, "GEN", "0,0,0,0,0,0", "undefined")]
         [InlineData(SubType.Box, "TC200*100*8*6", 0, 0, 0, 0, 0, 2, "T", "200,100,6,8,0,0", "TC200-100-8-6-0-0")]
         [InlineData(SubType.Box, "LC75*100*8*6", 0, 0, 0, 0, 0, 3, "L", "100,75,6,8,0,0", "B_WLD_B100*75*6*8")]

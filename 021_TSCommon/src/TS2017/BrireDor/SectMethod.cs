@@ -430,15 +430,17 @@ namespace TS2017.BrireDor
                         }
                         else if (section.Name.StartsWith("ZZ"))
                         {
-                            // This uses the same four-number layout as the CC branch, with
-                            // SizeI[5] fixed at 90. A count other than four falls back to GEN.
+                            // This reads the same four numbers as the CC branch, but stores width
+                            // and thickness in the Lip layout (half the width plus half the
+                            // thickness, then the thickness), so the Z writer gives the width back.
+                            // SizeI[5] is fixed at 90. A count other than four falls back to GEN.
                             string[] values = section.Name.Replace("ZZ", string.Empty).Split(new char[] { '*', '-' }, StringSplitOptions.RemoveEmptyEntries);
                             if (values.Length == 4)
                             {
                                 section.Type = "Z";
                                 section.SizeI[0] = ProfileController.AcquireDouble(values[0]);
-                                section.SizeI[1] = ProfileController.AcquireDouble(values[3]);
-                                section.SizeI[2] = ProfileController.AcquireDouble(values[1]);
+                                section.SizeI[1] = (ProfileController.AcquireDouble(values[1]) + ProfileController.AcquireDouble(values[3])) / 2;
+                                section.SizeI[2] = ProfileController.AcquireDouble(values[3]);
                                 section.SizeI[3] = 0.0;
                                 section.SizeI[4] = ProfileController.AcquireDouble(values[2]);
                                 section.SizeI[5] = 90;
