@@ -144,6 +144,7 @@ namespace TSCommon.Tests
             Assert.Equal(1000, load.StartDistance);
             Assert.Equal(4000, load.EndDistance);
             Assert.Equal(-5, load.StartValue);
+            Assert.Same(pool.m_TsNodePool[nodes[1].ID.ID], loads.GetNodeByModelId(nodes[1].ID.ID));
         }
 
         [Fact]

@@ -111,8 +111,8 @@ namespace TS2017.ModelManager
                 tsMembLoad.LoadGroup = (TSCommon.Object.LoadGroup)m_TsLoadGroupPool[analysisMemberLoad.ModelLoadGroupID.ID];
                 tsMembLoad.LoadType = (int)analysisMemberLoad.AnalysisLoadType;
 
-                tsMembLoad.StartDistance = Math.Round(analysisMemberLoad.StartDistance);
-                tsMembLoad.StartValue = Math.Round(analysisMemberLoad.StartValue);
+                tsMembLoad.StartDistance = Math.Round(analysisMemberLoad.StartDistance, 2);
+                tsMembLoad.StartValue = Math.Round(analysisMemberLoad.StartValue, 2);
                 m_TsMembLoadPool[tsMembLoad.ID] = tsMembLoad;
             }
             else
@@ -163,7 +163,7 @@ namespace TS2017.ModelManager
         {
             TSCommon.Object.Node result = null;
 
-            foreach (TSCommon.Object.Node node in new TSCommon.TSBasePool.TSPool())
+            foreach (TSCommon.Object.Node node in TSManager.INST.m_CAnlEntity.m_TsTeklaPool.m_TsNodePool.Values)
             {
                 if (node.ID == id)
                 {
