@@ -110,8 +110,8 @@ namespace TS2017
                 {
                     return 2;
                 }
-                // connect() has just rebuilt the name list and set ModelName to the first name, so
-                // this read always uses the first analysis model in the list.
+                // connect() has just rebuilt the name list and kept ModelName if it is listed, else
+                // set it to the first analysis model in the list.
                 if (ModelNames.Count == 0)
                 {
                     return 3;
@@ -209,7 +209,7 @@ namespace TS2017
                     return false;
                 }
                 // After connect(), this fails only when the model has no analysis models, because
-                // ModelName is otherwise set to the first name.
+                // ModelName is otherwise kept if listed or set to the first name.
                 if (ModelName == null || !ModelNames.Contains(ModelName))
                 {
                     return false;
@@ -301,7 +301,7 @@ namespace TS2017
                 modelNames.Add(anl.AnalysisModelName);
             }
             // With no analysis models, ModelName keeps its previous value.
-            if (modelNames.Count > 0)
+            if (modelNames.Count > 0 && (ModelName == null || !modelNames.Contains(ModelName)))
             {
                 ModelName = modelNames[0];
             }
