@@ -36,12 +36,15 @@ namespace TSCommon.TSBasePool
 
         public void Add (ObjectData value)
         {
-            if (Dictionary.Contains(this.Keys))
+            // Each value goes under the next free integer key, which the walk reads back as an
+            // int.
+            int key = this.Count;
+            while (Dictionary.Contains(key))
             {
-                Dictionary.Remove(this.Keys);
+                key++;
             }
             
-            Dictionary.Add(this.Keys, value);
+            Dictionary.Add(key, value);
         }
 
         private IDictionaryEnumerator iEn;
