@@ -104,11 +104,12 @@ namespace MiviTro.Professional.vdCommandLine
         {
             this.mCommandLine = null;
             this.mHideTimer.Tick -= new EventHandler(mHideTimer_Tick);
-            // The show timer handler is only attached the first time ShowPopupForm runs, so it is
+            // The show timer handler is only attached once ShowPopupForm runs, so it is
             // detached only if that happened.
             if (mEventLoaded)
             {
                 this.mShowTimer.Tick -= new System.EventHandler(this.mTimer_Tick);
+                this.mEventLoaded = false;
             }
             if (mIcons != null)
             {
