@@ -196,7 +196,8 @@ internal partial class Module1
     //************************************************************
     unsafe internal static int FigOperator_SetEnableProgressBar(CMITC_FigOperator* o, int bShow)
     {
-        // Returns the control's current progress-bar setting as 1 or 0.
+        // Applies the flag, then returns the control's resulting progress-bar setting as 1 or 0.
+        FigOperator_GetCtrl(o).FigUtil().Operator().SetProgressBar(((bShow == 0) ? false : true));
         return FigOperator_GetCtrl(o).FigUtil().Operator().IsEnableProgressBar() == false ? (int)0 : (int)1;
     }
 
