@@ -82,6 +82,9 @@ public class DrawingControlTests
             Assert.True(u.FigMgr().DeleteFigure(id));
             Assert.Null(u.FigMgr().ReadFigData(id, true, true));
             Assert.DoesNotContain(id, u.FigMgr().GetAllEntity());
+            List<int> copies;
+            u.FigMgr().CopyFigs(new List<int> { id }, out copies);            // a deleted figure is not copied
+            Assert.Empty(copies);
         });
     }
 

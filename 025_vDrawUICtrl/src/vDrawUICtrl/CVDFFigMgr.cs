@@ -215,6 +215,8 @@ namespace vDrawUICtrl
             {
                 int nFigID = lstIDs[i];
                 vdFigure vd = CVDF_DraweAdapt.GetFromID(nFigID,m_pUtil.PVDFCtrl().ActiveDocument);
+                if(vd == null)
+                    continue;
                 // Each copy is appended at the end of the document. The copy IDs come back in the
                 // same order as the source IDs.
                 vdFigure vdnew = vd.Copy() as vdFigure;
