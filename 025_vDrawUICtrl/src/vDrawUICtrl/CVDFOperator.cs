@@ -71,13 +71,12 @@ namespace vDrawUICtrl
         }
 
         /// <summary>
-        /// refPt is passed as the managed object itself, not converted with PointToObject as the
-        /// other prompts do.
+        /// refPt is converted with PointToObject, as the other prompts do.
         /// </summary>
         public bool GetDist(CVDFPoint refPt, out double dist)
         {
             dist = 0;
-            object cPoint = refPt;
+            object cPoint = CVDFDataTool.PointToObject(refPt);
             object retObj = m_pUtil.PVDFCtrl().Utility.GetDist(cPoint);
             if (retObj == null) return false;
             // The result is unboxed as a double, so any other boxed type throws
