@@ -378,8 +378,13 @@ namespace vDrawUICtrl
         public int MakeSelect(string strName, CVDFPoint pt1, CVDFPoint pt2, string strSelType, out List<int> arrIDs, bool bHight)
         {
             arrIDs = new List<int>();
-            // Add is called without looking the name up first, unlike AddSelection.
-            vdSelection pSel = ((vdDocument)m_VDFCtrl.PVDFCtrl().ActiveDocument).Selections.Add(strName);//直接创建，重名的也不建议使用(除了临时选择集合);
+            // As in AddSelection, an existing set of that name is reused, so the name lookup in
+            // GetSelectKeys finds this set and not an older one of the same name.
+            vdSelection pSel = ((vdDocument)m_VDFCtrl.PVDFCtrl().ActiveDocument).Selections.FindName(strName);
+            if (pSel == null)
+            {
+                pSel = ((vdDocument)m_VDFCtrl.PVDFCtrl().ActiveDocument).Selections.Add(strName);//直接创建，重名的也不建议使用(除了临时选择集合);
+            }
             if (pSel == null)
             {
                 return 0;
