@@ -683,8 +683,8 @@ namespace vDrawUICtrl
                    {
                     VDrawI5.vdDimstyles DimStyles = ((VDrawI5.vdDocument)m_pUtil.PVDFCtrl().ActiveDocument).DimStyles;
                     Dictionary<string, string> StyleMaps = null;
-                    // A null or empty list means no style filter. StyleMaps is built but not
-                    // consulted below, so every dimension style in the document is rescaled.
+                    // A null or empty list means no style filter. Otherwise only the listed
+                    // dimension styles are rescaled.
                     if (lstStyle != null && lstStyle.Count > 0)
                      {
                          StyleMaps = new Dictionary<string, string>();
@@ -707,7 +707,7 @@ namespace vDrawUICtrl
                          // recorded. For example, with a current value of 1.0005 and a request of
                          // 1.0, nothing is updated, and dimensions of that style are left
                          // untouched.
-                         if (Math.Abs(dScale - dScaleFactor) > 0.001)
+                         if ((StyleMaps == null || StyleMaps.ContainsKey(DimStyle.StyleName)) && Math.Abs(dScale - dScaleFactor) > 0.001)
                          {
                              DimStyle.LinearScaleFactor = dScaleFactor;
                              DimStyle.Update();
