@@ -42,6 +42,7 @@ public class DrawingControlTests
             VDF_FigArc arc = new VDF_FigArc { m_ptCent = P(1, 1), m_dRadius = 3, m_startAngle = 0.5, m_SweepAngle = 1.0 };
             VDF_FigText text = new VDF_FigText { m_Point = P(2, 8), m_strText = "A-1", m_dHeight = 2.5, m_dRotAngle = 0.3, m_strStyle = "Standard" };
             VDF_FigDim dim = new VDF_FigDim { m_nType = VDF_DIMTYPE.DIM_ALIGNED, m_DefPoint1 = P(0, 0), m_DefPoint2 = P(3, 4), m_LinePosition = P(-1, 2) };
+            VDF_FigMText mtext = new VDF_FigMText { m_Point = P(6, 1), m_strText = "B-2", m_dLineSpaceFactor = 1.5, m_strStyle = "NoSuchStyle" };   // an unknown style keeps the current one
 
             var checks = new List<Tuple<VDF_FigBase, Func<VDF_FigBase, bool>>>
             {
@@ -51,6 +52,7 @@ public class DrawingControlTests
                 Tuple.Create<VDF_FigBase, Func<VDF_FigBase, bool>>(arc, r => { var a = (VDF_FigArc)r; return a.m_dRadius == 3 && a.m_startAngle == 0.5 && Math.Abs(a.m_SweepAngle - 1.0) < 1e-12; }),
                 Tuple.Create<VDF_FigBase, Func<VDF_FigBase, bool>>(text, r => { var t = (VDF_FigText)r; return t.m_strText == "A-1" && Same(t.m_Point, P(2, 8)) && t.m_dHeight == 2.5 && t.m_dRotAngle == 0.3 && t.m_strStyle == "Standard"; }),
                 Tuple.Create<VDF_FigBase, Func<VDF_FigBase, bool>>(dim, r => { var d = (VDF_FigDim)r; return d.m_nType == VDF_DIMTYPE.DIM_ALIGNED && Same(d.m_DefPoint2, P(3, 4)); }),
+                Tuple.Create<VDF_FigBase, Func<VDF_FigBase, bool>>(mtext, r => { var m = (VDF_FigMText)r; return m.m_strText == "B-2" && m.m_dLineSpaceFactor == 1.5 && m.m_LineTypeScale == 1.0; }),
             };
             foreach (var check in checks)
             {
@@ -61,7 +63,7 @@ public class DrawingControlTests
                 Assert.True(read != null && read.m_nID == id && check.Item2(read), check.Item1.GetType().Name);
             }
             Assert.Equal(5.0, u.FigMgr().GetDimLength(dim.m_nID), 9);
-            Assert.Equal(6, u.FigMgr().GetAllEntity().Count);
+            Assert.Equal(7, u.FigMgr().GetAllEntity().Count);
         });
     }
 

@@ -1492,9 +1492,10 @@ namespace vDrawUICtrl
 			{
 				item = doc.ActiveTextStyle;
 			}
-			// The style lookup result is dereferenced without a null check, so an unknown style
-			// name fails here instead of reaching the textstyle null test.
-			MiviTro.Professional.vdPrimaries.vdTextstyle textstyle = doc.TextStyles.FindName(item).WrapperObject;
+			// An unknown style name gives a null lookup result, so the textstyle null test keeps
+			// the current style.
+			var vdStyle = doc.TextStyles.FindName(item);
+			MiviTro.Professional.vdPrimaries.vdTextstyle textstyle = (vdStyle == null ? null : vdStyle.WrapperObject);
 			if (textstyle != null)
 			{
 				vdText.Style = textstyle;
@@ -1615,8 +1616,9 @@ namespace vDrawUICtrl
 			{
 				item = doc.ActiveTextStyle;
 			}
-			// The style lookup result is dereferenced without a null check, as in UpDataAttiDef.
-			MiviTro.Professional.vdPrimaries.vdTextstyle textstyle = doc.TextStyles.FindName(item).WrapperObject;
+			// An unknown style name keeps the current style, as in UpDataAttiDef.
+			var vdStyle = doc.TextStyles.FindName(item);
+			MiviTro.Professional.vdPrimaries.vdTextstyle textstyle = (vdStyle == null ? null : vdStyle.WrapperObject);
 			if (textstyle != null)
 			{
 				vdMText.Style = textstyle;
@@ -1672,9 +1674,9 @@ namespace vDrawUICtrl
 					vDFFigBase.m_HJust = vdMText.HorJustify;
 					vDFFigBase.m_VJust = vdMText.VerJustify;
 					vDFFigBase.m_strText = vdMText.TextString;
-					// LineSpacingFactor is read into m_LineTypeScale here, while UpDataMText
-					// writes it from m_dLineSpaceFactor.
-					vDFFigBase.m_LineTypeScale = vdMText.LineSpacingFactor;
+					// LineSpacingFactor is read into m_dLineSpaceFactor, the field UpDataMText
+					// writes it from.
+					vDFFigBase.m_dLineSpaceFactor = vdMText.LineSpacingFactor;
 					MiviTro.Geometry.gPoint insertionPoint = vdMText.InsertionPoint;
 					vDFFigBase.m_Point.Pos_X = insertionPoint.x;
 					vDFFigBase.m_Point.Pos_Y = insertionPoint.y;
