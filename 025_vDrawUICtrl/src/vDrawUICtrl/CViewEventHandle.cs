@@ -37,7 +37,7 @@ namespace vDrawUICtrl
             {
                 List<int> lstIDs = null;
                 m_VDFCtrl.Selector().GetSelectKeys(ref lstIDs, CVDFSelector.SELECT_NAME_USER);
-                CVDFPoint jd = MouseData.PPos;
+                CVDFPoint jd = new CVDFPoint(MouseData.PPos);
                 CVDFPoint js = new CVDFPoint();
                 if (m_VDFCtrl.Operator().GetLine(jd, out js))
                 {
@@ -53,7 +53,7 @@ namespace vDrawUICtrl
             // toggling the figure's selection.
             if (((vdDocument)m_VDFCtrl.PVDFCtrl().ActiveDocument).GetGripFromPOINT(pt, out pHotFig, out nGripNub))
             {
-                CVDFPoint jd = MouseData.PPos;
+                CVDFPoint jd = new CVDFPoint(MouseData.PPos);
                 CVDFPoint js = new CVDFPoint();
                 if (m_VDFCtrl.Operator().GetLine(jd, out js))
                 {
@@ -85,12 +85,13 @@ namespace vDrawUICtrl
             }
             //没有点在图形上，查找是否有图形的角在指定范围内
             CVDFPoint ptCorner = null;
+            CVDFPoint ptFirst = new CVDFPoint(MouseData.PPos);
             // Empty space: a corner found near the click becomes the opposite corner of a window
             // or crossing selection, whose type follows from the X order in MakeSelect.
-            if (m_VDFCtrl.Operator().GetConner(MouseData.PPos, out ptCorner))
+            if (m_VDFCtrl.Operator().GetConner(ptFirst, out ptCorner))
             {
                 List<int> lstFigIDs = new List<int>();
-                m_VDFCtrl.Selector().MakeSelect(CVDFSelector.SELECT_NAME_USER, MouseData.PPos, ptCorner, out lstFigIDs, true);
+                m_VDFCtrl.Selector().MakeSelect(CVDFSelector.SELECT_NAME_USER, ptFirst, ptCorner, out lstFigIDs, true);
                 return 1;
             }
             return 0;
