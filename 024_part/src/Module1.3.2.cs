@@ -76,7 +76,7 @@ partial class Module1
     /// </param>
     /// <param name="precision">精度</param>
     /// <param name="dBase">基准值</param>
-    /// <param name="nDirect">方向控制 0,顺时针;1,逆时针</param>
+    /// <param name="nDirect">方向控制 0,逆时针;1,顺时针</param>
     /// <returns>对应的实数值</returns>
     internal unsafe static double AStringUnits2Real         (CMITC_FigOperator* o, char* sVal, VdConstAunits unit, int precision, double dBase, int nDirect)
     {
@@ -92,7 +92,7 @@ partial class Module1
     internal unsafe static double AStringUnits2Real         (CMITC_FigOperator* o, char* sVal)
     {
         double dBase = GetAngBase(o);
-        // The flag is inverted: nDirect uses 1 for counter-clockwise and 0 for clockwise, so a
+        // nDirect follows the drawing engine: 0 for counter-clockwise and 1 for clockwise, so a
         // counter-clockwise setting sends 0 here.
         int nDirect = AngdirIsCCW(o) == 0 ? 1 : 0;
         // Unit and precision come from the global settings held by CMITC_FigUtil, so results

@@ -427,13 +427,13 @@ internal partial class Module1
         CVDFPoint pt = aww(PtCur);
         CVDFPoint data = aww(PtNew);
         int num = 0;
-        // Any nonzero bRad becomes true. That value is passed to geomAngle as its is_deg argument.
+        // Any nonzero bRad becomes true. That value is passed to geomAngle as its bRad argument.
         if ((bRad != 0))
         {
             num = 1;
         }
-        bool is_deg = num != 0;
-        return GetUICtrl(o).FigUtil().Operator().geomAngle(pt, data, is_deg);
+        bool is_rad = num != 0;
+        return GetUICtrl(o).FigUtil().Operator().geomAngle(pt, data, is_rad);
     }
 
     internal static unsafe void FigOperatorZoomAll(CMITC_FigOperator* o)

@@ -140,8 +140,8 @@ namespace BELSAZO.Common.Types
 		#endregion
 
 		/// <summary>
-		/// Copies references to the Point2D values into this map, overwriting keys already present;
-		/// the points themselves are not duplicated here.
+		/// Copies the Point2D values into this map, overwriting keys already present. Point2D is a
+		/// struct, so each point stored is a copy.
 		/// </summary>
 		public bool DeepCopy( Point2D_Map map)
 		{
@@ -154,7 +154,7 @@ namespace BELSAZO.Common.Types
 		}
 
 		/// <summary>
-		/// The new map shares the Point2D instances with this one.
+		/// Point2D is a struct, so the new map holds copies of the points.
 		/// </summary>
 		public Point2D_Map DeepCopy()
 		{
