@@ -5,7 +5,7 @@ Partial Public Class Form1
 
 #Region "Units, flags and counters"
 
-    ' Set by the Unit sections (Form1.4, Form1.5) and read wherever a value is converted.
+    ' Set by the Unit sections (Form1.MjdSectionTables, Form1.JalnodexSectionTables) and read wherever a value is converted.
     Public LengthUnitDivider As Double
     Public LengthMultiplier As Double
     Public StructureLenMultiplier As Double
