@@ -224,7 +224,7 @@ Partial Public Class Form1
             B = CDbl(GetNumerical(elem(0)).ToString)
             D = B
             If elem(1).ToString.Contains("/") Or elem(1).ToString.Contains("-") Then
-                tw = CDbl(elem(1).ToString)
+                tw = ComputeString(elem(1).ToString)
             Else
                 tw = CDbl(GetNumerical(elem(1)).ToString)
             End If
@@ -259,7 +259,7 @@ Partial Public Class Form1
             End If
             tf = CDbl(GetNumerical(elem(3)).ToString)
 
-            If elem(0).Contains("C") Then
+            If elem(0).Contains("c") Then
                 Dim tB As Double = D
                 D = B
                 B = tB
@@ -590,7 +590,7 @@ Partial Public Class Form1
             ' Only a three-part name is searched again. Otherwise the empty result of the exact
             ' match is returned.
             If filterstr.Length = 3 Then
-                drrow = dt.Select("CrossSectionName='" + filterstr(0) + "' AND" + filterstr(1) + "' AND" + filterstr(2) + "'")
+                drrow = dt.Select("CrossSectionName LIKE '%" + filterstr(0) + "%' AND CrossSectionName LIKE '%" + filterstr(1) + "%' AND CrossSectionName LIKE '%" + filterstr(2) + "%'")
             End If
 
 
