@@ -59,7 +59,7 @@ Partial Public Class Form1
                     LengthUnitDivider = 1
                     ForceMultiplier = Force.FromNewtons(1).Kilonewtons
                     InputForceLengthUnitValue = Force.FromNewtons(1).Newtons
-                    WeightMultiplier = 1.0197
+                    WeightMultiplier = 0.10197
                 ElseIf arr(0).ToUpper = 1 Then  '# FORCE - TONNE FORCE
                     LengthUnitDivider = 1
                     ForceMultiplier = Force.FromTonnesForce(1).Kilonewtons
