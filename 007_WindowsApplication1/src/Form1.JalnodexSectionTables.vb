@@ -61,7 +61,7 @@ Partial Public Class Form1
                     LengthUnitDivider = 1
                     ForceMultiplier = UnitsNet.Force.FromNewtons(1).Kilonewtons
                     ForceMultiplierfrAPP = UnitsNet.Force.FromNewtons(1).Newtons
-                    WeightMultiplier = 1.0197
+                    WeightMultiplier = 0.10197
                 ElseIf (ArrUnit(0).ToUpper = "TONF") Then
                     LengthUnitDivider = 1
                     ForceMultiplier = UnitsNet.Force.FromTonnesForce(1).Kilonewtons
@@ -82,7 +82,7 @@ Partial Public Class Form1
                     LengthUnitDivider = 1
                     ForceMultiplier = UnitsNet.Force.FromKilogramsForce(1).Kilonewtons
                     ForceMultiplierfrAPP = UnitsNet.Force.FromKilogramsForce(1).Newtons
-                    WeightMultiplier = 453.59237
+                    WeightMultiplier = 1
                 End If
 
                 ' LengthMultiplier is millimetres per file length unit; StructureLenMultiplier is
@@ -624,7 +624,7 @@ Partial Public Class Form1
                             Dim dtMat As DataRow() = dtMatSteel.Select("Id='" + ArrField(iIndexArrField) + "'")
                             If dtMat.Count >= 1 Then
                                 If ArrField(12).ToString() = "C" Then
-                                    Dim dtSectionsMaterial As DataRow() = dtMatSteel.Select("Id='" + ArrField(14) + "'")
+                                    Dim dtSectionsMaterial As DataRow() = dtMatSteel.Select("Id='" + ArrField(iIndexArrField) + "'")
                                     Dim no As Integer = ArrField(0).ToString()
                                     Dim d As String = ArrField(2).ToString()
                                     Dim dd As Double = 0.0
@@ -648,7 +648,7 @@ Partial Public Class Form1
                                     dt.Rows.Add(no, d, dd, Steel, MatNo, MSI, dbl * StructureLenMultiplier, db * StructureLenMultiplier, b * StructureLenMultiplier, h * StructureLenMultiplier, bf * StructureLenMultiplier, hw * StructureLenMultiplier)
 
                                 ElseIf ArrField(12).ToString() = "2C" Or ArrField(12).ToString() = "2CF" Then
-                                    Dim dtSectionsMaterial As DataRow() = dtMatSteel.Select("Id='" + ArrField(14) + "'")
+                                    Dim dtSectionsMaterial As DataRow() = dtMatSteel.Select("Id='" + ArrField(iIndexArrField) + "'")
                                     Dim no As Integer = ArrField(0).ToString()
                                     Dim d As String = ArrField(2).ToString()
                                     Dim dd As Double = 0.0
@@ -669,7 +669,7 @@ Partial Public Class Form1
 
 
                                 ElseIf ArrField(12).ToString() = "H" Then
-                                    Dim dtSectionsMaterial As DataRow() = dtMatSteel.Select("Id='" + ArrField(14) + "'")
+                                    Dim dtSectionsMaterial As DataRow() = dtMatSteel.Select("Id='" + ArrField(iIndexArrField) + "'")
                                     Dim no As Integer = ArrField(0).ToString()
                                     Dim d As String = ArrField(2).ToString()
                                     Dim dd As Double = 0.0
@@ -688,7 +688,7 @@ Partial Public Class Form1
                                     dt.Rows.Add(no, d, dd, Steel, MatNo, MSI, dbl * StructureLenMultiplier, db * StructureLenMultiplier, b * StructureLenMultiplier, h * StructureLenMultiplier, hw * StructureLenMultiplier, iRot)
 
                                 ElseIf ArrField(12).ToString() = "2H" Then
-                                    Dim dtSectionsMaterial As DataRow() = dtMatSteel.Select("Id='" + ArrField(14) + "'")
+                                    Dim dtSectionsMaterial As DataRow() = dtMatSteel.Select("Id='" + ArrField(iIndexArrField) + "'")
                                     Dim no As Integer = ArrField(0).ToString()
                                     Dim d As String = ArrField(2).ToString()
                                     Dim dd As Double = 0.0
@@ -708,7 +708,7 @@ Partial Public Class Form1
                                     dt.Rows.Add(no, d, dd, Steel, MatNo, MSI, dbl * StructureLenMultiplier, db * StructureLenMultiplier, b * StructureLenMultiplier, h * StructureLenMultiplier, hw * StructureLenMultiplier, tf * StructureLenMultiplier)
 
                                 ElseIf ArrField(12).ToString() = "L" Then
-                                    Dim dtSectionsMaterial As DataRow() = dtMatSteel.Select("Id='" + ArrField(14) + "'")
+                                    Dim dtSectionsMaterial As DataRow() = dtMatSteel.Select("Id='" + ArrField(iIndexArrField) + "'")
                                     Dim no As Integer = ArrField(0).ToString()
                                     Dim d As String = ArrField(2).ToString()
                                     Dim dd As Double = 0.0
@@ -727,7 +727,7 @@ Partial Public Class Form1
                                     dt.Rows.Add(no, d, dd, Steel, MatNo, MSI, dbl * StructureLenMultiplier, db * StructureLenMultiplier, b * StructureLenMultiplier, h * StructureLenMultiplier, hw * StructureLenMultiplier, iRot)
 
                                 ElseIf ArrField(12).ToString() = "2L" Then
-                                    Dim dtSectionsMaterial As DataRow() = dtMatSteel.Select("Id='" + ArrField(14) + "'")
+                                    Dim dtSectionsMaterial As DataRow() = dtMatSteel.Select("Id='" + ArrField(iIndexArrField) + "'")
                                     Dim no As Integer = ArrField(0).ToString()
                                     Dim d As String = ArrField(2).ToString()
                                     Dim dd As Double = 0.0
@@ -746,7 +746,7 @@ Partial Public Class Form1
                                     dt.Rows.Add(no, d, dd, Steel, MatNo, MSI, dbl * StructureLenMultiplier, db * StructureLenMultiplier, b * StructureLenMultiplier, h * StructureLenMultiplier, hw * StructureLenMultiplier, iRot)
 
                                 ElseIf ArrField(12).ToString() = "T" Then
-                                    Dim dtSectionsMaterial As DataRow() = dtMatSteel.Select("Id='" + ArrField(14) + "'")
+                                    Dim dtSectionsMaterial As DataRow() = dtMatSteel.Select("Id='" + ArrField(iIndexArrField) + "'")
                                     Dim no As Integer = ArrField(0).ToString()
                                     Dim d As String = ArrField(2).ToString()
                                     Dim dd As Double = 0.0
@@ -766,7 +766,7 @@ Partial Public Class Form1
                                     dt.Rows.Add(no, d, dd, Steel, MatNo, MSI, dbl * StructureLenMultiplier, db * StructureLenMultiplier, b * StructureLenMultiplier, h * StructureLenMultiplier, 0, 0)
 
                                 ElseIf ArrField(12).ToString() = "P" Then
-                                    Dim dtSectionsMaterial As DataRow() = dtMatSteel.Select("Id='" + ArrField(14) + "'")
+                                    Dim dtSectionsMaterial As DataRow() = dtMatSteel.Select("Id='" + ArrField(iIndexArrField) + "'")
                                     Dim no As Integer = ArrField(0).ToString()
                                     Dim d As String = ArrField(2).ToString()
                                     Dim dd As Double = 0.0
@@ -786,9 +786,9 @@ Partial Public Class Form1
                                     dt.Rows.Add(no, d, dd, Steel, MatNo, MSI, db * StructureLenMultiplier, d_t * StructureLenMultiplier, 0, 0, 0, 0)
 
                                 ElseIf ArrField(12).ToString() = "B" Then
-                                    Dim dtSectionsMaterial As DataRow() = dtMatSteel.Select("Id='" + ArrField(14) + "'")
-                                    ' This shape adds a row only when the material lookup on field
-                                    ' 14 returns a row.
+                                    Dim dtSectionsMaterial As DataRow() = dtMatSteel.Select("Id='" + ArrField(iIndexArrField) + "'")
+                                    ' This shape adds a row only when the material lookup returns
+                                    ' a row.
                                     If dtSectionsMaterial.Count <> 0 Then
                                         Dim no As Integer = ArrField(0).ToString()
                                         Dim d As String = ArrField(2).ToString()
