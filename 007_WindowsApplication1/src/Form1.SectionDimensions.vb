@@ -78,7 +78,7 @@ Partial Public Class Form1
         For Each line In readText
 
             ' Lines containing "**" are skipped. Each matching line overwrites the outputs, so the
-            ' last match wins.
+            ' last match wins, unless a line's name equals the searched name, which ends the search.
             If Not line.Contains("**") AndAlso (line.Contains(NameToSearch) Or RemoveWhitespace(line.ToLower).Contains(NameToSearch.ToLower)) Then
                 Dim line_Array() As String = line.Split(",")
                 ' Columns are read as B, D, tw, tf, then r2 from the last column. With five
@@ -97,6 +97,7 @@ Partial Public Class Form1
                         r2 = line_Array(i).ToString / UnitCrossSectionMultiplier
                     End If
                 Next
+                If RemoveWhitespace(line_Array(0).ToLower) = RemoveWhitespace(NameToSearch.ToLower) Then Exit For
             End If
         Next
         ' Returns True whether or not a line matched.
@@ -162,7 +163,7 @@ Partial Public Class Form1
         Dim sections As New List(Of Integer)
         myhelp = Split(items, ",")
         For i As Integer = 0 To myhelp.Length - 1
-            If noDupes.ToString.IndexOf(myhelp(i).ToString) = -1 Then
+            If ("," & noDupes.ToString).IndexOf("," & myhelp(i).ToString & ",") = -1 Then
                 ' First-seen middle items are removed further down, so "5,7,5,9" returns "5,9".
                 If i > 0 And i < myhelp.Length - 1 Then
                     sections.Add(CInt(myhelp(i)))
