@@ -295,7 +295,7 @@ Partial Public Class Form1
                     Dim lcom() As DataRow = dtLoadGroup.Select("Name='" & zIp("LcomName") & "'")
                     zIp.Item("LcomID") = lcom(0).Item("Id")
                 Else
-                    Dim lcomN11 As String = "Name=" & zIp("LcomName")
+                    Dim lcomN11 As String = zIp("LcomName").ToString
                     Dim lcom() As DataRow = dtLoadGroup.Select("Name='" & lcomN11 & "'")
                     ' For gen files, a result whose combination name matches no group is assigned
                     ' to the first load group.
@@ -312,6 +312,7 @@ Partial Public Class Form1
                 Dim eFI As DataRow = dtELEMANALRES.Rows(IloadCase)
 
                 Dim mPI() As DataRow = dtMergedLineSegment3D.Select("Id = " & eFI.Item("ElemId"))
+                If mPI.Count <> 1 Then Continue For
                 Dim pI() As DataRow = dtNewPoint3D.Select("Id = " & CInt(mPI(0).Item("StartPointID")))
                 Dim pII() As DataRow = dtNewPoint3D.Select("Id = " & CInt(mPI(0).Item("EndPointID")))
 
@@ -384,8 +385,6 @@ Partial Public Class Form1
                 mergedRow("IsBearing") = "true"
                 iColBrace = iColBrace + 1
             End If
-
-            iBeamBrc = iBeamBrc + 1
 
             If ElemTypeN = "BEAMBRACE" And iCOl = 0 And iBeam = 0 And iBeamBrc = 0 Then
                 mergedRow("IsBearing") = "true"
