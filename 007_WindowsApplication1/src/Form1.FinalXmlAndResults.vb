@@ -538,9 +538,13 @@ Partial Public Class Form1
 
                         For Each rowSub1 As DataRow In rowselect
                             Dim position As Integer = 0
-                            ' Runs twice per row, and both passes write a start section.
+                            ' Runs twice per row: the first pass writes the start section, the second the end section.
                             Do
-                                WriteResultBaseStart(xmlwriter, rowSub1, position)
+                                If position = 0 Then
+                                    WriteResultBaseStart(xmlwriter, rowSub1, position)
+                                Else
+                                    WriteResultBaseEnd(xmlwriter, rowSub1)
+                                End If
                                 position = position + 1
                             Loop While (position <= 1)
                         Next
@@ -548,11 +552,10 @@ Partial Public Class Form1
                     .WriteEndElement()
                     .WriteEndElement()
                 End If
+                .WriteEndElement()
 
             Next
 
-            .WriteEndElement()
-            .WriteEndElement()
             .WriteEndElement()
         End With
         Return True
