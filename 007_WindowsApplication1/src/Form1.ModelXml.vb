@@ -118,7 +118,7 @@ Partial Public Class Form1
                 axisdir(CInt(drw("Id"))) = 1
 
             Else
-                axisdir(CInt(drw("Id"))) = 1
+                axisdir(CInt(drw("Id"))) = -1
             End If
 
         Next

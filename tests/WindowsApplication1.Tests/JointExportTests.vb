@@ -77,10 +77,11 @@ Public Class JointExportTests
     End Function
 
     ' Gen mode: joint.mjd with joint.jalnodex (mm, IPE300 by name, two combinations ticked, N of
-    ' member 1 start 10 kN in newtons). Other mode: model.xml with model.mdgnresult (cm, IPE300 by
-    ' name, N of member M1 the larger of Left 10 and right 12). Node 3 is (5, 0, 3) m in both.
+    ' member 1 start 10 kN in newtons, its sign flipped as member 1 ends at the joint). Other mode:
+    ' model.xml with model.mdgnresult (cm, IPE300 by name, N of member M1 the larger of Left 10
+    ' and right 12). Node 3 is (5, 0, 3) m in both.
     <Theory>
-    <InlineData("joint.mjd", 3, "IPE300", 0.15, 0.3, "sLCB1,sLCB2", "ECEN", 10000.0)>
+    <InlineData("joint.mjd", 3, "IPE300", 0.15, 0.3, "sLCB1,sLCB2", "ECEN", -10000.0)>
     <InlineData("model.xml", 2, "IPE300", 0.15, 0.3, "LC1", "American", 12.0)>
     Public Sub ExportWritesTheJoint(input As String, members As Integer, profile As String, b As Double, h As Double,
                                     loadCases As String, country As String, n As Double)
