@@ -142,7 +142,7 @@ Partial Public Class Form1
         ' not read them as placeholders. ToLower turns the .NET spellings True and False into the
         ' JSON literals true and false. Force values are rounded to one decimal with Math.Round's
         ' default to-even rule, so 12.346 gives 12.3 and 0.25 gives 0.2.
-        Return String.Format(s,
+        Return String.Format(System.Globalization.CultureInfo.InvariantCulture, s,
                              responseMessage.id,
                              responseMessage.name,
                              responseMessage.checkEquilibrium.ToString.ToLower,
@@ -165,7 +165,7 @@ Partial Public Class Form1
                              Math.Round(responseMessage.forcesOnSegments(1).mx, 1),
                              Math.Round(responseMessage.forcesOnSegments(1).my, 1),
                              Math.Round(responseMessage.forcesOnSegments(1).mz, 1),
-                             responseMessage.forcesOnSegments(1).absPosition,
+                             Math.Round(responseMessage.forcesOnSegments(1).absPosition, 1),
                              responseMessage.forcesOnSegments(1).forceIn,
                              responseMessage.forcesPercentageOnSegments(0).beamSegmentId,
                              responseMessage.forcesPercentageOnSegments(0).position,
