@@ -33,7 +33,7 @@ Partial Public Class Form1
             ' CDbl parses the cell text using the current culture. An empty or DBNull cell becomes
             ' "" and CDbl("") throws InvalidCastException, which stops the export partway through
             ' an open element. WriteElementString then formats the Double back to text, also using
-            ' the current culture.
+            ' the current culture, which Form1_Load sets to the invariant one.
             xmlwriter.WriteElementString("Value", CDbl(row("B").ToString()))
             xmlwriter.WriteEndElement()
             xmlwriter.WriteStartElement("Parameter")
@@ -204,11 +204,13 @@ Partial Public Class Form1
             xmlwriter.WriteEndElement()
             xmlwriter.WriteStartElement("Parameter")
             xmlwriter.WriteAttributeString("xsi:type", "ParameterDouble")
-            xmlwriter.WriteElementString("C", CDbl(row("C").ToString()))
+            xmlwriter.WriteElementString("Name", "C")
+            xmlwriter.WriteElementString("Value", CDbl(row("C").ToString()))
             xmlwriter.WriteEndElement()
             xmlwriter.WriteStartElement("Parameter")
             xmlwriter.WriteAttributeString("xsi:type", "ParameterBool")
-            xmlwriter.WriteElementString("MirrorZ", "false")
+            xmlwriter.WriteElementString("Name", "MirrorZ")
+            xmlwriter.WriteElementString("Value", "false")
             xmlwriter.WriteEndElement()
         ElseIf (CSType = "RolledDoubleLt") Then
             xmlwriter.WriteStartElement("Parameter")
@@ -253,15 +255,18 @@ Partial Public Class Form1
             xmlwriter.WriteEndElement()
             xmlwriter.WriteStartElement("Parameter")
             xmlwriter.WriteAttributeString("xsi:type", "ParameterDouble")
-            xmlwriter.WriteElementString("C", CDbl(row("C").ToString()))
+            xmlwriter.WriteElementString("Name", "C")
+            xmlwriter.WriteElementString("Value", CDbl(row("C").ToString()))
             xmlwriter.WriteEndElement()
             xmlwriter.WriteStartElement("Parameter")
             xmlwriter.WriteAttributeString("xsi:type", "ParameterBool")
-            xmlwriter.WriteElementString("Mirror", "false")
+            xmlwriter.WriteElementString("Name", "Mirror")
+            xmlwriter.WriteElementString("Value", "false")
             xmlwriter.WriteEndElement()
             xmlwriter.WriteStartElement("Parameter")
             xmlwriter.WriteAttributeString("xsi:type", "ParameterDouble")
-            xmlwriter.WriteElementString("Distance", CDbl(row("C").ToString()))
+            xmlwriter.WriteElementString("Name", "Distance")
+            xmlwriter.WriteElementString("Value", CDbl(row("C").ToString()))
             xmlwriter.WriteEndElement()
         ElseIf (CSType = "RolledT") Then
             xmlwriter.WriteStartElement("Parameter")

@@ -23,12 +23,13 @@ Public Class JointExportTests
         Return CType(form.Controls.Find(name, True)(0), T)
     End Function
 
-    Private Shared Function Export(input As String, Optional importLoads As Boolean = True) As List(Of String)
+    Private Shared Function Export(input As String, Optional importLoads As Boolean = True, Optional culture As String = "") As List(Of String)
         Dim messages As New List(Of String)
         Dim failure As Exception = Nothing
         Dim ui As New Thread(
             Sub()
                 Try
+                    If culture <> "" Then Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo(culture)
                     Using form As New Form1()
                         Dim closer As New System.Windows.Forms.Timer() With {.Interval = 100}
                         AddHandler closer.Tick,
@@ -79,14 +80,15 @@ Public Class JointExportTests
     ' Gen mode: joint.mjd with joint.jalnodex (mm, IPE300 by name, two combinations ticked, N of
     ' member 1 start 10 kN in newtons, its sign flipped as member 1 ends at the joint). Other mode:
     ' model.xml with model.mdgnresult (cm, IPE300 by name, N of member M1 the larger of Left 10
-    ' and right 12). Node 3 is (5, 0, 3) m in both.
+    ' and right 12), once more under a culture with a decimal comma. Node 3 is (5, 0, 3) m in all.
     <Theory>
     <InlineData("joint.mjd", 3, "IPE300", 0.15, 0.3, "sLCB1,sLCB2", "ECEN", -10000.0)>
     <InlineData("model.xml", 2, "IPE300", 0.15, 0.3, "LC1", "American", 12.0)>
+    <InlineData("model.xml", 2, "IPE300", 0.15, 0.3, "LC1", "American", 12.0, "de-DE")>
     Public Sub ExportWritesTheJoint(input As String, members As Integer, profile As String, b As Double, h As Double,
-                                    loadCases As String, country As String, n As Double)
+                                    loadCases As String, country As String, n As Double, Optional culture As String = "")
         Dim dir = NewFolder()
-        Dim messages = Export(Path.Combine(dir, input))
+        Dim messages = Export(Path.Combine(dir, input), culture:=culture)
 
         Assert.Empty(messages)
         Dim doc = XDocument.Load(Path.Combine(dir, "product1.xml"))
