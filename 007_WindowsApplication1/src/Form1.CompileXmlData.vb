@@ -295,8 +295,7 @@ Partial Public Class Form1
                     Dim lcom() As DataRow = dtLoadGroup.Select("Name='" & zIp("LcomName") & "'")
                     zIp.Item("LcomID") = lcom(0).Item("Id")
                 Else
-                    Dim lcomN11 As String = zIp("LcomName").ToString
-                    Dim lcom() As DataRow = dtLoadGroup.Select("Name='" & lcomN11 & "'")
+                    Dim lcom() As DataRow = dtLoadGroup.Select("Name='" & zIp("LcomName") & "'")
                     ' For gen files, a result whose combination name matches no group is assigned
                     ' to the first load group.
                     If (lcom.Count = 0) Then
