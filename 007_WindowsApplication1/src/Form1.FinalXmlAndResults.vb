@@ -255,12 +255,12 @@ Partial Public Class Form1
             .WriteEndElement()
 
             If position = 0 Then
-                .WriteElementString("N", CType(0, String))
-                .WriteElementString("Qy", CType(0, String))
-                .WriteElementString("Qz", CType(0, String))
-                .WriteElementString("Mx", CType(0, String))
-                .WriteElementString("My", CType(0, String))
-                .WriteElementString("Mz", CType(0, String))
+                .WriteElementString("N", "0")
+                .WriteElementString("Qy", "0")
+                .WriteElementString("Qz", "0")
+                .WriteElementString("Mx", "0")
+                .WriteElementString("My", "0")
+                .WriteElementString("Mz", "0")
             Else
                 .WriteElementString("N", CType(row("Fx"), String))
                 .WriteElementString("Qy", CType(row("Fy"), String))
