@@ -538,7 +538,8 @@ Partial Public Class Form1
 
                         For Each rowSub1 As DataRow In rowselect
                             Dim position As Integer = 0
-                            ' Runs twice per row: the first pass writes the start section, the second the end section.
+                            ' Runs twice per row: the first pass writes the start section, the
+                            ' second the end section.
                             Do
                                 If position = 0 Then
                                     WriteResultBaseStart(xmlwriter, rowSub1, position)

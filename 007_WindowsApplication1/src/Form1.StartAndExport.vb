@@ -121,7 +121,8 @@ Partial Public Class Form1
     ''' a model *.xml with its .mdgnresult), reads the model and lists its load combinations.
     ''' </summary>
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        ' The input files and the XML write numbers with a decimal point, whatever the system's culture.
+        ' The input files and the XML write numbers with a decimal point, whatever the system's
+        ' culture.
         Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
         EXEPath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar)
         Dim args() As String = Environment.GetCommandLineArgs()
