@@ -30,8 +30,8 @@ Partial Public Class Form1
             xmlwriter.WriteElementString("GammaGSup", objLoadGroup("GammaGSup"))
 
             xmlwriter.WriteElementString("Psi0", 0.0)
-            xmlwriter.WriteElementString("Psi0", 0.0)
-            xmlwriter.WriteElementString("Psi0", 0.0)
+            xmlwriter.WriteElementString("Psi1", 0.0)
+            xmlwriter.WriteElementString("Psi2", 0.0)
 
             xmlwriter.WriteEndElement()
         Next

@@ -101,6 +101,7 @@ Public Class JointExportTests
         Assert.Equal(b, Param(section, "B"), 6)
         Assert.Equal(h, Param(section, "H"), 6)
         Assert.Equal(loadCases.Split(","c), Items(doc, "LoadCase").Select(Function(c) c.Element("Name").Value))
+        Assert.Equal({"Psi0", "Psi1", "Psi2"}, Items(doc, "LoadGroup").First().Elements().Select(Function(e) e.Name.LocalName).Where(Function(name) name.StartsWith("Psi")))
         Assert.Equal(country, doc.Descendants("CountryCode").Single().Value)
         Assert.Equal(n, FirstN(doc, "1"))
     End Sub
