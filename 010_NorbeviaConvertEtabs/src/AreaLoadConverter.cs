@@ -119,7 +119,10 @@ namespace Norbevia.Convert.Etabs
                 CurP.strLType = "FACE";
             }
             else
+            {
+                iferror = true;
                 return;
+            }
 
             // A line with TYPE but no DIR or FVAL key throws here.
             switch (dataMap["DIR"])

@@ -216,15 +216,14 @@ namespace Norbevia.Convert.Etabs
 
                         var storLow = ((StoryConverter)EtabsService.FindConvert("STORY")).GetByName(sLowStoryName);
                         var storTop = ((StoryConverter)EtabsService.FindConvert("STORY")).GetByName(sTopStoryName);
-                        // If either story cannot be found by name, the method returns before
-                        // the final-count check. If that element is the last one, nothing at
-                        // all is appended to the model.
+                        // If either story cannot be found by name, the element is skipped; the
+                        // final-count check still runs.
                         if (storLow != null && storTop != null)
                         {
                             nLowStoryID = storLow.ID;
                             nTopStoryID = storTop.ID;
                         }
-                        else return;
+                        else goto AppendOnLast;
 
                         // The last column written is the story offset of the first node,
                         // matching what import reads as ifLower. Example: low story ID 4, top
@@ -272,7 +271,7 @@ namespace Norbevia.Convert.Etabs
                             else
                             {
                                 Section secElement = ((SectionConverter)EtabsService.FindConvert("SECTION")).GetByID(ele.proId);
-                                if (secElement == null) return;
+                                if (secElement == null) goto AppendOnLast;
 
                                 // The section name is the section ID followed by its shape string,
                                 // e.g. ID 12 with shape "W" gives "12W". Any section definitions
@@ -360,8 +359,8 @@ namespace Norbevia.Convert.Etabs
 
                 }
                 #endregion
-                // Relies on ExportData being called exactly Count times. Any early return on the
-                // last element skips the output.
+                // Relies on ExportData being called exactly Count times.
+                AppendOnLast:
                 if (m_nCurCount == Count)
                 {
                     modelBuilder.Append(m_sLconnect);

@@ -136,25 +136,25 @@ public class LineLoadConverter : AbsEtabsConverter {
     } else {
       // A slot whose distance and value are both zero is taken as unused and not written.
       if (data.dDist1 != 0 || data.dVal1 != 0) {
-        sFormat = ("  LINELOAD  \"{0}\"  \"{1}\"  TYPE \"{2}\"  DIR \"{3}\"  LC \"{4}\"  FVAL {5}  RDIST {6}\r\n");
+        sFormat = ("  LINELOAD  \"{0}\"  \"{1}\"  TYPE \"{2}\"  DIR \"{3}\"  LC \"{4}\"  " + sLoadType + " {5}  RDIST {6}\r\n");
         modelBuilder.AppendFormat(new System.Globalization.CultureInfo("en-US"), sFormat,
             nID, sStory, sType, sDir, sLCName, dSign * data.dVal1, data.dDist1);
       }
       ///////////////////////////////
       if (data.dDist2 != 0 || data.dVal2 != 0) {
-        sFormat = ("  LINELOAD  \"{0}\"  \"{1}\"  TYPE \"{2}\"  DIR \"{3}\"  LC \"{4}\"  FVAL {5}  RDIST {6}\r\n");
+        sFormat = ("  LINELOAD  \"{0}\"  \"{1}\"  TYPE \"{2}\"  DIR \"{3}\"  LC \"{4}\"  " + sLoadType + " {5}  RDIST {6}\r\n");
         modelBuilder.AppendFormat(new System.Globalization.CultureInfo("en-US"), sFormat,
             nID, sStory, sType, sDir, sLCName, dSign * data.dVal2, data.dDist2);
       }
       ///////////////////////////////
       if (data.dDist3 != 0 || data.dVal3 != 0) {
-        sFormat = ("  LINELOAD  \"{0}\"  \"{1}\"  TYPE \"{2}\"  DIR \"{3}\"  LC \"{4}\"  FVAL {5}  RDIST {6}\r\n");
+        sFormat = ("  LINELOAD  \"{0}\"  \"{1}\"  TYPE \"{2}\"  DIR \"{3}\"  LC \"{4}\"  " + sLoadType + " {5}  RDIST {6}\r\n");
         modelBuilder.AppendFormat(new System.Globalization.CultureInfo("en-US"), sFormat,
             nID, sStory, sType, sDir, sLCName, dSign * data.dVal3, data.dDist3);
       }
       ///////////////////////////////
       if (data.dDist4 != 0 || data.dVal4 != 0) {
-        sFormat = ("  LINELOAD  \"{0}\"  \"{1}\"  TYPE \"{2}\"  DIR \"{3}\"  LC \"{4}\"  FVAL {5}  RDIST {6}\r\n");
+        sFormat = ("  LINELOAD  \"{0}\"  \"{1}\"  TYPE \"{2}\"  DIR \"{3}\"  LC \"{4}\"  " + sLoadType + " {5}  RDIST {6}\r\n");
         modelBuilder.AppendFormat(new System.Globalization.CultureInfo("en-US"), sFormat,
             nID, sStory, sType, sDir, sLCName, dSign * data.dVal4, data.dDist4);
       }
@@ -290,10 +290,11 @@ public class LineLoadConverter : AbsEtabsConverter {
   }
   private void UnitConvert(ref BeamLoad data)
   {
-    // Only values are converted, a point force as a force and the others per length; the
-    // relative distances stay unitless.
+    // Only values are converted, a point force as a force, a point moment as a moment and the
+    // others per length; the relative distances stay unitless.
     CUnitConvert u = IUnitMgr.Instance().GeomUnitMgr;
-    Func<double, double> f = data.nType == LoadType.eConcentratedForce ? (Func<double, double>)u.ConvertForce : u.ConvertUnitForce;
+    Func<double, double> f = data.nType == LoadType.eConcentratedForce ? (Func<double, double>)u.ConvertForce
+        : data.nType == LoadType.eConcentratedMoment ? u.ConvertMoment : data.nType == LoadType.eConfiguredMoment ? u.ConvertUnitMoment : u.ConvertUnitForce;
     data.dVal1 = f(data.dVal1);
     data.dVal2 = f(data.dVal2);
     data.dVal3 = f(data.dVal3);

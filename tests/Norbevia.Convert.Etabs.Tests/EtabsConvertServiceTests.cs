@@ -68,7 +68,7 @@ namespace Norbevia.Convert.Etabs.Tests
             "elem 4 BEAM 6,7 sect 1 mat 1", "elem 5 TENSTRBRACE 1,3 sect 3 mat 1", "elem 6 FLOOR 2,3,4,5 sect 1 mat 2",
             "case DEAD D SELFWEIGHT = 1", "case SDEAD D SELFWEIGHT = 0", "case LIVE L SELFWEIGHT = 0", "case WIND W SELFWEIGHT = 0",
             "nodal 4 LIVE 0.5 0 -10",
-            "beam 3 SDEAD UNILOAD GZ 0:-8/-8", "beam 3 SDEAD CONLOAD GZ 0.5:-20/0",
+            "beam 3 SDEAD UNILOAD GZ 0:-8/-8", "beam 3 SDEAD CONLOAD GZ 0.5:-20/0", "beam 3 LIVE CONMOMENT LY 0.25:5/0",
             "area 6 LIVE GZ -2", "area 6 WIND GZ 0.6", "area 6 WIND GX 0.5",
         };
 
@@ -102,7 +102,20 @@ namespace Norbevia.Convert.Etabs.Tests
             Assert.True(svc.ExportModel(temp, ref err));
             Assert.Equal(Expected, Describe(svc));
             Assert.Contains("$ STORIES - IN SEQUENCE FROM TOP\r\n  STORY \"3F\"  HEIGHT 4  MASTERSTORY \"Yes\"\r\n  STORY \"2F\"  HEIGHT 4  MASTERSTORY \"Yes\"\r\n  STORY \"1F\"  ELEV 0\r\n", File.ReadAllText(temp));
+            Assert.Contains("TYPE \"POINTM\"  DIR \"2\"  LC \"LIVE\"  MVAL 5  RDIST 0.25\r\n", File.ReadAllText(temp));
             Assert.Equal(Expected, Describe(Import(temp)));
+        }
+
+        // A line element whose section is not found is skipped; being the last element, it still
+        // lets the connectivities and assigns be written.
+        [Fact]
+        public void ExportWritesTheElementsWhenTheLastHasNoSection()
+        {
+            EtabsConvertService svc = Import(Data("model.e2k"));
+            ((ElementConverter)svc.FindConvert("ELEMENT")).Add(new Element(7, ElementType.BEAM, 1, 99, 6, 7, 0));
+            string err = null;
+            Assert.True(svc.ExportModel(temp, ref err));
+            Assert.Contains("$ AREA ASSIGNS\r\n  AREAASSIGN  \"6\"", File.ReadAllText(temp));
         }
 
         [Fact]
