@@ -68,7 +68,10 @@ namespace norbevia.convert.jalnodex
 
         protected override void ExportData(IJalnodexObject item, ref StringBuilder modelBuilder)
         {
-            // ConvertUnit changes the stored object in place.
+            // ConvertUnit changes a copy, so the stored object keeps its values.
+            FloorLoadType src = (FloorLoadType)item;
+            item = new FloorLoadType(src.strName, src.strDesc, src.strCase1, src.dLoad1, src.bSub1, src.strCase2, src.dLoad2, src.bSub2,
+                src.strCase3, src.dLoad3, src.bSub3, src.strCase4, src.dLoad4, src.bSub4);
             ConvertUnit(ref item);
 
             FloorLoadType floor = item as FloorLoadType;

@@ -62,7 +62,10 @@ namespace norbevia.convert.jalnodex
 
         protected override void ExportData(IJalnodexObject item, ref StringBuilder modelBuilder)
         {
-            // ConvertUnit changes the stored object in place.
+            // ConvertUnit changes a copy, so the stored object keeps its values.
+            FrameRLS src = (FrameRLS)item;
+            item = new FrameRLS(src.iElemK, src.bValue, src.strFlagi, src.dFxi, src.dFyi, src.dFzi, src.dMxi, src.dMyi, src.dMzi,
+                src.strFlagj, src.dFxj, src.dFyj, src.dFzj, src.dMxj, src.dMyj, src.dMzj, src.strGroup);
             ConvertUnit(ref item);
             FrameRLS frameRls = item as FrameRLS;
 
@@ -83,7 +86,7 @@ namespace norbevia.convert.jalnodex
             FrameRLS frameRls = data as FrameRLS;
             if (frameRls.bValue)
             {
-                // Moments go through the same force conversion as forces.
+                // Moments take the length factor that forces don't.
                 frameRls.dFxi = IUnitMgr.Instance().LoadUnitMgr.ConvertUnitForce(frameRls.dFxi);
                 frameRls.dFyi = IUnitMgr.Instance().LoadUnitMgr.ConvertUnitForce(frameRls.dFyi);
                 frameRls.dFzi = IUnitMgr.Instance().LoadUnitMgr.ConvertUnitForce(frameRls.dFzi);
@@ -91,12 +94,12 @@ namespace norbevia.convert.jalnodex
                 frameRls.dFyj = IUnitMgr.Instance().LoadUnitMgr.ConvertUnitForce(frameRls.dFyj);
                 frameRls.dFzj = IUnitMgr.Instance().LoadUnitMgr.ConvertUnitForce(frameRls.dFzj);
 
-                frameRls.dMxi = IUnitMgr.Instance().LoadUnitMgr.ConvertUnitForce(frameRls.dMxi);
-                frameRls.dMyi = IUnitMgr.Instance().LoadUnitMgr.ConvertUnitForce(frameRls.dMyi);
-                frameRls.dMzi = IUnitMgr.Instance().LoadUnitMgr.ConvertUnitForce(frameRls.dMzi);
-                frameRls.dMxj = IUnitMgr.Instance().LoadUnitMgr.ConvertUnitForce(frameRls.dMxj);
-                frameRls.dMyj = IUnitMgr.Instance().LoadUnitMgr.ConvertUnitForce(frameRls.dMyj);
-                frameRls.dMzj = IUnitMgr.Instance().LoadUnitMgr.ConvertUnitForce(frameRls.dMzj);
+                frameRls.dMxi = IUnitMgr.Instance().LoadUnitMgr.ConvertMoment(frameRls.dMxi);
+                frameRls.dMyi = IUnitMgr.Instance().LoadUnitMgr.ConvertMoment(frameRls.dMyi);
+                frameRls.dMzi = IUnitMgr.Instance().LoadUnitMgr.ConvertMoment(frameRls.dMzi);
+                frameRls.dMxj = IUnitMgr.Instance().LoadUnitMgr.ConvertMoment(frameRls.dMxj);
+                frameRls.dMyj = IUnitMgr.Instance().LoadUnitMgr.ConvertMoment(frameRls.dMyj);
+                frameRls.dMzj = IUnitMgr.Instance().LoadUnitMgr.ConvertMoment(frameRls.dMzj);
             } 
         }
 

@@ -126,11 +126,12 @@ namespace norbevia.convert.jalnodex
 
     protected override void ExportData(IJalnodexObject item, ref StringBuilder modelBuilder)
     {
-      // Converts in place, so exporting changes the stored values.
+      // Converts a copy, so exporting leaves the stored values.
+      item = new Material((Material)item);
       ConvertUnit(ref item);
 
       Material material = (Material)item;
-      // Names longer than 16 characters are cut to 16 on the stored object itself.
+      // Names longer than 16 characters are cut to 16.
       if (material.strName.Length > 16)
         material.strName = material.strName.Substring(0, 16);
 

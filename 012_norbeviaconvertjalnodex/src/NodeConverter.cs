@@ -55,8 +55,8 @@ namespace norbevia.convert.jalnodex
         /// <param name="modelBuilder">현재 모델의 저장된 내용</param>
         protected override void ExportData(IJalnodexObject item, ref StringBuilder modelBuilder)
         {
-            // Converts the stored item in place, so its coordinates change once it is exported.
-            // Exporting the same item twice applies the conversion twice.
+            // Converts a copy, so the stored node keeps its coordinates.
+            item = new Node((Node)item);
             this.ConvertUnit(ref item);
             Node node = (Node)item;
             modelBuilder.AppendFormat(new CultureInfo("en-US"), "   {0},  {1},  {2},  {3}\n", node.ID, node.X, node.Y, node.Z);

@@ -160,8 +160,8 @@ namespace norbevia.convert.jalnodex
         /// <param name="modelBuilder">현재 모델의 저장된 내용</param>
         protected override void ExportData(IJalnodexObject item, ref StringBuilder modelBuilder)
         {
-            // Converts the stored item in place before it is formatted, in the same way as
-            // NodeConverter.ExportData.
+            // Converts a copy before it is formatted, in the same way as NodeConverter.ExportData.
+            item = new Pressure((Pressure)item);
             ConvertUnit(ref item);
 
             Pressure pressure = (Pressure)item;

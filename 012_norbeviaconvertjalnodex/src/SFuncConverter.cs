@@ -98,7 +98,8 @@ public class SFuncConverter : AbsNorbeviaConverter
 
 	protected override void ExportData(IJalnodexObject item, ref StringBuilder modelBuilder)
 	{
-        // Gravity is converted before the record is written, the same as when it is read.
+        // Gravity is converted on a copy before the record is written, the same as when it is read.
+        item = new SFuncData((SFuncData)item);
         this.ConvertUnit(ref item);
 
 		SFuncData sfunc = item as SFuncData;

@@ -43,6 +43,7 @@ namespace norbevia.convert.jalnodex
         /// <param name="modelBuilder">文件文本</param>
         protected override void ExportData(IJalnodexObject item, ref StringBuilder modelBuilder)
         {
+            item = new Story((Story)item);
             ConvertUnit(ref item);
 
             Story story = (Story)item;

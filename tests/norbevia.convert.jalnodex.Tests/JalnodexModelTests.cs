@@ -80,6 +80,27 @@ namespace norbevia.convert.jalnodex.Tests
             Assert.Equal(6000.0, (double)((GridLine)again.GetGridLinePool().Keys[0]).xlist[1], 9);
         }
 
+        // A caller adds objects in its own units (InitialSrcUnit): each export writes them in the
+        // service's units and leaves the stored model as it was.
+        [Fact]
+        public void ExportConvertsTheCallersUnitsEveryTime()
+        {
+            JalnodexConvertService model = new JalnodexConvertService("8.9.0", "KN", "mm");
+            model.InitialSrcUnit("KN", "M");
+            model.AddNode(1, 0, 0, 3.5);
+            model.AddStory("1F", 3.5, true);
+            model.AddFloorLoadType("F1", "", "DL", -2, false, "", 0, false, "", 0, false, "", 0, false);
+            model.AddFrameRLS(1, true, "000011", 0, 0, 0, 0, 2, 3, "000000", 0, 0, 0, 0, 0, 0, "");
+            model.AddSTLDCase("DL", LoadCaseType.D, "dead load");
+            model.AddPressure(model.FindSTLDCase("DL"), new Pressure { nElemK = 1, strCmd = "PRES", strEtyp = "PLATE", strLType = "FACE", strDir = "GZ", dPU = -2 });
+            string text = Export(model);
+
+            Assert.Contains("   1,  0,  0,  3500\n", text);
+            Assert.Contains("   1,  YES,  000011,  0,  0,  0,  0,  2000,  3000\n", text);
+            Assert.Contains("-2E-06", text);
+            Assert.Equal(text, Export(model));
+        }
+
         [Fact]
         public void ExportReadsBackAsTheSameModel()
         {
