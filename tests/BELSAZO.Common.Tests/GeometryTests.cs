@@ -31,6 +31,8 @@ namespace BELSAZO.Common.Tests
             var rot = new Matrix16();
             rot.MatrixRotationZ(Math.PI / 2);
             Assert.Equal(new Point3D(0, 1, 0), Matrix16.Vec3TransformCoord(new Point3D(1, 0, 0), rot));
+            // A point turns about Y as MatrixRotationY does: Z toward X.
+            Assert.Equal(new Point3D(1, 0, 0), new Point3D(0, 0, 1).RotateTransformByYaxis(Math.PI / 2));
 
             var move = new Matrix16();
             move.MatrixTranslate(5, -2, 3);

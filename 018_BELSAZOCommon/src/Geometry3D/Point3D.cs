@@ -206,9 +206,10 @@ namespace BELSAZO.Common.Geometry3D
             var newPoint = Clone();
             newPoint.OffsetMe(-origin.x, 0, -origin.z);
 
-            // For a positive angle this turns X toward Z.
-            double x = (newPoint.x * Math.Cos(radian)) - (newPoint.z * Math.Sin(radian));
-            double z = (newPoint.x * Math.Sin(radian)) + (newPoint.z * Math.Cos(radian));
+            // For a positive angle this turns Z toward X, the right-hand sense of the X and Z
+            // turns.
+            double x = (newPoint.x * Math.Cos(radian)) + (newPoint.z * Math.Sin(radian));
+            double z = -(newPoint.x * Math.Sin(radian)) + (newPoint.z * Math.Cos(radian));
 
             var retPoint = new Point3D(x, newPoint.y, z, this.Bulge);
             return retPoint.OffsetMe(origin.x, 0, origin.z);
