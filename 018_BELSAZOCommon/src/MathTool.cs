@@ -337,7 +337,7 @@ namespace BELSAZO.Common
 		/// <param name="d">비트</param>
 		/// <param name="bitPos">해당비트 위치</param>
 		/// <param name="bitTrue">켬/끔</param>
-		public static void SetBitFlag(uint d, int bitPos, bool bitTrue)
+		public static void SetBitFlag(ref uint d, int bitPos, bool bitTrue)
 		{
 			if (bitTrue) d |= (uint)(1 << (int)bitPos);
 			else d &= (uint)(~(1 << (int)bitPos));

@@ -49,6 +49,15 @@ namespace BELSAZO.Common.Tests
         }
 
         [Fact]
+        public void BitFlagsSetAndClear()
+        {
+            uint flags = 0x1;
+            MathTool.SetBitFlag(ref flags, 3, true);
+            MathTool.SetBitFlag(ref flags, 0, false);
+            Assert.Equal(0x8u, flags);
+        }
+
+        [Fact]
         public void OutlineLeavesOutDanglingChain()
         {
             // A square 1-2-3-4 with the chain 3-6-5 hanging off corner 3.
