@@ -141,6 +141,14 @@ namespace BELSAZO.Common.Tests
         }
 
         [Fact]
+        public void MinCrosDegreeIsTheAngleBetween()
+        {
+            // Directions at 45 and 90 degrees are 45 degrees apart.
+            var o = new Point2D(0, 0);
+            Assert.Equal(45.0, GeometryEngine2D.MinCrosDegree(o, new Point2D(1, 1), o, new Point2D(0, 1)), 9);
+        }
+
+        [Fact]
         public void BulgeAndArcConvert()
         {
             // The bulge is the arc's height over its chord: chord 4 with height 2 is a half circle.

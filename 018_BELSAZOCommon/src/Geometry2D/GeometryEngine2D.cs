@@ -384,7 +384,7 @@ namespace BELSAZO.Common.Geometry2D
 		/// <returns></returns>
 		public static double MinCrosDegree(Point2D sttPoint1,Point2D endPoint1,Point2D sttPoint2,Point2D endPoint2)
 		{
-			double dCrossDegree=Degree(sttPoint2,endPoint2)-Degree(sttPoint1,endPoint1);
+			double dCrossDegree=Degree(sttPoint2,endPoint2);
 			double dDeg=Degree(sttPoint1,endPoint1);
 			return (AbsMinDeg(dCrossDegree,dDeg));
 		}
