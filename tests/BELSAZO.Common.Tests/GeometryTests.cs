@@ -17,6 +17,8 @@ namespace BELSAZO.Common.Tests
         [InlineData(new double[] { 4, 1, 2, 1, 5, 1, 2, 1, 6 }, new double[] { 12, 14, 22 })]
         // Zero diagonal: the rows must be swapped before the factorisation.
         [InlineData(new double[] { 0, 1, 1, 1, 0, 1, 1, 1, 0 }, new double[] { 5, 4, 3 })]
+        // Nonzero diagonal, but the second pivot comes out zero: rows must be swapped then.
+        [InlineData(new double[] { 1, 1, 1, 1, 1, 2, 1, 2, 1 }, new double[] { 6, 9, 8 })]
         public void LUDecompositionSolves(double[] a, double[] rhs)
         {
             var m = new double[3, 3];

@@ -65,15 +65,21 @@ namespace BELSAZO.Common.Matrix
 
             for (int i = 0; i < N; i++)
             {
-                for (int j = 0; j < N; j++)
+                // A near-zero pivot swaps each later row into row i in turn and computes the row
+                // again; rows from i on are not used yet, so the rows above stay valid.
+                for (int r = i; r < N && (r == i || Math.Abs(Lower[i, i]) < tolerance); r++)
                 {
-                    // Computed row by row because UPPER and LOW read already-filled entries of
-                    // earlier rows and columns.
-                    Upper[i, j] = UPPER(i, j);
-                    Lower[i, j] = LOW(i, j); ;
+                    SwapRows(A, B, i, r);
+                    for (int j = 0; j < N; j++)
+                    {
+                        // Computed row by row because UPPER and LOW read already-filled entries of
+                        // earlier rows and columns.
+                        Upper[i, j] = UPPER(i, j);
+                        Lower[i, j] = LOW(i, j); ;
+                    }
                 }
-                // A near-zero pivot (below 1e-10) would make the substitution divide by zero, so
-                // the solve stops here.
+                // When no row gives a pivot of 1e-10 or more the matrix is singular; the
+                // substitution would divide by zero, so the solve stops here.
                 if (Math.Abs(Upper[i, i]) < tolerance || Math.Abs(Lower[i, i]) < tolerance)
                 {
                     throw new Exception("Error on solving matrix by LU decompodition!\nThe diagonal of decomposed matrix equals zero.");
