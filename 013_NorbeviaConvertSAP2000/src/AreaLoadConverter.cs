@@ -328,11 +328,11 @@ namespace Norbevia.Convert.SAP2000
                 // is treated as uniform.
                 CurAreaLoad.iDist = GetMapIntValueByStringKey("Face", mapData) + 5;
                 CurAreaLoad.strDir = "G";
-                // CoordSys and Dir are indexed directly here; pressure rows as shown lack both, so
-                // numbered faces throw KeyNotFoundException.
-                if (mapData["CoordSys"] != "GLOBAL")
+                // Pressure rows as shown carry no CoordSys or Dir; a row without CoordSys is taken
+                // as local, normal to the face.
+                if (GetMapStringValueByStringKey("CoordSys", mapData) != "GLOBAL")
                     CurAreaLoad.strDir = "L";
-                if (mapData["Dir"] != "Gravity")
+                if (GetMapStringValueByStringKey("Dir", mapData) != "Gravity")
                     CurAreaLoad.strDir += "Z";
                 else
                     CurAreaLoad.strDir += "Z";

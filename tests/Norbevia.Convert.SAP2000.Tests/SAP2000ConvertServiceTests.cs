@@ -80,6 +80,11 @@ namespace Norbevia.Convert.SAP2000.Tests
             var storyMap = new Dictionary<string, double>();
             Assert.Equal(new[] { "level2", "level1" }, svc.GetJalnodexStorys(ref storyMap));
             Assert.Equal(new Dictionary<string, double> { { "level1", 0 }, { "level2", 3 } }, storyMap);
+
+            // A surface pressure on a numbered face carries no CoordSys or Dir: local, normal to the face.
+            File.WriteAllText(temp, File.ReadAllText(Model).Replace("END TABLE DATA",
+                "TABLE:  \"AREA LOADS - SURFACE PRESSURE\"\r\n   Area=A1   LoadPat=SDL   Face=1   Pressure=1   JtPattern=None\r\n \r\nEND TABLE DATA"));
+            Assert.Contains("area 3 SDL LZ 1", Describe(Import(temp)));
         }
 
         [Fact]
