@@ -18,8 +18,8 @@ namespace Norbevia.DataBase.Jalnodex
         }
         
         /// <summary>
-        /// Only the case names and the factors are compared. The direction, the flags and the
-        /// gravity setting do not count as changes.
+        /// The case names, the factors, the direction, the flags and the gravity value are all
+        /// compared, so a change to any of them counts.
         /// </summary>
         public override int CompareTo(object obj)
         {
@@ -31,6 +31,18 @@ namespace Norbevia.DataBase.Jalnodex
 
             nComp = IJalnodexObject.Compare<double>(FactorValue, lm.FactorValue);
             if (nComp != 0) return nComp;
+
+            nComp = string.CompareOrdinal(strDir, lm.strDir);
+            if (nComp != 0) return nComp;
+            nComp = bNodal.CompareTo(lm.bNodal);
+            if (nComp != 0) return nComp;
+            nComp = bBeam.CompareTo(lm.bBeam);
+            if (nComp != 0) return nComp;
+            nComp = bFloor.CompareTo(lm.bFloor);
+            if (nComp != 0) return nComp;
+            nComp = bPres.CompareTo(lm.bPres);
+            if (nComp != 0) return nComp;
+            nComp = CompareDouble(dGrav, lm.dGrav, 1e-10);
 
             return nComp;
         }

@@ -102,6 +102,17 @@ namespace Norbevia.DataBase.Jalnodex.Tests
         {
             Assert.Equal(expected, new Offset(1, 0.1, 0).CompareTo(new Offset(1, other, 0)));
         }
+
+        [Fact]
+        public void LoadToMassSettingsCountAsChanges()
+        {
+            Func<LoadMass> mass = () => new LoadMass { caseName = new[] { "DL" }, FactorValue = new[] { 1.0 }, dGrav = 9.806 };
+            Assert.Equal(0, mass().CompareTo(mass()));
+            var changed = new[] { mass(), mass(), mass(), mass(), mass(), mass() };
+            changed[0].strDir = "XYZ"; changed[1].bNodal = false; changed[2].bBeam = false;
+            changed[3].bFloor = false; changed[4].bPres = false; changed[5].dGrav = 9.81;
+            Assert.All(changed, m => Assert.NotEqual(0, m.CompareTo(mass())));
+        }
     }
 
     public class EnumTests
