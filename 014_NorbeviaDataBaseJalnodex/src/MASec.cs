@@ -538,10 +538,9 @@ namespace Norbevia.DataBase.Jalnodex
 			}
 			else if (this.type == SectionType.TAPERED)
 			{
-				// The hi and hj (and bi and bj) pairs are both computed from m_Sect1, so the two
-				// ends always get the same size.
+				// The I end is sized from m_Sect1 and the J end from m_Sect2.
 				Section.GetSectDimen(this.strShape, this.m_Sect1, ref hi, ref bi, ref hi, ref bi);
-				Section.GetSectDimen(this.strShape, this.m_Sect1, ref hj, ref bj, ref hj, ref bj);
+				Section.GetSectDimen(this.strShape, this.m_Sect2, ref hj, ref bj, ref hj, ref bj);
 			}
 			return true;
 		}

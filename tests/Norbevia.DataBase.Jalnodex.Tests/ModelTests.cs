@@ -113,6 +113,18 @@ namespace Norbevia.DataBase.Jalnodex.Tests
             changed[3].bFloor = false; changed[4].bPres = false; changed[5].dGrav = 9.81;
             Assert.All(changed, m => Assert.NotEqual(0, m.CompareTo(mass())));
         }
+
+        [Fact]
+        public void TaperedSectionOffsetTakesEachEndsSize()
+        {
+            // Left top, from the edges: half the size at each end, averaged over the two ends.
+            var sect = new Section(1, SectionType.TAPERED, "T1", "LT", false, "SB", 0.4, 0.2, 0, 0, 0);
+            sect.m_Sect2.dSize[0] = 0.6;
+            sect.m_Sect2.dSize[1] = 0.3;
+            Assert.True(sect.GetOffset(out double dx, out double dy));
+            Assert.Equal(0.25, dx, 10);
+            Assert.Equal(-0.125, dy, 10);
+        }
     }
 
     public class EnumTests
