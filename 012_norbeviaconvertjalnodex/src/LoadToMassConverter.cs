@@ -128,8 +128,10 @@ namespace norbevia.convert.jalnodex
                 IEnumerator<IJalnodexObject> iter = dataPool.Keys.GetEnumerator();
                 while (iter.MoveNext() == true)
                 {
-                    IJalnodexObject jalnodex = iter.Current;
-                    // Converts the stored object in place before writing.
+                    LoadMass stored = (LoadMass)iter.Current;
+                    // Converts a copy before writing, so the stored object keeps its values.
+                    IJalnodexObject jalnodex = new LoadMass { strDir = stored.strDir, bNodal = stored.bNodal, bBeam = stored.bBeam, bFloor = stored.bFloor,
+                        bPres = stored.bPres, dGrav = stored.dGrav, caseName = stored.caseName, FactorValue = stored.FactorValue };
                     ConvertUnit(ref jalnodex);
                     LoadMass load = (LoadMass)jalnodex;
                     // The header line is written once, from the first entry only.

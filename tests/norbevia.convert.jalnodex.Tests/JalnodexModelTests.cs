@@ -89,6 +89,7 @@ namespace norbevia.convert.jalnodex.Tests
             model.InitialSrcUnit("KN", "M");
             model.AddNode(1, 0, 0, 3.5);
             model.AddStory("1F", 3.5, true);
+            model.AddLoadMass(new LoadMass { caseName = new[] { "DL" }, FactorValue = new[] { 1.0 }, dGrav = 9.806 });
             model.AddFloorLoadType("F1", "", "DL", -2, false, "", 0, false, "", 0, false, "", 0, false);
             model.AddFrameRLS(1, true, "000011", 0, 0, 0, 0, 2, 3, "000000", 0, 0, 0, 0, 0, 0, "");
             model.AddSTLDCase("DL", LoadCaseType.D, "dead load");
