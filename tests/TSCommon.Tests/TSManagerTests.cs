@@ -186,6 +186,24 @@ namespace TSCommon.Tests
         }
 
         [Fact]
+        public void UpdateAnalMembers_WritesBackAMemberWhoseNumberIsNotItsId()
+        {
+            var nodes = OpenSmallModel();
+            Assert.Equal(1, Run(() => TSManager.INST.ReadAnalysis()));
+            TSManager.INST.BeforeWrite();
+            var pool = TSManager.INST.m_CAnlEntity.m_TsOutPool;
+            pool.m_TSMat[2] = new Material { ID = 2, Name = "S355", Category = 3 };
+            pool.m_TsMembPool[11] = new Member
+            {
+                ID = 11, Number = 1, StartNodeID = nodes[0].ID.ID, EndNodeID = nodes[1].ID.ID, MatID = 2, UpType = UPDateEnum.UPDATA_MATL
+            };
+
+            Assert.True(Run(() => TSManager.INST.m_CAnlEntity.UpdateAnalMembers()));
+
+            Assert.Equal("S355", TSManager.INST.GetTeklaBeam(11).Material.MaterialString);
+        }
+
+        [Fact]
         public void WriteAnalysis_InsertsNewPoolMembersAsBeams()
         {
             Host.Open();

@@ -376,15 +376,15 @@ namespace TS2017.ModelManager
 
         public bool ModifyMembers(Member member)
         {
-            Beam teklaBeam = TSManager.INST.GetTeklaBeam(member.Number);
-            // Members are matched by Number in both the model and the read pool. Unknown members
+            Beam teklaBeam = TSManager.INST.GetTeklaBeam(member.ID);
+            // Members are matched by ID in both the model and the read pool. Unknown members
             // are left unchanged and return false.
-            if (teklaBeam == null || !m_TsTeklaPool.m_TsMembPool.Contains(member.Number))
+            if (teklaBeam == null || !m_TsTeklaPool.m_TsMembPool.Contains(member.ID))
             {
                 return false;
             }
 
-            Member oldMemb = (m_TsTeklaPool.m_TsMembPool[member.Number] as Member);
+            Member oldMemb = (m_TsTeklaPool.m_TsMembPool[member.ID] as Member);
 
             Material mat;
             // The new material is used only when the MAT flag is set and it exists. Otherwise the
