@@ -190,6 +190,7 @@ namespace TSCommon.Tests
         {
             var nodes = OpenSmallModel();
             Assert.Equal(1, Run(() => TSManager.INST.ReadAnalysis()));
+            TSManager.INST.ModelName = Anl;
             TSManager.INST.BeforeWrite();
             var pool = TSManager.INST.m_CAnlEntity.m_TsOutPool;
             pool.m_TSMat[2] = new Material { ID = 2, Name = "S355", Category = 3 };
@@ -197,10 +198,13 @@ namespace TSCommon.Tests
             {
                 ID = 11, Number = 1, StartNodeID = nodes[0].ID.ID, EndNodeID = nodes[1].ID.ID, MatID = 2, UpType = UPDateEnum.UPDATA_MATL
             };
+            var pinned = new Node { ID = nodes[1].ID.ID, Supports = new List<int> { 1, 1, 1, 0, 0, 0 } };
+            pool.m_TsConstraintPool[pinned.ID] = pinned;
 
             Assert.True(Run(() => TSManager.INST.m_CAnlEntity.UpdateAnalMembers()));
 
             Assert.Equal("S355", TSManager.INST.GetTeklaBeam(11).Material.MaterialString);
+            Assert.Equal(AnalysisSupport.SupportEnum.FIXED, nodes[1].Support.Support[2]);
         }
 
         [Fact]

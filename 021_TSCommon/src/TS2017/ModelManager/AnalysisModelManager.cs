@@ -136,7 +136,7 @@ namespace TS2017.ModelManager
                         analysisPart.UpDirection, membTemp.SectID, bVertical);
                     m_TsTeklaPool.m_TsMembPool[membTemp.ID] = membTemp;
                     // Links the member to its physical part, so ModifyCon can find it later by
-                    // member number.
+                    // member ID.
                     TSManager.INST.member2Part[(int)membTemp.ID] = (int)analysisPart.PartID.ID;
                     var beam = teklaPart as Tekla.Structures.Model.Beam;
                     if (beam != null)
@@ -343,7 +343,7 @@ namespace TS2017.ModelManager
                         continue;
 
                     // New beams get releases and supports through the beam from this insert.
-                    // Existing beams are found by member number.
+                    // Existing beams are found by member ID.
                     if ((m.UpType & UPDateEnum.CREATE) > 0 && member2beam.ContainsKey(m))
                     {
                         ModifyRls(m, member2beam[m]);
@@ -541,12 +541,12 @@ namespace TS2017.ModelManager
         {
             if (beam == null)
             {
-                if (!TSManager.INST.member2Part.ContainsKey(member.Number))
+                if (!TSManager.INST.member2Part.ContainsKey(member.ID))
                 {
                     return false;
                 }
 
-                beam = TSManager.INST.GetTeklaBeam(member.Number);
+                beam = TSManager.INST.GetTeklaBeam(member.ID);
                 if (beam == null)
                 {
                     return false;
