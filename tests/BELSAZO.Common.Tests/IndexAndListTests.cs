@@ -124,5 +124,15 @@ namespace BELSAZO.Common.Tests
             lines[3] = new Polyline2D();
             Assert.True(lines.Contains(3));
         }
+
+        [Fact]
+        public void KeyListListFindsAnAddedList()
+        {
+            var keys = new Key_List();
+            var lists = new KeyList_List();
+            lists.Add(keys);
+            Assert.True(lists.Contains(keys));
+            Assert.False(lists.Contains(new Key_List()));
+        }
     }
 }

@@ -32,7 +32,7 @@ namespace BELSAZO.Common.Types
             List.Remove(value);
         }
 
-        public bool Contains(int value)
+        public bool Contains(Key_List value)
         {
             return List.Contains(value);
         }
