@@ -134,5 +134,13 @@ namespace BELSAZO.Common.Tests
             Assert.True(lists.Contains(keys));
             Assert.False(lists.Contains(new Key_List()));
         }
+
+        [Fact]
+        public void StringListsCompareByContents()
+        {
+            Assert.True(new StringList(new[] { "H400", "C150" }).Equals(new StringList(new[] { "H400", "C150" })));
+            Assert.False(new StringList(new[] { "H400", "C150" }).Equals(new StringList(new[] { "C150", "H400" })));
+            Assert.False(new StringList(new[] { "a,b" }).Equals(new StringList(new[] { "a", "b" })));
+        }
     }
 }

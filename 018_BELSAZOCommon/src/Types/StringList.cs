@@ -344,8 +344,7 @@ namespace BELSAZO.Common.Types
 				return false;
 			}
 
-			// Equality goes through GetHashCode, which hashes ToString. Since ToString is not
-			// overridden, every StringList compares equal.
+			// Equality goes through GetHashCode, which hashes the count and each entry in order.
 			if (this.GetHashCode() == pt.GetHashCode())
 			{
 				return true;
@@ -358,7 +357,10 @@ namespace BELSAZO.Common.Types
 		}
 		public override int GetHashCode()
 		{
-			return this.ToString().GetHashCode();
+			int hash = arrayList.Count;
+			foreach (object entry in arrayList)
+				hash = hash * 31 + (entry == null ? 0 : entry.GetHashCode());
+			return hash;
 		}
 	}
 
