@@ -11,7 +11,7 @@ namespace BELSAZO.Common.Geometry3D
         public override Point3DList Outline
         {
             // Returns a copy so callers cannot change the stored outline.
-            get { return this.outline.Clone(); }
+            get { return this.outline == null ? new Point3DList(new Point3D[0]) : this.outline.Clone(); }
         }
 
         public Octagon3D(Point3D[] octaPnts)
