@@ -237,10 +237,12 @@ namespace Norbevia.Convert.SAP2000
             CurAreaLoad.strDir = "G";
             if (mapData["CoordSys"] != "GLOBAL")
                 CurAreaLoad.strDir = "L";
-            // Both branches append "Z", so any Dir value becomes a Z-direction load. Gravity points
-            // down, -Z.
-            if (mapData["Dir"] != "Gravity")
-                CurAreaLoad.strDir += "Z";
+            // "X" or "1" gives X and "Y" or "2" gives Y, as for line loads; Gravity and every other
+            // value give Z. Gravity points down, -Z.
+            if (mapData["Dir"] == "X" || mapData["Dir"] == "1")
+                CurAreaLoad.strDir += "X";
+            else if (mapData["Dir"] == "Y" || mapData["Dir"] == "2")
+                CurAreaLoad.strDir += "Y";
             else
                 CurAreaLoad.strDir += "Z";
 
@@ -284,8 +286,10 @@ namespace Norbevia.Convert.SAP2000
             CurAreaLoad.strDir = "G";
             if (mapData["CoordSys"] != "GLOBAL")
                 CurAreaLoad.strDir = "L";
-            if (mapData["Dir"] != "Gravity")
-                CurAreaLoad.strDir += "Z";
+            if (mapData["Dir"] == "X" || mapData["Dir"] == "1")
+                CurAreaLoad.strDir += "X";
+            else if (mapData["Dir"] == "Y" || mapData["Dir"] == "2")
+                CurAreaLoad.strDir += "Y";
             else
                 CurAreaLoad.strDir += "Z";
             

@@ -81,10 +81,16 @@ namespace Norbevia.Convert.SAP2000.Tests
             Assert.Equal(new[] { "level2", "level1" }, svc.GetJalnodexStorys(ref storyMap));
             Assert.Equal(new Dictionary<string, double> { { "level1", 0 }, { "level2", 3 } }, storyMap);
 
-            // A surface pressure on a numbered face carries no CoordSys or Dir: local, normal to the face.
+            // A surface pressure on a numbered face carries no CoordSys or Dir: local, normal to the
+            // face. Uniform loads keep their X or Y direction.
             File.WriteAllText(temp, File.ReadAllText(Model).Replace("END TABLE DATA",
-                "TABLE:  \"AREA LOADS - SURFACE PRESSURE\"\r\n   Area=A1   LoadPat=SDL   Face=1   Pressure=1   JtPattern=None\r\n \r\nEND TABLE DATA"));
-            Assert.Contains("area 3 SDL LZ 1", Describe(Import(temp)));
+                "TABLE:  \"AREA LOADS - SURFACE PRESSURE\"\r\n   Area=A1   LoadPat=SDL   Face=1   Pressure=1   JtPattern=None\r\n \r\n"
+                + "TABLE:  \"AREA LOADS - UNIFORM\"\r\n   Area=A1   LoadPat=SDL   CoordSys=GLOBAL   Dir=X   UnifLoad=2\r\n"
+                + "TABLE:  \"AREA LOADS - UNIFORM TO FRAME\"\r\n   Area=A1   LoadPat=SDL   CoordSys=GLOBAL   Dir=Y   UnifLoad=3   DistType=\"Two way\"\r\nEND TABLE DATA"));
+            List<string> loads = Describe(Import(temp));
+            Assert.Contains("area 3 SDL LZ 1", loads);
+            Assert.Contains("area 3 SDL GX 2", loads);
+            Assert.Contains("area 3 SDL GY 3", loads);
         }
 
         [Fact]
