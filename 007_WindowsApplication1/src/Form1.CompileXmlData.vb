@@ -150,15 +150,13 @@ Partial Public Class Form1
             ElseIf (ElemIDs.Count = 2) Then
                 Dim SetIDRowA As DataRow = dtLineSegment3D.Select("Id = " & ElemIDs(0))(0)
                 Dim SetIDRowB As DataRow = dtLineSegment3D.Select("Id = " & ElemIDs(1))(0)
-                If (SetIDRowA("Angle") = SetIDRowB("Angle")) Then
-                    If (SetIDRowA("Section") = SetIDRowB("Section")) Then
-                        Dim StartNode As Integer, EndNode As Integer
-                        GetCorrectStartEndElem(SetIDRowA("StartPointID"), SetIDRowA("EndPointID"), SetIDRowB("StartPointID"), SetIDRowB("EndPointID"), CentralNode, StartNode, EndNode)
-                        dtMergedLineSegment3D.Rows.Add(SetMemID, SetIDRowA("StartPointTypeName"), StartNode, SetIDRowB("EndPointTypeName"), EndNode, SetIDRowA("Section"), SetIDRowA("Angle"), CentralNode, False, "", Name)
-                    End If
+                If (SetIDRowA("Angle") = SetIDRowB("Angle")) AndAlso (SetIDRowA("Section") = SetIDRowB("Section")) Then
+                    Dim StartNode As Integer, EndNode As Integer
+                    GetCorrectStartEndElem(SetIDRowA("StartPointID"), SetIDRowA("EndPointID"), SetIDRowB("StartPointID"), SetIDRowB("EndPointID"), CentralNode, StartNode, EndNode)
+                    dtMergedLineSegment3D.Rows.Add(SetMemID, SetIDRowA("StartPointTypeName"), StartNode, SetIDRowB("EndPointTypeName"), EndNode, SetIDRowA("Section"), SetIDRowA("Angle"), CentralNode, False, "", Name)
                 Else
-                    ' When the directions differ, only segment B is exported. It keeps CentralNode
-                    ' only if either segment touches it, otherwise 0.
+                    ' When the directions or the sections differ, only segment B is exported. It
+                    ' keeps CentralNode only if either segment touches it, otherwise 0.
                     Dim CentNode As Integer = IIf(SetIDRowB("StartPointID").ToString = CentralNode Or (SetIDRowB("EndPointID").ToString = CentralNode) _
                                               Or (SetIDRowA("StartPointID").ToString = CentralNode) Or (SetIDRowA("EndPointID").ToString = CentralNode), CentralNode, 0)
 

@@ -79,8 +79,9 @@ Public Class JointExportTests
 
     ' Gen mode: joint.mjd with joint.jalnodex (mm, IPE300 by name, two combinations ticked, N of
     ' member 1 start 10 kN in newtons, its sign flipped as member 1 ends at the joint). Other mode:
-    ' model.xml with model.mdgnresult (cm, IPE300 by name, N of member M1 the larger of Left 10
-    ' and right 12), once more under a culture with a decimal comma. Node 3 is (5, 0, 3) m in all.
+    ' model.xml with model.mdgnresult (cm, IPE300 by name, column M1 in two segments whose sections
+    ' differ, so its upper one goes out; N of member M1 the larger of Left 10 and right 12), once
+    ' more under a culture with a decimal comma. Node 3 is (5, 0, 3) m in all.
     <Theory>
     <InlineData("joint.mjd", 3, "IPE300", 0.15, 0.3, "sLCB1,sLCB2", "ECEN", -10000.0)>
     <InlineData("model.xml", 2, "IPE300", 0.15, 0.3, "LC1", "American", 12.0)>
