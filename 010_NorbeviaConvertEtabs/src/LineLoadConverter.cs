@@ -7,8 +7,8 @@ using Norbevia.DataBase.Jalnodex;
 
 namespace Norbevia.Convert.Etabs {
 /// <summary>
-/// Reads and writes "LINELOAD" records; one BeamLoad per element, load case and type, with up to
-/// four point values collected from repeated point-load lines.
+/// Reads and writes "LINELOAD" records; one BeamLoad per element, load case, type and direction,
+/// with up to four point values collected from repeated point-load lines.
 /// </summary>
 public class LineLoadConverter : AbsEtabsConverter {
   private bool bHadWriteHeader = false;
@@ -16,6 +16,7 @@ public class LineLoadConverter : AbsEtabsConverter {
   protected override void ImportData(List<string> arrLine)
   {
     BeamLoad CurLnLoad = null;
+    int nFirst = Count;
     for (int i = 0; i < arrLine.Count; ++i) {
       string strText = arrLine[i];
       if (!strText.Contains("LINELOAD"))
@@ -29,8 +30,13 @@ public class LineLoadConverter : AbsEtabsConverter {
       if (CurLnLoad == null || !m_bCanAdd)
         continue;
       ((IJalnodexObject)CurLnLoad).ID = Count + 1;
-      UnitConvert(ref CurLnLoad);
       Add(CurLnLoad);
+    }
+    // The loads added here are converted once every line is read, so values merged from later
+    // lines are converted too.
+    for (int i = nFirst; i < Count; ++i) {
+      BeamLoad load = (BeamLoad)m_aSIObjects.GetByIndex(i);
+      UnitConvert(ref load);
     }
   }
   protected override void ExportData(IJalnodexObject item, ref StringBuilder modelBuilder)
@@ -183,9 +189,9 @@ public class LineLoadConverter : AbsEtabsConverter {
       iferror = true;
       return;
     }
-    // Lines with the same element and LC text merge into one load; dict["TYPE"] throws when TYPE
-    // is missing.
-    CurLnLoad = GetByKey(nOID, dict["LC"], dict["TYPE"]);
+    // Lines with the same element, LC text, type and direction merge into one load; dict["TYPE"]
+    // throws when TYPE is missing.
+    CurLnLoad = GetByKey(nOID, dict["LC"], dict["TYPE"], dict["DIR"]);
     if (CurLnLoad == null) {
       m_bCanAdd = true;
       CurLnLoad = new BeamLoad();
@@ -301,22 +307,27 @@ public class LineLoadConverter : AbsEtabsConverter {
     data.dVal4 = f(data.dVal4);
   }
 /// <summary>
-/// Finds the load by element, LC text and type; an unknown type name finds nothing.
+/// Finds the load by element, LC text, type and direction; an unknown type or direction name
+/// finds nothing.
 /// </summary>
-public BeamLoad GetByKey(int nKey, string strDesc, string sType)
+public BeamLoad GetByKey(int nKey, string strDesc, string sType, string sDir)
 {
 Dictionary<string, LoadType> dic = new Dictionary<string,LoadType>();
 dic.Add("POINTF",LoadType.eConcentratedForce);
 dic.Add("POINTM",LoadType.eConcentratedMoment);
 dic.Add("UNIFF",LoadType.eConfiguredForce);
 dic.Add("UNIFM",LoadType.eConfiguredMoment);
+// The file's direction names as ReadData stores them.
+Dictionary<string, string> dirs = new Dictionary<string, string>();
+dirs.Add("GRAV", "GZ"); dirs.Add("X", "GX"); dirs.Add("Y", "GY"); dirs.Add("Z", "GZ");
+dirs.Add("1", "LX"); dirs.Add("2", "LY"); dirs.Add("3", "LZ");
 
   int nCount = m_aSIObjects.Count;
   for (int i = 0; i < nCount; i++) {
     BeamLoad curLoadData = m_aSIObjects.GetByIndex(i) as BeamLoad;
     if (dic.ContainsKey(sType) && curLoadData.nType == dic[sType])
     {
-    if (curLoadData.nElemK == nKey && curLoadData.strDesc == strDesc) {
+    if (curLoadData.nElemK == nKey && curLoadData.strDesc == strDesc && dirs.ContainsKey(sDir) && curLoadData.strDir == dirs[sDir]) {
       return curLoadData;
     }
    }
