@@ -26,13 +26,18 @@ namespace Norbevia.Convert.Etabs
             {
                 string curline = arrLine[i];
                 #region 处理文本信息
-                // Double spaces become '&' so tokens split on either separator; empty tokens
-                // remain, and the fixed indices below rely on the exact spacing of the line.
+                // Double spaces become '&' and split the fields, as for materials and shells, so a
+                // name with a single space stays whole; after the name each field is a key and a
+                // value, split at the first space.
                 curline = curline.Replace("  ", "&");
                 curline = curline.Replace("\"", "");
-                // Quotes are stripped, but a name containing a single space still splits into two
-                // tokens and shifts every index.
-                string[] curData = curline.Split(new char[] { '&', ' ' });
+                string[] curData = curline.Split('&');
+                Dictionary<string, string> val = new Dictionary<string, string>();
+                for (int j = 2; j < curData.Length; j++)
+                {
+                    string[] kv = curData[j].Split(new char[] { ' ' }, 2);
+                    if (kv.Length == 2) val[kv[0]] = kv[1];
+                }
                 #endregion
                 #region 第一次处理数据
                 if (curData[0] != "FRAMESECTION")
@@ -48,23 +53,20 @@ namespace Norbevia.Convert.Etabs
                 }
                 CurSect.strFullName = curData[1];
                 FrameSection tempfs=default(FrameSection);
-                // Index 5 is read before the SHAPE check, so a short line throws here whatever its
-                // keyword.
-                tempfs.sShap=curData[5];
-                if(curData[2]=="MATERIAL")
+                if(val.ContainsKey("MATERIAL"))
                 {
-                    tempfs.sMaterial=curData[3];
+                    tempfs.sMaterial=val["MATERIAL"];
                 }
-                if(curData[4]=="SHAPE")
+                if(val.ContainsKey("SHAPE"))
                 {
-                    tempfs.sShap=curData[5];
+                    tempfs.sShap=val["SHAPE"];
                 }
+                // A line without SHAPE, such as a property line, defines no section.
+                else continue;
                 // The pool keeps material and shape by section name for other converters; the
                 // first entry wins.
                 if(!m_FrameSectionPool.ContainsKey(curData[1]))m_FrameSectionPool.Add(curData[1],tempfs);
-                // The switch uses the token after splitting, so "I/Wide Flange" arrives as
-                // "I/Wide" because of the space.
-                switch (curData[5])
+                switch (val["SHAPE"])
                 {
                     case "SD":
                         CurSect.bSD = false;
@@ -74,40 +76,40 @@ namespace Norbevia.Convert.Etabs
                         CurSect.m_Sect1.dSize[0] = 0.1;
                         CurSect.m_Sect1.dSize[1] = 0.1;
                         break;
-                    case "I/Wide"://d bf tw tf
+                    case "I/Wide Flange"://d bf tw tf
                        CurSect.strShape = "H";
-                       CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(curData[8]);
-                       CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(curData[10]);
-                       CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(curData[14]);
-                       CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(curData[12]);
+                       CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(val["D"]);
+                       CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(val["B"]);
+                       CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(val["TW"]);
+                       CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(val["TF"]);
                         break;
                     case "Pipe":
                         CurSect.strShape = "P";
-                        CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(curData[7]);
-                        CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(curData[9]);
+                        CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(val["D"]);
+                        CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(val["T"]);
                         break;
                     case "Rectangular":
                         CurSect.strShape = "SB";
-                        CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(curData[7]);
-                        CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(curData[9]);
+                        CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(val["D"]);
+                        CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(val["B"]);
                         break;
                     case "Box/Tube":
                         CurSect.strShape = "B";//H B tw tf
-                        CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(curData[7]);
-                        CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(curData[9]);
-                        CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(curData[13]);
-                        CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(curData[11]);
+                        CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(val["D"]);
+                        CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(val["B"]);
+                        CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(val["TW"]);
+                        CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(val["TF"]);
                         break;
                      case "Channel"://d b tw tf
                         CurSect.strShape = "C";
-                        CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(curData[7]);
-                        CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(curData[9]);
-                        CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(curData[13]);
-                        CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(curData[11]);
+                        CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(val["D"]);
+                        CurSect.m_Sect1.dSize[1] = ConvertTool.ParseDouble(val["B"]);
+                        CurSect.m_Sect1.dSize[2] = ConvertTool.ParseDouble(val["TW"]);
+                        CurSect.m_Sect1.dSize[3] = ConvertTool.ParseDouble(val["TF"]);
                         break;
                     case "Circle":
                         CurSect.strShape = "SR";
-                        CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(curData[7]);
+                        CurSect.m_Sect1.dSize[0] = ConvertTool.ParseDouble(val["D"]);
                         break;
                     default:
                         // Unknown shapes are renamed with a suffix and given a 0.01 square, so

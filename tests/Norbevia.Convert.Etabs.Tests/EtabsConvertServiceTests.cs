@@ -62,7 +62,7 @@ namespace Norbevia.Convert.Etabs.Tests
             "node 1 0 0 0", "node 2 0 0 4", "node 3 4 0 4", "node 4 4 4 4", "node 5 0 4 4", "node 6 0 0 8", "node 7 4 0 8",
             "support 1 111111",
             "mat 1 ST STEEL Q345 200000000 0.3", "mat 2 C30 CONC C30 30000000 0.2",
-            "sect 1 H 0.3,0.15,0.006,0.01", "sect 2 SB 0.5,0.3,0,0", "sect 3 B 0.2,0.2,0.008,0.01",
+            "sect 1 H 0.3,0.15,0.006,0.01", "sect 2 SB 0.5,0.3,0,0", "sect 3 B 0.2,0.2,0.008,0.01", "sect 4 P 0.2,0.01,0,0",
             "thick 1 0.12",
             "elem 1 BEAM 1,2 sect 2 mat 2", "elem 2 BEAM 2,6 sect 2 mat 2", "elem 3 BEAM 2,3 sect 1 mat 1",
             "elem 4 BEAM 6,7 sect 1 mat 1", "elem 5 TENSTRBRACE 1,3 sect 3 mat 1", "elem 6 FLOOR 2,3,4,5 sect 1 mat 2",
