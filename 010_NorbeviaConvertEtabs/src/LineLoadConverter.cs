@@ -216,21 +216,21 @@ public class LineLoadConverter : AbsEtabsConverter {
       }
     } else
       m_bCanAdd = false;
-    // A uniform load spans relative distance 0 to 1 with equal end values; GRAV values are negated
-    // on import and again on export.
+    // A uniform load spans relative distance 0 to 1 with equal end values, and a further line for
+    // the same load adds to them; GRAV values are negated on import and again on export.
     if (dict["TYPE"] == "UNIFF" || dict["TYPE"] == "UNIFM") {
       CurLnLoad.dDist1 = 0;
       CurLnLoad.dDist2 = 1;
       if (dict["DIR"] == "GRAV") {
         if (dict.ContainsKey("FVAL"))
-          CurLnLoad.dVal2 = CurLnLoad.dVal1 = -1 * System.Convert.ToDouble(dict["FVAL"], CultureInfo.InvariantCulture);
+          CurLnLoad.dVal2 = CurLnLoad.dVal1 += -1 * System.Convert.ToDouble(dict["FVAL"], CultureInfo.InvariantCulture);
         else
-          CurLnLoad.dVal2 = CurLnLoad.dVal1 = -1 * System.Convert.ToDouble(dict["MVAL"], CultureInfo.InvariantCulture);
+          CurLnLoad.dVal2 = CurLnLoad.dVal1 += -1 * System.Convert.ToDouble(dict["MVAL"], CultureInfo.InvariantCulture);
       } else {
         if (dict.ContainsKey("FVAL"))
-          CurLnLoad.dVal2 = CurLnLoad.dVal1 = System.Convert.ToDouble(dict["FVAL"], CultureInfo.InvariantCulture);
+          CurLnLoad.dVal2 = CurLnLoad.dVal1 += System.Convert.ToDouble(dict["FVAL"], CultureInfo.InvariantCulture);
         else
-          CurLnLoad.dVal2 = CurLnLoad.dVal1 = System.Convert.ToDouble(dict["MVAL"], CultureInfo.InvariantCulture);
+          CurLnLoad.dVal2 = CurLnLoad.dVal1 += System.Convert.ToDouble(dict["MVAL"], CultureInfo.InvariantCulture);
       }
     } else {
       // Point loads fill the first free slot, one whose distance and value are both zero; a fifth

@@ -68,7 +68,7 @@ namespace Norbevia.Convert.Etabs.Tests
             "elem 4 BEAM 6,7 sect 1 mat 1", "elem 5 TENSTRBRACE 1,3 sect 3 mat 1", "elem 6 FLOOR 2,3,4,5 sect 1 mat 2",
             "case DEAD D SELFWEIGHT = 1", "case SDEAD D SELFWEIGHT = 0", "case LIVE L SELFWEIGHT = 0", "case WIND W SELFWEIGHT = 0",
             "nodal 4 LIVE 0.5 0 -10",
-            "beam 3 SDEAD UNILOAD GZ 0:-8/-8", "beam 3 SDEAD CONLOAD GZ 0.5:-20/-10", "beam 3 LIVE CONMOMENT LY 0.25:5/0", "beam 3 SDEAD CONLOAD GX 0.5:3/0",
+            "beam 3 SDEAD UNILOAD GZ 0:-10/-10", "beam 3 SDEAD CONLOAD GZ 0.5:-20/-10", "beam 3 LIVE CONMOMENT LY 0.25:5/0", "beam 3 SDEAD CONLOAD GX 0.5:3/0",
             "area 6 LIVE GZ -2", "area 6 WIND GZ 0.6", "area 6 WIND GX 0.5",
         };
 
