@@ -347,15 +347,15 @@ namespace Norbevia.Convert.SAP2000
         {
             data.dSbang = IUnitMgr.Instance().GeomUnitMgr.ConvertPressLoad(data.dSbang);
             data.dSbuw = IUnitMgr.Instance().GeomUnitMgr.ConvertPressLoad(data.dSbuw);
-            // iDist 5 or less is converted as a pressure, and values above 5 are converted as a
-            // force. This is the same threshold that export uses to choose pressure output.
+            // iDist 5 or less is a uniform load, and values above 5 are a surface pressure on a
+            // numbered face. Both are force per area, so both are converted as a pressure.
             if (data.iDist <= 5)
             {   // Press
                 data.dAngle = IUnitMgr.Instance().GeomUnitMgr.ConvertPressLoad(data.dAngle);
             }
             else
-            {   // Floor Load
-                data.dAngle = IUnitMgr.Instance().GeomUnitMgr.ConvertUnitForce(data.dAngle);
+            {   // Surface Pressure
+                data.dAngle = IUnitMgr.Instance().GeomUnitMgr.ConvertPressLoad(data.dAngle);
             }
         }
 
@@ -391,8 +391,9 @@ namespace Norbevia.Convert.SAP2000
                     continue;
 
                 double dVal = 0.0;
-                // Rows whose value is not numeric are skipped instead of being stored as 0.
-                if (double.TryParse(mapData["Value"], out dVal) == false)
+                // Rows whose value is not numeric are skipped instead of being stored as 0. The file
+                // writes a dot for the decimal point, whatever the machine's culture.
+                if (double.TryParse(mapData["Value"], System.Globalization.NumberStyles.Float, new System.Globalization.CultureInfo("en-US"), out dVal) == false)
                 {
                     continue;
                 }
