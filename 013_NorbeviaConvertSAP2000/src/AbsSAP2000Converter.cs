@@ -198,8 +198,9 @@ namespace Norbevia.Convert.SAP2000
             if (mapData.ContainsKey(sKey))
             {
                 // A missing key or an unparsable value both give 0.0, so callers cannot tell
-                // absent from zero.
-                Double.TryParse(mapData[sKey], out result);
+                // absent from zero. The file writes a dot for the decimal point, whatever the
+                // machine's culture.
+                Double.TryParse(mapData[sKey], System.Globalization.NumberStyles.Float, new System.Globalization.CultureInfo("en-US"), out result);
             }
             return result;
         }

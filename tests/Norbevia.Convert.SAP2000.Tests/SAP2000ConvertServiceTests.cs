@@ -1,8 +1,10 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Linq;
+using System.Threading;
 using Norbevia.Convert.SAP2000;
 using Norbevia.DataBase.Jalnodex;
 using norbevia.convert;
@@ -82,15 +84,22 @@ namespace Norbevia.Convert.SAP2000.Tests
             Assert.Equal(new Dictionary<string, double> { { "level1", 0 }, { "level2", 3 } }, storyMap);
 
             // A surface pressure on a numbered face carries no CoordSys or Dir: local, normal to the
-            // face. Uniform loads keep their X or Y direction.
+            // face. Uniform loads keep their X or Y direction. Under a culture with decimal commas
+            // the dotted values read the same.
             File.WriteAllText(temp, File.ReadAllText(Model).Replace("END TABLE DATA",
                 "TABLE:  \"AREA LOADS - SURFACE PRESSURE\"\r\n   Area=A1   LoadPat=SDL   Face=1   Pressure=1   JtPattern=None\r\n \r\n"
-                + "TABLE:  \"AREA LOADS - UNIFORM\"\r\n   Area=A1   LoadPat=SDL   CoordSys=GLOBAL   Dir=X   UnifLoad=2\r\n"
-                + "TABLE:  \"AREA LOADS - UNIFORM TO FRAME\"\r\n   Area=A1   LoadPat=SDL   CoordSys=GLOBAL   Dir=Y   UnifLoad=3   DistType=\"Two way\"\r\nEND TABLE DATA"));
-            List<string> loads = Describe(Import(temp));
+                + "TABLE:  \"AREA LOADS - UNIFORM\"\r\n   Area=A1   LoadPat=SDL   CoordSys=GLOBAL   Dir=X   UnifLoad=2.5\r\n"
+                + "TABLE:  \"AREA LOADS - UNIFORM TO FRAME\"\r\n   Area=A1   LoadPat=SDL   CoordSys=GLOBAL   Dir=Y   UnifLoad=3   DistType=\"Two way\"\r\n"
+                + "TABLE:  \"JOINT PATTERN ASSIGNS\"\r\n   Joint=7   Num=2   Pattern=P1   Value=1.25\r\nEND TABLE DATA"));
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+            try { svc = Import(temp); }
+            finally { Thread.CurrentThread.CurrentCulture = culture; }
+            List<string> loads = Describe(svc);
             Assert.Contains("area 3 SDL LZ 1", loads);
-            Assert.Contains("area 3 SDL GX 2", loads);
+            Assert.Contains("area 3 SDL GX 2.5", loads);
             Assert.Contains("area 3 SDL GY 3", loads);
+            Assert.Equal(1.25, svc.GetAreaLoadMgr().GetJointAssinVal("7", "P1"));
         }
 
         [Fact]
@@ -106,11 +115,17 @@ namespace Norbevia.Convert.SAP2000.Tests
         [Fact]
         public void AModelInNewtonAndMillimetreReadsAndWritesBackInKNAndMetre()
         {
-            SAP2000ConvertService svc = Import(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "model-nmm.s2k"));
+            string nmm = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "model-nmm.s2k");
+            SAP2000ConvertService svc = Import(nmm);
             Assert.Equal(Expected, Describe(svc));
             string err = null;
             Assert.True(svc.ExportModel(temp, ref err), err);
             Assert.Equal(Expected, Describe(Import(temp)));
+
+            // A surface pressure on a numbered face is a force per area too: 0.004 N/mm² is 4 kN/m².
+            File.WriteAllText(temp, File.ReadAllText(nmm).Replace("END TABLE DATA",
+                "TABLE:  \"AREA LOADS - SURFACE PRESSURE\"\r\n   Area=A1   LoadPat=SDL   Face=1   Pressure=0.004   JtPattern=None\r\nEND TABLE DATA"));
+            Assert.Contains("area 3 SDL LZ 4", Describe(Import(temp)));
         }
 
         [Fact]
