@@ -846,8 +846,8 @@ namespace Norbevia.Convert.Etabs
         }
         /// <summary>
         /// The point count in token 3 sets the layout. The node names come next, then one offset
-        /// for triangles or two for quads. Other counts are ignored, and later assigns of that name
-        /// throw on lookup.
+        /// for triangles or two for quads. Other counts keep only the count, and later assigns of
+        /// that name are skipped.
         /// </summary>
         public void AddToAreaElePool(string[] datalist)
         {
@@ -883,7 +883,15 @@ namespace Norbevia.Convert.Etabs
                         break;
 
                     }
-                default: break;
+                default:
+                    {
+                        // Other counts are pooled with their count alone, so that their assigns
+                        // are skipped.
+                        AbsEtabsConverter.AreaElementInfo curArea = new AbsEtabsConverter.AreaElementInfo();
+                        curArea.snPoint = datalist[3];
+                        if (!m_AreaElementPool.ContainsKey(strAreaName)) m_AreaElementPool.Add(strAreaName, curArea);
+                        break;
+                    }
 
             }
 
