@@ -1569,8 +1569,8 @@ namespace norbevia.convert.jalnodex
             recordPool = RefRecordService.INST.FindRecordPool("*RIGIDLINK");
             foreach (Rigidlink ridlinkData in convertPool["*RIGIDLINK"].DataPool.Keys)
             {
-                // Rigid links are matched here by main node id but exported under the link ID. The
-                // two keys agree only when those values are equal.
+                // Rigid links are matched by main node id, the key the file carries and the export
+                // writes.
                 if (recordPool.FindData(ridlinkData.nMainNodeK.ToString(), ref tempRecord))
                 {
                     ridlinkData.ForeignID = tempRecord.AppRef;
@@ -1608,8 +1608,8 @@ namespace norbevia.convert.jalnodex
 
         /// <summary>
         /// Writes the record key for every pooled object so a later import can map back to host
-        /// objects. Materials and sections are keyed by name and the other ID-keyed pools by
-        /// numeric ID, so these keys line up with the lookups in CheckImportRefRecords only where
+        /// objects. Materials and sections are keyed by name, rigid links by main node id and the
+        /// other ID-keyed pools by numeric ID, so these keys line up with the lookups in CheckImportRefRecords only where
         /// the same field is used on both sides.
         /// </summary>
         public void CheckExportRefRecords()
@@ -1714,7 +1714,7 @@ namespace norbevia.convert.jalnodex
             recordPool = RefRecordService.INST.FindRecordPool("*RIGIDLINK");
             foreach (Rigidlink rigidLink in convertPool["*RIGIDLINK"].DataPool.Keys)
             {
-                recordPool.AddData(rigidLink.ID.ToString(), rigidLink.ForeignID);
+                recordPool.AddData(rigidLink.nMainNodeK.ToString(), rigidLink.ForeignID);
             }
 
             recordPool = RefRecordService.INST.FindRecordPool("*LOADTOMASS");

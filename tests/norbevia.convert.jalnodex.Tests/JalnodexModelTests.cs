@@ -147,11 +147,14 @@ namespace norbevia.convert.jalnodex.Tests
             beam.JustLine = "TOP";
             beam.StartOffset[2] = -0.1;
             beam.EndOffset[0] = -0.25;
+            // A host's link whose ID is not its main node comes back by the main node the file carries.
+            model.AddRigidlink(new Rigidlink(0, 2) { nMainNodeK = 1, ForeignID = "host-link" });
             model.CheckExportRefRecords();
 
-            JalnodexConvertService again = Import(ModelText);
+            JalnodexConvertService again = Import(Export(model));
             again.CheckImportRefRecords();
             Assert.Equal("host-Q345", again.FindMatl(2).ForeignID);
+            Assert.Equal("host-link", again.FindRigidlink(1).ForeignID);
             Assert.Equal(new[] { 0, 0, -0.1 }, again.FindElement(1).StartOffset);
             Assert.Equal(new[] { -0.25, 0, 0 }, again.FindElement(1).EndOffset);
         }
