@@ -205,6 +205,10 @@ namespace TSCommon.Tests
 
             Assert.Equal("S355", TSManager.INST.GetTeklaBeam(11).Material.MaterialString);
             Assert.Equal(AnalysisSupport.SupportEnum.FIXED, nodes[1].Support.Support[2]);
+
+            // A member the model never held makes the model call throw: the update reports failure.
+            pool.m_TsMembPool[12] = new Member { ID = 12, Number = 2, MatID = 2, UpType = UPDateEnum.UPDATA_MATL };
+            Assert.False(Run(() => TSManager.INST.m_CAnlEntity.UpdateAnalMembers()));
         }
 
         [Fact]

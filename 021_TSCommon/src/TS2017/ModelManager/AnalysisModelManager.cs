@@ -366,7 +366,9 @@ namespace TS2017.ModelManager
             }
             catch (Exception)
             {
+                // A model call that throws stops the pass, and the update is reported as failed.
                 wf.Close();
+                return false;
             }
 
             wf.Close();
