@@ -1609,8 +1609,8 @@ namespace norbevia.convert.jalnodex
         /// <summary>
         /// Writes the record key for every pooled object so a later import can map back to host
         /// objects. Materials and sections are keyed by name, rigid links by main node id and the
-        /// other ID-keyed pools by numeric ID, so these keys line up with the lookups in CheckImportRefRecords only where
-        /// the same field is used on both sides.
+        /// other ID-keyed pools by numeric ID, so these keys line up with the lookups in
+        /// CheckImportRefRecords only where the same field is used on both sides.
         /// </summary>
         public void CheckExportRefRecords()
         {
