@@ -9,6 +9,9 @@ using BELSAZO.Common.Matrix;
 using BELSAZO.Common.Types;
 using Xunit;
 
+// Mono can crash when test classes load the same assemblies on several threads at once, so the tests run one at a time.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 namespace BELSAZO.Common.Tests
 {
     public class MatrixTests

@@ -5,6 +5,9 @@ using Norbevia.DataBase.Jalnodex;
 using norbevia.convert;
 using Xunit;
 
+// Mono can crash when test classes load the same assemblies on several threads at once, so the tests run one at a time.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 namespace Norbevia.DataBase.Jalnodex.Tests
 {
     public class DataPoolTests

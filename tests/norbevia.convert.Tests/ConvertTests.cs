@@ -5,6 +5,9 @@ using norbevia.convert;
 using norbevia.util;
 using Xunit;
 
+// Mono can crash when test classes load the same assemblies on several threads at once, so the tests run one at a time.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 namespace norbevia.convert.Tests
 {
     public class TempFolder : IDisposable
